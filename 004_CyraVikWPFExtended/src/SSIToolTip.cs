@@ -1,0 +1,94 @@
+using System;
+using System.Windows;
+using System.Windows.Controls;
+using CyraVik.WPF.Core;
+using CyraVik.WPF.Extensions;
+
+namespace CyraVik.WPF.Extended
+{
+    /// <summary>
+    /// An extended WPF ToolTip control.
+    /// </summary>
+    public class SSIToolTip : ToolTip, ISSIControl
+    {
+        /// <summary>
+        /// The W11 apperance DependencyProperty.
+        /// </summary>
+        public static readonly DependencyProperty Windows11StyleProperty = DependencyProperty.Register("Windows11Style", typeof(bool), typeof(SSIToolTip), new PropertyMetadata(true));
+        /// <summary>
+        /// Gets or sets the boolean value for the W11 style appearance.
+        /// </summary>
+        public bool Windows11Style
+        {
+            get { return (bool)GetValue(Windows11StyleProperty); }
+            set { SetValue(Windows11StyleProperty, value); }
+        }
+
+        /// <summary>
+        /// The theme DependencyProperty.
+        /// </summary>
+        public static readonly DependencyProperty ThemeProperty = DependencyProperty.Register("Theme", typeof(Theme_e), typeof(SSIToolTip), new PropertyMetadata(Theme_e.Dark, new PropertyChangedCallback(OnThemePropertyChanged)));
+        /// <summary>
+        /// Gets or sets the theme type.
+        /// </summary>
+        public Theme_e Theme
+        {
+            get { return (Theme_e)GetValue(ThemeProperty); }
+            set { SetValue(ThemeProperty, value); }
+        }
+        /// <summary>
+        /// OnInitialized event method.
+        /// </summary>
+        /// <param name="e">EventArgs</param>
+        protected override void OnInitialized(EventArgs e)
+        {
+            base.OnInitialized(e);
+
+            // Read once at initialisation, so any value set in markup is replaced by the theme
+            // detected from the installed office version.
+            Theme_e theme = Office.SSIOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
+
+            // Assigning only on a real difference avoids a redundant set; an equal value would not
+            // raise the change callback anyway.
+            if (Theme != theme)
+            {
+                Theme = theme;
+            }
+        }
+
+        /// <summary>
+        /// Method called when the Theme property changes. Used to update the style.
+        /// </summary>
+        public static void OnThemePropertyChanged(DependencyObject sender, DependencyPropertyChangedEventArgs e)
+        {
+            // Style keys are built from the runtime type name, so a subclass looks up its own
+            // ".Light", ".Dark" and ".Black" keys rather than these.
+            var light = Application.Current.TryFindResource($"{sender.GetType().Name}.Light") as Style;
+            var dark = Application.Current.TryFindResource($"{sender.GetType().Name}.Dark") as Style;
+            var black = Application.Current.TryFindResource($"{sender.GetType().Name}.Black") as Style;
+
+            // The callback is registered only on this type's property, so the cast succeeds for
+            // any sender that raises it.
+            SSIToolTip control = sender as SSIToolTip;
+
+            // Each branch requires its style to exist; when a lookup returns null, or the theme
+            // matches no branch, the previous Style is kept unchanged.
+            if ((control.Theme == Theme_e.Light || control.Theme == Theme_e.MacLight) && light != null)
+            {
+                control.Style = light;
+            }
+            else if (control.Theme == Theme_e.MacDark && dark != null)
+            {
+                control.Style = dark;
+            }
+            else if (control.Theme == Theme_e.MacBlack && black != null)
+            {
+                control.Style = black;
+            }
+            else if ((control.Theme == Theme_e.MacVIP || control.Theme == Theme_e.OfficeVIP) && light != null)
+            {
+                control.Style = light;
+            }
+        }
+    }
+}

@@ -1,0 +1,8 @@
+namespace CyraVik.Common.Updates
+{
+    public class BRASATECMaintenanceAndSupportDetails
+    {
+        public string Status { get; set; }
+    }
+
+}

@@ -1,0 +1,21 @@
+using MSProjectUtilities;
+using ElvaZa.IPMDAR.Settings;
+using ElvaZa.IPMDAR.Utilities;
+using CyraVik.WPF.Extended.BaseClasses.ViewModels;
+using CyraVik.WPF.Extended.Interfaces;
+using CyraVik.WPF.Extended.Utilities.Logging;
+
+namespace ElvaZa.IPMDAR.ViewModels
+{
+    /// <summary>
+    /// Base for view models that pick exportable fields; it only stores the Project helper that the
+    /// derived view models use.
+    /// </summary>
+    public abstract class ExportableFieldSelectorViewBase : IPMDARViewModelBase
+    {
+        public ExportableFieldSelectorViewBase(IMSPHelper mspHelper, I_IPMDAR_Settings settings) : base(settings)
+        {
+            _mspHelper = mspHelper;
+        }
+    }
+}

@@ -1,0 +1,4 @@
+Partial Public Class PresentationProDefaultOptionsWPF
+	Inherits System.Windows.Controls.UserControl
+
+End Class

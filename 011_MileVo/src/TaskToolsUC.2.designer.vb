@@ -1,0 +1,62 @@
+Partial Class TaskToolsUC
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents spltDisplayType As System.Windows.Forms.SplitContainer
+    Friend WithEvents lblDisplayType As System.Windows.Forms.Label
+    Friend WithEvents btnSeeDisplayExamples As System.Windows.Forms.Button
+    Friend WithEvents grpGanttOptions As System.Windows.Forms.GroupBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents lblGanttLineColor As System.Windows.Forms.Label
+    Friend WithEvents btnSelectGanttLineColor As System.Windows.Forms.Button
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents cboGanttLineStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents chkAddAdditionalTextGantt As System.Windows.Forms.CheckBox
+    Friend WithEvents txtGanttAdditionalText As System.Windows.Forms.TextBox
+    Friend WithEvents radDisplayGantt As System.Windows.Forms.RadioButton
+    Friend WithEvents radWaterfall As System.Windows.Forms.RadioButton
+    Friend WithEvents spltDateOptions As System.Windows.Forms.SplitContainer
+    Friend WithEvents lblDateOptions As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents cboDisplayDateFormat As System.Windows.Forms.ComboBox
+    Friend WithEvents chkFinishDateRight As System.Windows.Forms.CheckBox
+    Friend WithEvents chkFinishDateLeft As System.Windows.Forms.CheckBox
+    Friend WithEvents chkStartDateLeft As System.Windows.Forms.CheckBox
+    Friend WithEvents chkStartDateRight As System.Windows.Forms.CheckBox
+    Friend WithEvents spltMarginAndHeight As System.Windows.Forms.SplitContainer
+    Friend WithEvents lblTopMarginAndHeight As System.Windows.Forms.Label
+    Friend WithEvents numUpDownHeight As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents numUpDownTopMargin As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents spltBasics As System.Windows.Forms.SplitContainer
+    Friend WithEvents lblBasics As System.Windows.Forms.Label
+    Friend WithEvents txtTaskText As System.Windows.Forms.TextBox
+    Friend WithEvents lblTaskFinish As System.Windows.Forms.Label
+    Friend WithEvents dtFinish As System.Windows.Forms.DateTimePicker
+    Friend WithEvents lblTaskText As System.Windows.Forms.Label
+    Friend WithEvents lblStart As System.Windows.Forms.Label
+    Friend WithEvents cboTaskType As System.Windows.Forms.ComboBox
+    Friend WithEvents dtStart As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents spltShapeStyles As System.Windows.Forms.SplitContainer
+    Friend WithEvents lblShapeStyle As System.Windows.Forms.Label
+    Friend WithEvents lblTaskShapeStyleType As System.Windows.Forms.Label
+    Friend WithEvents cboTaskShapeStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents tabShapeStyles As System.Windows.Forms.TabControl
+    Friend WithEvents tab1ShapeOptions As System.Windows.Forms.TabPage
+    Friend WithEvents spltShapeEffects As System.Windows.Forms.SplitContainer
+    Friend WithEvents lblShapeEffects As System.Windows.Forms.Label
+    Friend WithEvents chkAddTopBevel As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAddshadow As System.Windows.Forms.CheckBox
+    Friend WithEvents spltShapeOutline As System.Windows.Forms.SplitContainer
+    Friend WithEvents lblShapeOutline As System.Windows.Forms.Label
+    Friend WithEvents numUpDownOutlineWidth As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents radIncludeOutline As System.Windows.Forms.RadioButton
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents lblOutlineColor As System.Windows.Forms.Label
+    Friend WithEvents btnSelectOutlineColor As System.Windows.Forms.Button
+    Friend WithEvents radNoOutline As System.Windows.Forms.RadioButton
+    Friend WithEvents spltShapeFill As System.Windows.Forms.SplitContainer
+
+End Class

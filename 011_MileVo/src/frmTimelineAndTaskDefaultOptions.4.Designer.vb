@@ -1,0 +1,4 @@
+Partial Class frmTimelineAndTaskDefaultOptions
+    Inherits System.Windows.Forms.Form
+
+End Class

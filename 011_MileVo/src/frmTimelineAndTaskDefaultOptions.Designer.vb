@@ -1,0 +1,234 @@
+Imports System.Windows.Forms.Integration
+
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmTimelineAndTaskDefaultOptions
+    Inherits System.Windows.Forms.Form
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents cboGridHeight As System.Windows.Forms.ComboBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents chkAddVerticalGrid As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents cboIncrementHeight As System.Windows.Forms.ComboBox
+    Friend WithEvents cboTopMargin As System.Windows.Forms.ComboBox
+    Friend WithEvents cboRightMargin As System.Windows.Forms.ComboBox
+    Friend WithEvents cboLeftMargin As System.Windows.Forms.ComboBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents cboHourFormat As System.Windows.Forms.ComboBox
+    Friend WithEvents cboDayFormat As System.Windows.Forms.ComboBox
+    Friend WithEvents cboMonthFormat As System.Windows.Forms.ComboBox
+    Friend WithEvents cboQuarterFormat As System.Windows.Forms.ComboBox
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents cboTimelineFormat As System.Windows.Forms.ComboBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents chkAddYearLabels As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
+    Friend WithEvents cboGanttLineStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents radGantt As System.Windows.Forms.RadioButton
+    Friend WithEvents radWaterfall As System.Windows.Forms.RadioButton
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents cboTaskType As System.Windows.Forms.ComboBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents btnClose As System.Windows.Forms.Button
+    Friend WithEvents btnAccept As System.Windows.Forms.Button
+    Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnSeeExamples As System.Windows.Forms.Button
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents nudTaskHeight As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents nudTaskTopMargin As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents cboDisplayDateFormatDaily As System.Windows.Forms.ComboBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents cboDisplayDateFormatShort As System.Windows.Forms.ComboBox
+    Friend WithEvents chkFinishDateRight As System.Windows.Forms.CheckBox
+    Friend WithEvents chkFinishDateLeft As System.Windows.Forms.CheckBox
+    Friend WithEvents chkStartDateLeft As System.Windows.Forms.CheckBox
+    Friend WithEvents chkStartDateRight As System.Windows.Forms.CheckBox
+    Friend WithEvents cboTaskTextAlignment As System.Windows.Forms.ComboBox
+    Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage7 As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox9 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox10 As System.Windows.Forms.GroupBox
+    Friend WithEvents radSwimlaneNoOutline As System.Windows.Forms.RadioButton
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents radSwimlaneIncludeOutline As System.Windows.Forms.RadioButton
+    Friend WithEvents radSwimlaneGradientFill As System.Windows.Forms.RadioButton
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents radSwimlaneSolidFill As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBox11 As System.Windows.Forms.GroupBox
+    Friend WithEvents nudSwimlaneOutlineWidth As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox12 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkSwimlaneAddTopBevel As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSwimlaneAddshadow As System.Windows.Forms.CheckBox
+    Friend WithEvents cboSwimlaneFontSize As System.Windows.Forms.ComboBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents chkSwimlaneUnderlineFont As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSwimlaneItalicFont As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSwimlaneBoldFont As System.Windows.Forms.CheckBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents cboPctCompleteTextAlignment As System.Windows.Forms.ComboBox
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents cboProgressBarPosition As System.Windows.Forms.ComboBox
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents grpRefTask As System.Windows.Forms.GroupBox
+    Friend WithEvents numBaselineRefTaskRelSize As System.Windows.Forms.NumericUpDown
+    Friend WithEvents cboBaselineRefTaskTextAlignment As System.Windows.Forms.ComboBox
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents cboBaselineRefTaskShapeStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents grpRefMS As System.Windows.Forms.GroupBox
+    Friend WithEvents numBaselineRefMSRelSize As System.Windows.Forms.NumericUpDown
+    Friend WithEvents cboBaselineRefMSTextAlignment As System.Windows.Forms.ComboBox
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents chkAddBaselineRefMSConnectingLine As System.Windows.Forms.CheckBox
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Friend WithEvents cboBaselineRefMSShapeStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents cboStatusLineStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents Label37 As System.Windows.Forms.Label
+    Friend WithEvents chkAutoShrink As System.Windows.Forms.CheckBox
+    Friend WithEvents chkContrastingShades As System.Windows.Forms.CheckBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents cboDisplayDateFormatHourly As System.Windows.Forms.ComboBox
+    Friend WithEvents numGanttLineWidth As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label38 As System.Windows.Forms.Label
+    Friend WithEvents Label39 As System.Windows.Forms.Label
+    Friend WithEvents TabPage8 As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox13 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label40 As System.Windows.Forms.Label
+    Friend WithEvents cboImportCodingField As System.Windows.Forms.ComboBox
+    Friend WithEvents cboImportMatchingField As System.Windows.Forms.ComboBox
+    Friend WithEvents Label41 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox14 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label44 As System.Windows.Forms.Label
+    Friend WithEvents cboImportSummaryText As System.Windows.Forms.ComboBox
+    Friend WithEvents Label43 As System.Windows.Forms.Label
+    Friend WithEvents Label42 As System.Windows.Forms.Label
+    Friend WithEvents cboImportTaskText As System.Windows.Forms.ComboBox
+    Friend WithEvents cboImportMilestoneText As System.Windows.Forms.ComboBox
+    Friend WithEvents GroupBox15 As System.Windows.Forms.GroupBox
+    Friend WithEvents cboImportOtherRefMSDateField As System.Windows.Forms.ComboBox
+    Friend WithEvents chkImportAddOtherRefMSs As System.Windows.Forms.CheckBox
+    Friend WithEvents cboImportOtherRefTaskDatesField As System.Windows.Forms.ComboBox
+    Friend WithEvents chkImportAddOtherRefTasks As System.Windows.Forms.CheckBox
+    Friend WithEvents cboImportProgressBarPctCompleteField As System.Windows.Forms.ComboBox
+    Friend WithEvents chkImportAddProgressBars As System.Windows.Forms.CheckBox
+    Friend WithEvents Label46 As System.Windows.Forms.Label
+    Friend WithEvents txtImportOtherRefMSText As System.Windows.Forms.TextBox
+    Friend WithEvents Label45 As System.Windows.Forms.Label
+    Friend WithEvents txtImportOtherRefTasksText As System.Windows.Forms.TextBox
+    Friend WithEvents chkImportAddLegends As System.Windows.Forms.CheckBox
+    Friend WithEvents Label47 As System.Windows.Forms.Label
+    Friend WithEvents radVerticalText As System.Windows.Forms.RadioButton
+    Friend WithEvents radHorizontalText As System.Windows.Forms.RadioButton
+    Friend WithEvents numStatusLineWidth As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label48 As System.Windows.Forms.Label
+    Friend WithEvents chkImportAddCompleteLegends As System.Windows.Forms.CheckBox
+    Friend WithEvents Label54 As System.Windows.Forms.Label
+    Friend WithEvents Label53 As System.Windows.Forms.Label
+    Friend WithEvents txtImportDeadlineRefMSText As System.Windows.Forms.TextBox
+    Friend WithEvents chkImportAddDeadlineRefMSs As System.Windows.Forms.CheckBox
+    Friend WithEvents Label52 As System.Windows.Forms.Label
+    Friend WithEvents txtImportBaselineRefMSText As System.Windows.Forms.TextBox
+    Friend WithEvents chkImportAddBaselineRefMSs As System.Windows.Forms.CheckBox
+    Friend WithEvents Label51 As System.Windows.Forms.Label
+    Friend WithEvents Label50 As System.Windows.Forms.Label
+    Friend WithEvents Label49 As System.Windows.Forms.Label
+    Friend WithEvents txtImportBaselineRefTaskText As System.Windows.Forms.TextBox
+    Friend WithEvents chkImportAddBaselineRefTasks As System.Windows.Forms.CheckBox
+    Friend WithEvents tabRefMilestoneOptions As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage10 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage11 As System.Windows.Forms.TabPage
+    Friend WithEvents numDeadlineRefMSRelSize As System.Windows.Forms.NumericUpDown
+    Friend WithEvents chkAddDeadlineRefMSConnectingLine As System.Windows.Forms.CheckBox
+    Friend WithEvents cboDeadlineRefMSTextAlignment As System.Windows.Forms.ComboBox
+    Friend WithEvents Label60 As System.Windows.Forms.Label
+    Friend WithEvents Label61 As System.Windows.Forms.Label
+    Friend WithEvents Label63 As System.Windows.Forms.Label
+    Friend WithEvents cboDeadlineRefMSShapeStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents Label64 As System.Windows.Forms.Label
+    Friend WithEvents TabPage14 As System.Windows.Forms.TabPage
+    Friend WithEvents numOtherRefMSRelSize As System.Windows.Forms.NumericUpDown
+    Friend WithEvents chkAddOtherRefMSConnectingLine As System.Windows.Forms.CheckBox
+    Friend WithEvents cboOtherRefMSTextAlignment As System.Windows.Forms.ComboBox
+    Friend WithEvents Label65 As System.Windows.Forms.Label
+    Friend WithEvents Label66 As System.Windows.Forms.Label
+    Friend WithEvents Label68 As System.Windows.Forms.Label
+    Friend WithEvents cboOtherRefMSShapeStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents Label69 As System.Windows.Forms.Label
+    Friend WithEvents TabControl3 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage13 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage12 As System.Windows.Forms.TabPage
+    Friend WithEvents numOtherRefTaskRelSize As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label55 As System.Windows.Forms.Label
+    Friend WithEvents cboOtherRefTaskTextAlignment As System.Windows.Forms.ComboBox
+    Friend WithEvents Label56 As System.Windows.Forms.Label
+    Friend WithEvents Label57 As System.Windows.Forms.Label
+    Friend WithEvents Label58 As System.Windows.Forms.Label
+    Friend WithEvents cboOtherRefTaskShapeStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents ElementHost1 As ElementHost
+    Friend cpGridColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents ElementHost2 As ElementHost
+    Friend cpGanttLineColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents ElementHost5 As ElementHost
+    Friend cpSwimlaneFontColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents ElementHost4 As ElementHost
+    Friend cpSwimlaneOutlineColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents ElementHost3 As ElementHost
+    Friend cpSwimlaneFillColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents ElementHost6 As ElementHost
+    Friend cpProgressBarColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents ElementHost8 As ElementHost
+    Friend cpBLRefMSColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents ElementHost10 As ElementHost
+    Friend cpDeadlineRefMSColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents ElementHost11 As ElementHost
+    Friend cpOtherRefMSColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents ElementHost7 As ElementHost
+    Friend cpBLRefTaskColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents ElementHost9 As ElementHost
+    Friend cpOtherRefTaskColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents ElementHost12 As ElementHost
+    Friend cpStatusLineColor As CyraVik.WPF.Extended.LanviZo
+    Friend WithEvents cboMilestoneDate As System.Windows.Forms.ComboBox
+    Friend WithEvents lblMilestoneDate As System.Windows.Forms.Label
+    Friend WithEvents chkImportedItemsAsMilestones As System.Windows.Forms.CheckBox
+    Friend WithEvents cboGridlineFrequency As System.Windows.Forms.ComboBox
+    Friend WithEvents Label59 As System.Windows.Forms.Label
+    Friend WithEvents TabPage9 As System.Windows.Forms.TabPage
+    Friend WithEvents btnSaveCurrentSettingsToTemplate As Button
+    Friend WithEvents btnApplySettingsTemplate As Button
+    Friend WithEvents Label62 As Label
+    Friend WithEvents lstSettingsTemplates As ListBox
+    Friend WithEvents btnImportSettingsTemplate As Button
+    Friend WithEvents btnRestoreDefaultSettings As Button
+    Friend WithEvents btnOpenSettingsTemplatesLocation As Button
+End Class

@@ -1,0 +1,9 @@
+namespace TalteRo.ChangeTracking
+{
+    public enum TrackedChangeType
+    {
+        Changed,
+        Added,
+        Deleted,
+    }
+}

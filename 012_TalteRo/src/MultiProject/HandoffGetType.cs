@@ -1,0 +1,12 @@
+namespace TalteRo.MultiProject
+{
+    /// <summary>
+    /// Which handoffs to collect.
+    /// </summary>
+    public enum HandoffGetType
+    {
+        Givers,
+        Receivers,
+        All
+    }
+}

@@ -1,0 +1,11 @@
+namespace TalteRo.MultiProject
+{
+    /// <summary>
+    /// Shared base for multi-project tools.
+    /// </summary>
+    public interface IMultiProjectToolBase
+    {
+        IMultiProjectHandoffSettings BaseOptions { get; set; }
+
+    }
+}

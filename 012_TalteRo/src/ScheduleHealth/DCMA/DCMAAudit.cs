@@ -1,0 +1,16 @@
+using Newtonsoft.Json;
+using TalteRo.ScheduleHealth.General;
+using TalteRo.ScheduleHealth.Integrity;
+
+
+namespace TalteRo.ScheduleHealth.DCMA
+{
+    public class DCMAAudit : ScheduleAudit
+    {
+        /// <summary>
+        /// Subtype value that the JSON converter reads as "DCMAAuditType" to choose the factory
+        /// method.
+        /// </summary>
+        public DCMAAuditType DCMAAuditType { get; internal set; }
+    }
+}

@@ -1,0 +1,7 @@
+namespace TalteRo.ScheduleHealth.Integrity
+{
+    public interface ISSIBuiltInAudit : IScheduleAudit
+    {
+        BRASATECBuiltInAuditType BuiltInAuditType { get; }
+    }
+}

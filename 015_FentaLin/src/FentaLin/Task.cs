@@ -1,0 +1,12 @@
+namespace FentaLin
+{
+    /// <summary>
+    /// Has no members.
+    /// </summary>
+    public class Task
+    {
+        public Task()
+        {
+        }
+    }
+}

@@ -1,0 +1,11 @@
+using Prism.Events;
+
+namespace MibeTra.Events
+{
+    /// <summary>
+    /// Carries a single flag about prompting the user to save the project.
+    /// </summary>
+    public class PassPromptProjectSave : PubSubEvent<bool>
+    {
+    }
+}

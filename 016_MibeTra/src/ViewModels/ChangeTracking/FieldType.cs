@@ -1,0 +1,25 @@
+using Microsoft.Office.Interop.MSProject;
+using Prism.Commands;
+using Prism.Mvvm;
+using CyraVik.Common.Framework.ViewModels;
+using TalteRo.MSPUtilities;
+using MibeTra.Models;
+using System.Threading.Tasks;
+using System.Windows.Controls;
+using System.Windows.Forms;
+using System.Windows.Ink;
+
+namespace MibeTra.ViewModels.ChangeTracking
+{
+	/// <summary>
+	/// Which Project entity a tracked field belongs to.
+	/// </summary>
+	public enum FieldType
+	{
+		Task,
+		Assignment,
+		Resource
+	}
+	
+
+}

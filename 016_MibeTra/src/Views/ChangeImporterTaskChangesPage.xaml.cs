@@ -1,0 +1,16 @@
+using CyraVik.WPF.Extended;
+using System.Windows.Controls;
+
+namespace MibeTra.Views
+{
+    public partial class ChangeImporterTaskChangesPage : BRASATECUserControl
+    {
+        /// <summary>
+        /// Page with no code-behind logic beyond loading its markup.
+        /// </summary>
+        public ChangeImporterTaskChangesPage()
+        {
+            InitializeComponent();
+        }
+    }
+}

@@ -1,0 +1,20 @@
+using CyraVik.WPF.Extended;
+using System.Windows;
+using System.Windows.Controls;
+
+namespace MibeTra.Views.ChangeTracking
+{
+    /// <summary>
+    /// Interaction logic for FieldMappingPage.xaml
+    /// </summary>
+    public partial class FieldMappingPage : BRASATECUserControl
+    {
+        /// <summary>
+        /// Code-behind only loads the XAML; the layout is an empty grid.
+        /// </summary>
+        public FieldMappingPage()
+        {
+            InitializeComponent();
+        }
+    }
+}

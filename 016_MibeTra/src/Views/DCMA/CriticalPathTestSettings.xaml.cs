@@ -1,0 +1,22 @@
+using System.Windows;
+using Prism.Events;
+
+using CyraVik.WPF.Extended;
+
+namespace MibeTra.Views.DCMA
+{
+    /// <summary>
+    /// Interaction logic for CriticalPathTestSettings.xaml
+    /// </summary>
+    public partial class CriticalPathTestSettings : BRASATECUserControl
+    {
+        /// <summary>
+        /// The radio button is defined in XAML; there is no code-behind logic here.
+        /// </summary>
+        public CriticalPathTestSettings()
+        {
+            InitializeComponent();
+        }
+    }
+
+}

@@ -1,0 +1,10 @@
+namespace MSProjectUtilities
+{
+    class MSPOutlineCodeBuilder
+    {
+        public MSPOutlineCodeBuilder()
+        {
+            
+        }
+    }
+}
