@@ -32,6 +32,8 @@ namespace MileVo.Controls
 
         public static readonly DependencyProperty TextWrappingProperty = DependencyProperty.Register("TextWrapping", typeof(TextWrapping), typeof(SSIPlaceHolderTextBox), new PropertyMetadata(TextWrapping.NoWrap));
 
+        public static readonly DependencyProperty Windows11StyleProperty = DependencyProperty.Register("Windows11Style", typeof(bool), typeof(SSIPlaceHolderTextBox), new PropertyMetadata(true));
+
         public static readonly DependencyProperty ThemeProperty = DependencyProperty.Register("Theme", typeof(Theme_e), typeof(SSIPlaceHolderTextBox), new PropertyMetadata(Theme_e.Undefined, new PropertyChangedCallback(OnThemePropertyChanged)));
 
 
@@ -143,6 +145,12 @@ namespace MileVo.Controls
             {
                 this.Theme = eTheme;
             }
+        }
+
+        public bool Windows11Style
+        {
+            get { return (bool)GetValue(Windows11StyleProperty); }
+            set { SetValue(Windows11StyleProperty, value); }
         }
 
         public Theme_e Theme

@@ -50,7 +50,7 @@ namespace CyraVik.WPF.Extended
 
             // The Office version wins over any Theme set in XAML; the value is only assigned when
             // it differs, which avoids an extra style change.
-            Theme_e theme = BRASATECOfficeThemeManager.GetThemeFromOfficeVersion(
+            Theme_e theme = SSIOfficeThemeManager.GetThemeFromOfficeVersion(
                 Extension.GetOfficeApplicationVersion()
                 );
 

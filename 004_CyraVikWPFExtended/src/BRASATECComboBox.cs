@@ -52,7 +52,7 @@ namespace CyraVik.WPF.Extended
         {
             base.OnInitialized(e);
 
-            Theme_e theme = BRASATECOfficeThemeManager.GetThemeFromOfficeVersion(
+            Theme_e theme = SSIOfficeThemeManager.GetThemeFromOfficeVersion(
                 Extension.GetOfficeApplicationVersion()
                 );
 

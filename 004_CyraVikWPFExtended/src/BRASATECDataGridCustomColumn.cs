@@ -28,7 +28,7 @@ namespace CyraVik.WPF.Extended
         protected Binding ThemePropertyBinding;
         protected Binding ViewModelPropertyBinding;
         public BRASATECComboBox MappingComboBox;
-        private BRASATECCheckBox checkbox;
+        private SSICheckBox checkbox;
 
         #endregion
 
@@ -61,17 +61,17 @@ namespace CyraVik.WPF.Extended
             Binding = binding;
             // DataGridOwner is not yet assigned while the constructor runs, so this check has no
             // effect.
-            if (DataGridOwner != null && (DataGridOwner as BRASATECDataGrid).IsHierarchical)
+            if (DataGridOwner != null && (DataGridOwner as SSIDataGrid).IsHierarchical)
             {
                 CellStyle = null;
             }
 
-            IsWindow11 = BRASATECWindow.IsOSWindows11();
+            IsWindow11 = SSIWindow.IsOSWindows11();
         }
 
         public BRASATECDataGridCustomColumn()
         {
-            IsWindow11 = BRASATECWindow.IsOSWindows11();
+            IsWindow11 = SSIWindow.IsOSWindows11();
         }
 
         #endregion
@@ -129,7 +129,7 @@ namespace CyraVik.WPF.Extended
                     return;
                 }
 
-                BRASATECDataGrid brasatecDataGridOwner = DataGridOwner as BRASATECDataGrid;
+                SSIDataGrid brasatecDataGridOwner = DataGridOwner as SSIDataGrid;
 
                 if (brasatecDataGridOwner != null)
                 {
@@ -206,7 +206,7 @@ namespace CyraVik.WPF.Extended
         /// Preconditions for generating any cell: the column is owned by a BRASATECDataGrid, Binding
         /// is set, and the grid has an ItemsSource.
         /// </summary>
-        protected void CatchExceptions(BRASATECDataGrid brasatecDataGridOwner)
+        protected void CatchExceptions(SSIDataGrid brasatecDataGridOwner)
         {
             if (brasatecDataGridOwner == null)
             {
@@ -250,7 +250,7 @@ namespace CyraVik.WPF.Extended
                 }
 
                 //No EditingCellTemplate has been set.
-                BRASATECDataGrid brasatecDataGridOwner = DataGridOwner as BRASATECDataGrid;
+                SSIDataGrid brasatecDataGridOwner = DataGridOwner as SSIDataGrid;
 
                 //Trow exceptions if certain properties are null.
                 CatchExceptions(brasatecDataGridOwner);
@@ -273,11 +273,11 @@ namespace CyraVik.WPF.Extended
                     }
                     else if (BindableProperty.PropertyType == typeof(bool))
                     {
-                        Control = new BRASATECCheckBox();
+                        Control = new SSICheckBox();
 
                         if (IsWindow11)
                         {
-                            (Control as BRASATECCheckBox).Windows11Style = true;
+                            (Control as SSICheckBox).Windows11Style = true;
                         }
 
                         // Row and cell templates may have hit testing turned off, so the editor
@@ -286,18 +286,18 @@ namespace CyraVik.WPF.Extended
                         Control.IsHitTestVisible = true;
                         Control.HorizontalAlignment = HorizontalAlignment.Center;
                         Control.SetBinding(ToggleButton.IsCheckedProperty, ViewModelPropertyBinding);
-                        Control.SetBinding(BRASATECCheckBox.ThemeProperty, ThemePropertyBinding);
-                        (Control as BRASATECCheckBox).VerticalContentAlignment = VerticalAlignment.Center;
-                        (Control as BRASATECCheckBox).HorizontalAlignment = HorizontalAlignment.Stretch;
+                        Control.SetBinding(SSICheckBox.ThemeProperty, ThemePropertyBinding);
+                        (Control as SSICheckBox).VerticalContentAlignment = VerticalAlignment.Center;
+                        (Control as SSICheckBox).HorizontalAlignment = HorizontalAlignment.Stretch;
                     }
                     else if (BindableProperty.PropertyType == typeof(DateTime))
                     {
-                        Control = new BRASATECDateTimeUpDown();
+                        Control = new SSIDateTimeUpDown();
                         Control.IsHitTestVisible = true;
                         Control.HorizontalAlignment = HorizontalAlignment.Stretch;
                         Control.SetBinding(Xceed.Wpf.Toolkit.DateTimeUpDown.ValueProperty, ViewModelPropertyBinding);
-                        Control.SetBinding(BRASATECDateTimeUpDown.ThemeProperty, ThemePropertyBinding);
-                        (Control as BRASATECDateTimeUpDown).VerticalContentAlignment = VerticalAlignment.Center;
+                        Control.SetBinding(SSIDateTimeUpDown.ThemeProperty, ThemePropertyBinding);
+                        (Control as SSIDateTimeUpDown).VerticalContentAlignment = VerticalAlignment.Center;
                     }
                     else if (BindableProperty.PropertyType.IsGenericType)
                     {
@@ -402,7 +402,7 @@ namespace CyraVik.WPF.Extended
                 }
 
                 //No Celltemplate has been set.
-                BRASATECDataGrid brasatecDataGridOwner = DataGridOwner as BRASATECDataGrid;
+                SSIDataGrid brasatecDataGridOwner = DataGridOwner as SSIDataGrid;
                 InitializeColumn(brasatecDataGridOwner, dataItem);
 
                 if (brasatecDataGridOwner != null)
@@ -496,18 +496,18 @@ namespace CyraVik.WPF.Extended
                     }
                     else if (BindableProperty.PropertyType == typeof(bool))
                     {
-                        Control = new BRASATECCheckBox();
+                        Control = new SSICheckBox();
 
                         if (IsWindow11)
                         {
-                            (Control as BRASATECCheckBox).Windows11Style = true;
+                            (Control as SSICheckBox).Windows11Style = true;
                         }
 
                         Control.IsHitTestVisible = true;
                         Control.HorizontalAlignment = HorizontalAlignment.Center;
-                        (Control as BRASATECCheckBox).VerticalContentAlignment = VerticalAlignment.Center;
+                        (Control as SSICheckBox).VerticalContentAlignment = VerticalAlignment.Center;
                         Control.SetBinding(ToggleButton.IsCheckedProperty, ViewModelPropertyBinding);
-                        Control.SetBinding(BRASATECCheckBox.ThemeProperty, ThemePropertyBinding);
+                        Control.SetBinding(SSICheckBox.ThemeProperty, ThemePropertyBinding);
 
                         // With null, the header style follows the owner grid's theme.
                         HandleColHeaderWhenBoundToIsChecked(null);
@@ -640,7 +640,7 @@ namespace CyraVik.WPF.Extended
 
             // The header checkbox exists only after AdjustCheckboxHeader ran with the Checkbox
             // behavior.
-            if (allItemsChecked && count > 0 && checkbox is BRASATECCheckBox)
+            if (allItemsChecked && count > 0 && checkbox is SSICheckBox)
             {
                 checkbox.IsChecked = true;
             }
@@ -677,7 +677,7 @@ namespace CyraVik.WPF.Extended
             {
                 selTheme = theme.Value;
             }
-            else if (DataGridOwner is BRASATECDataGrid dgOwner)
+            else if (DataGridOwner is SSIDataGrid dgOwner)
             {
                 selTheme = dgOwner.Theme;
             }
@@ -734,7 +734,7 @@ namespace CyraVik.WPF.Extended
             }
 
             string[] subProperties = bindingPropertyName.Split('.');
-            BRASATECDataGrid brasatecDataGridOwner = DataGridOwner as BRASATECDataGrid;
+            SSIDataGrid brasatecDataGridOwner = DataGridOwner as SSIDataGrid;
             object currentItemSource = dataItem;
 
             foreach (string subProperty in subProperties)
@@ -835,7 +835,7 @@ namespace CyraVik.WPF.Extended
                     case CheckBoxColumnHeader_e.Checkbox:
                         if (checkbox == null)
                         {
-                            checkbox = new BRASATECCheckBox();
+                            checkbox = new SSICheckBox();
                             if (IsWindow11)
                             {
                                 checkbox.Windows11Style = true;
@@ -843,7 +843,7 @@ namespace CyraVik.WPF.Extended
                         }
 
                         checkbox.IsChecked = isAllChecked;
-                        checkbox.Theme = (DataGridOwner as BRASATECDataGrid).Theme;
+                        checkbox.Theme = (DataGridOwner as SSIDataGrid).Theme;
                         // The handlers are detached and then attached again, because this runs on
                         // every cell generation. That keeps exactly one subscription on the reused
                         // checkbox.
@@ -858,7 +858,7 @@ namespace CyraVik.WPF.Extended
 
                         Header = checkbox;
 
-                        if (BRASATECWindow.IsOSWindows11())
+                        if (SSIWindow.IsOSWindows11())
                         {
                             checkbox.Windows11Style = true;
                         }
@@ -891,7 +891,7 @@ namespace CyraVik.WPF.Extended
 
         private void Checkbox_Checked(object sender, RoutedEventArgs e)
         {
-            bool? isAllChanged = (sender as BRASATECCheckBox).IsChecked;
+            bool? isAllChanged = (sender as SSICheckBox).IsChecked;
             // Items is used rather than ItemsSource, so only the items the grid currently holds
             // are set.
             ItemCollection collection = DataGridOwner.Items;
@@ -919,7 +919,7 @@ namespace CyraVik.WPF.Extended
             }
         }
 
-        protected void InitializeColumn(BRASATECDataGrid brasatecDataGridOwner, object dataItem)
+        protected void InitializeColumn(SSIDataGrid brasatecDataGridOwner, object dataItem)
         {
             //Trow exceptions if certain properties are null.
             CatchExceptions(brasatecDataGridOwner);
@@ -935,7 +935,7 @@ namespace CyraVik.WPF.Extended
         /// The combo box is looked up only once. A header that is not yet realized is retried on
         /// the next call.
         /// </summary>
-        protected void InitializeMappingComboBox(BRASATECDataGrid brasatecDataGridOwner)
+        protected void InitializeMappingComboBox(SSIDataGrid brasatecDataGridOwner)
         {
             if (MappingComboBox == null)
             {

@@ -53,7 +53,7 @@ namespace CyraVik.WPF.Extended
         {
             try
             {
-                var dataGrid = DataGridOwner as BRASATECDataGrid;
+                var dataGrid = DataGridOwner as SSIDataGrid;
 
                 CatchExceptions(dataGrid);
 
@@ -174,7 +174,7 @@ namespace CyraVik.WPF.Extended
         {
             try
             {
-                var dataGrid = DataGridOwner as BRASATECDataGrid;
+                var dataGrid = DataGridOwner as SSIDataGrid;
 
                 InitializeColumn(dataGrid, dataItem);
 

@@ -45,7 +45,7 @@ namespace CyraVik.WPF.Extended
             try
             {
                 // transform datagrid to wrapper
-                BRASATECDataGrid datagrid = DataGridOwner as BRASATECDataGrid;
+                SSIDataGrid datagrid = DataGridOwner as SSIDataGrid;
 
                 // call the base method if the user wants to catch exceptions
                 CatchExceptions(datagrid);
@@ -164,7 +164,7 @@ namespace CyraVik.WPF.Extended
             try
             {
                 // transform datagrid to wrapper
-                BRASATECDataGrid datagrid = DataGridOwner as BRASATECDataGrid;
+                SSIDataGrid datagrid = DataGridOwner as SSIDataGrid;
                 InitializeColumn(datagrid, dataItem);
                 if (BindableProperty != null)
                 {

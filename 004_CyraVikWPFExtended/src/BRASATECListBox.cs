@@ -103,7 +103,7 @@ namespace CyraVik.WPF.Extended
         {
             base.OnInitialized(e);
 
-            var VersionTheme = BRASATECOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
+            var VersionTheme = SSIOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
 
             if (Theme != VersionTheme)
             {
@@ -117,7 +117,7 @@ namespace CyraVik.WPF.Extended
         /// </summary>
         protected override System.Windows.DependencyObject GetContainerForItemOverride()
         {
-            return new BRASATECListBoxItem();
+            return new SSIListBoxItem();
         }
     }
 }

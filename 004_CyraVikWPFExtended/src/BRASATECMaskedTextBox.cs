@@ -57,7 +57,7 @@ namespace CyraVik.WPF.Extended
         {
             base.OnInitialized(e);
 
-            var VersionTheme = BRASATECOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
+            var VersionTheme = SSIOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
 
             if (Theme != VersionTheme)
             {

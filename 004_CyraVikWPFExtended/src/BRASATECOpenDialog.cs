@@ -9,7 +9,7 @@ namespace CyraVik.WPF.Extended
     /// <summary>
     /// Interaction logic for BRASATECOpenDialog.xaml
     /// </summary>
-    public partial class BRASATECOpenDialog : BRASATECUserControl
+    public partial class BRASATECOpenDialog : SSIUserControl
     {
         /// <summary>
         /// Content is defined in the XAML: a single BRASATECListView.

@@ -104,7 +104,7 @@ namespace CyraVik.WPF.Extended
         protected override void OnInitialized(EventArgs e)
         {
             base.OnInitialized(e);
-            Theme_e refreshedTheme = BRASATECOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
+            Theme_e refreshedTheme = SSIOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
             // Assigning only on a difference avoids a redundant property set; an equal value would
             // not fire the change callback anyway.
             if(Theme != refreshedTheme)

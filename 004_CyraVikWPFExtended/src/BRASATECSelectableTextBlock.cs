@@ -66,7 +66,7 @@ namespace CyraVik.WPF.Extended
         protected override void OnInitialized(EventArgs e)
         {
             base.OnInitialized(e);
-            Theme_e refreshedTheme = BRASATECOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
+            Theme_e refreshedTheme = SSIOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
             if (Theme != refreshedTheme)
             {
                 Theme = refreshedTheme;

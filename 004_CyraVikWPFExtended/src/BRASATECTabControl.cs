@@ -206,7 +206,7 @@ namespace CyraVik.WPF.Extended
             // The Office version decides the theme at initialization and overrides any Theme set
             // in XAML. Skipping an equal value avoids a redundant style lookup in the change
             // callback.
-            Theme_e ofdv = BRASATECOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
+            Theme_e ofdv = SSIOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
             if (Theme != ofdv)
             {
                 Theme = ofdv;

@@ -150,7 +150,7 @@ namespace CyraVik.WPF.Extended
         {
             base.OnInitialized(e);
 
-            Theme_e ofdv = BRASATECOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
+            Theme_e ofdv = SSIOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
             if (Theme != ofdv)
             {
                 Theme = ofdv;

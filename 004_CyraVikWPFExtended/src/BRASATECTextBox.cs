@@ -47,7 +47,7 @@ namespace CyraVik.WPF.Extended
 
             // The theme comes from the installed Office version at initialization and overwrites
             // any value set earlier.
-            Theme_e ofdv = BRASATECOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
+            Theme_e ofdv = SSIOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
             if (Theme != ofdv)
             {
                 Theme = ofdv;

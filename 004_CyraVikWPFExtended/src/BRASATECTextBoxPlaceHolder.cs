@@ -57,7 +57,7 @@ namespace CyraVik.WPF.Extended
             base.OnInitialized(e);
 
             // The Office-derived theme replaces any Theme value set in markup.
-            Theme_e ofdv = BRASATECOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
+            Theme_e ofdv = SSIOfficeThemeManager.GetThemeFromOfficeVersion(Extension.GetOfficeApplicationVersion());
             if (Theme != ofdv)
             {
                 Theme = ofdv;

@@ -386,7 +386,7 @@ namespace CyraVik.WPF.Extended
 		}
 		private void OnBRASATECGenericTreeViewItemCollapsed(object sender, RoutedEventArgs e)
 		{
-			BRASATECTreeView.HandleBrasaTecTreeViewSizeChanged((sender as BRASATECTreeViewItem).Parent as BRASATECTreeView, false);
+			SSITreeView.HandleSSiTreeViewSizeChanged((sender as BRASATECTreeViewItem).Parent as SSITreeView, false);
 		}
 		/// <summary>
 		/// Font size and weight are pushed into header elements once, at initialization. A string
@@ -442,7 +442,7 @@ namespace CyraVik.WPF.Extended
 			if (!item.IsLoaded && item.LoadedHeight != item.ActualHeight)
 			{
 				item.LoadedHeight = item.ActualHeight;
-				BRASATECTreeView.HandleBrasaTecTreeViewSizeChanged((sender as BRASATECTreeViewItem).Parent as BRASATECTreeView, false);
+				SSITreeView.HandleSSiTreeViewSizeChanged((sender as BRASATECTreeViewItem).Parent as SSITreeView, false);
 				item.SizeChanged -= OnBRASATECGenericTreeViewItemSizeChanged;
 			}
 		}
@@ -450,7 +450,7 @@ namespace CyraVik.WPF.Extended
 		private void OnBRASATECTreeViewItemIsVisibleChanged(object sender, DependencyPropertyChangedEventArgs e)
 		{
 			var item = sender as BRASATECTreeViewItem;
-			var parent = item.Parent as BRASATECTreeView;
+			var parent = item.Parent as SSITreeView;
 			if ((bool)e.NewValue)
 			{
 				// The parent's VisibleTreeViewItems list tracks which items share the vertical
@@ -461,7 +461,7 @@ namespace CyraVik.WPF.Extended
 			{
 				parent.VisibleTreeViewItems.Remove(item);
 			}
-			BRASATECTreeView.HandleBrasaTecTreeViewSizeChanged(parent, false);
+			SSITreeView.HandleSSiTreeViewSizeChanged(parent, false);
 		}
 
 		/// <summary>
@@ -497,7 +497,7 @@ namespace CyraVik.WPF.Extended
 		{
 			base.OnInitialized(e);
 			MouseMove += OnBRASATECAnimatedTreeViewItemMouseMove;
-			var parent = Parent as BRASATECTreeView;
+			var parent = Parent as SSITreeView;
 			if (parent == null) 
 				return;
 			if (!(parent.VerticallyDistributeHeadersEvenly))
@@ -599,7 +599,7 @@ namespace CyraVik.WPF.Extended
 			DependencyProperty.Register(
 				"ApplyHeaderAccentColorWhenExpanded",
 				typeof(bool),
-				typeof(BRASATECEnhancedTreeView),
+				typeof(SSIEnhancedTreeView),
 				new PropertyMetadata(false)
 				);
 
@@ -610,6 +610,35 @@ namespace CyraVik.WPF.Extended
 				typeof(BRASATECTreeViewItem),
 				new PropertyMetadata(Brushes.Transparent)
 				);
+
+		public static readonly DependencyProperty ImageNameProperty =
+			DependencyProperty.Register("ImageName", typeof(string), typeof(BRASATECTreeViewItem), new PropertyMetadata(null));
+
+		/// <summary>
+		/// Further content shown, like the item's own children, only while the item is expanded; it
+		/// follows them as the last child.
+		/// </summary>
+		public static readonly DependencyProperty HiddenContentProperty =
+			DependencyProperty.Register("HiddenContent", typeof(object), typeof(BRASATECTreeViewItem), new PropertyMetadata(null, (d, e) =>
+			{
+				var item = (BRASATECTreeViewItem)d;
+				if (e.OldValue != null)
+					item.Items.Remove(e.OldValue);
+				if (e.NewValue != null)
+					item.Items.Add(e.NewValue);
+			}));
 		#endregion
+
+		public string ImageName
+		{
+			get { return (string)GetValue(ImageNameProperty); }
+			set { SetValue(ImageNameProperty, value); }
+		}
+
+		public object HiddenContent
+		{
+			get { return GetValue(HiddenContentProperty); }
+			set { SetValue(HiddenContentProperty, value); }
+		}
 	}
 }

@@ -1,3 +1,5 @@
+using CyraVik.WPF.Extended.BRASATECPrimitiveDataGridModels;
+
 namespace CyraVik.WPF.Extended
 {
     /// <summary>

@@ -1,4 +1,4 @@
-using CyraVik.WPF.Extended.SSIDataGridModels;
+using CyraVik.WPF.Extended.BRASATECDataGridModels;
 using System;
 using System.Windows.Data;
 

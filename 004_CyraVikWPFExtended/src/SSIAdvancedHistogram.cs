@@ -1,6 +1,5 @@
-using SSILiveCharts;
-using SSILiveCharts.Definitions.Series;
-using SSILiveCharts.Wpf;
+using BRASATECLiveCharts;
+using BRASATECLiveCharts.Wpf;
 using CyraVik.WPF.Extended.SSICharts;
 using System.Linq;
 using System.Windows;

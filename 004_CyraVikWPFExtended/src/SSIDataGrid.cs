@@ -3,7 +3,7 @@ using Microsoft.Win32;
 using Prism.Commands;
 using CyraVik.WPF.Core;
 using CyraVik.WPF.Extended.Office;
-using CyraVik.WPF.Extended.SSIDataGridModels;
+using CyraVik.WPF.Extended.BRASATECDataGridModels;
 using CyraVik.WPF.Extended.SSIWaitIndicator;
 using CyraVik.WPF.Extensions;
 using System;
@@ -22,7 +22,7 @@ using System.Windows.Data;
 using System.Windows.Input;
 using System.Windows.Media;
 using System.Windows.Shapes;
-using static CyraVik.WPF.Extended.SSIDataGridModels.ISSIHierarchicalItemExtension;
+using static CyraVik.WPF.Extended.BRASATECDataGridModels.ISSIHierarchicalItemExtension;
 
 namespace CyraVik.WPF.Extended
 {
@@ -172,7 +172,7 @@ namespace CyraVik.WPF.Extended
                 case System.Collections.Specialized.NotifyCollectionChangedAction.Add:
                     foreach (var item in e.NewItems)
                     {
-                        var column = item as SSIDataGridCustomColumn;
+                        var column = item as BRASATECDataGridCustomColumn;
                     }
                     break;
 
@@ -312,7 +312,7 @@ namespace CyraVik.WPF.Extended
 
             foreach (var col in this.Columns)
             {
-                var ssiCol = col as SSIDataGridCustomColumn;
+                var ssiCol = col as BRASATECDataGridCustomColumn;
                 if (ssiCol != null)
                     ssiCol.HandleColHeaderWhenBoundToIsChecked(this.Theme);
             }
@@ -417,15 +417,15 @@ namespace CyraVik.WPF.Extended
 
             if (e.PropertyType == typeof(string) || e.PropertyType == typeof(bool))
             {
-                e.Column = new SSIDataGridCustomColumn((e.Column as DataGridBoundColumn).Binding);
+                e.Column = new BRASATECDataGridCustomColumn((e.Column as DataGridBoundColumn).Binding);
             }
             else if (e.PropertyType == typeof(DateTime))
             {
-                e.Column = new SSIDataGridDateTimeColumn((e.Column as DataGridBoundColumn).Binding);
+                e.Column = new BRASATECDataGridDateTimeColumn((e.Column as DataGridBoundColumn).Binding);
             }
             else if (IsNumericType(e.PropertyType))
             {
-                e.Column = new SSIDataGridCustomColumn((e.Column as DataGridBoundColumn).Binding);
+                e.Column = new BRASATECDataGridCustomColumn((e.Column as DataGridBoundColumn).Binding);
             }
             else
             {
@@ -457,13 +457,13 @@ namespace CyraVik.WPF.Extended
                 {
                     (ele as TextBox).Text = originalValue.ToString();
                 }
-                else if (t == typeof(SSITextBox))
+                else if (t == typeof(BRASATECTextBox))
                 {
-                    (ele as SSITextBox).Text = originalValue.ToString();
+                    (ele as BRASATECTextBox).Text = originalValue.ToString();
                 }
-                else if (t == typeof(SSIComboBox))
+                else if (t == typeof(BRASATECComboBox))
                 {
-                    (ele as SSIComboBox).SelectedItem = originalValue;
+                    (ele as BRASATECComboBox).SelectedItem = originalValue;
                 }
                 else if (t == typeof(SSICheckBox))
                 {
@@ -485,9 +485,9 @@ namespace CyraVik.WPF.Extended
             try
             {
                 var currentColumnType = currentGrid.CurrentCell.Column.GetType();
-                if (currentColumnType == typeof(SSIDataGridCustomColumn) || currentColumnType == typeof(SSIDataGridDateTimeColumn))
+                if (currentColumnType == typeof(BRASATECDataGridCustomColumn) || currentColumnType == typeof(BRASATECDataGridDateTimeColumn))
                 {
-                    var column = currentGrid.CurrentCell.Column as SSIDataGridCustomColumn;
+                    var column = currentGrid.CurrentCell.Column as BRASATECDataGridCustomColumn;
 
                     var bindingUsedOnCurrentColumn = column.Binding as Binding;
                     if (bindingUsedOnCurrentColumn == null)
@@ -563,9 +563,9 @@ namespace CyraVik.WPF.Extended
                 return;
             try
             {
-                if (currentGrid.CurrentCell.Column.GetType() == typeof(SSIDataGridCustomColumn))
+                if (currentGrid.CurrentCell.Column.GetType() == typeof(BRASATECDataGridCustomColumn))
                 {
-                    var bindingUsedOnCurrentColumn = (currentGrid.CurrentCell.Column as SSIDataGridCustomColumn).Binding as Binding;
+                    var bindingUsedOnCurrentColumn = (currentGrid.CurrentCell.Column as BRASATECDataGridCustomColumn).Binding as Binding;
                     var propertyPath = bindingUsedOnCurrentColumn.Path;
                     var propertyName = propertyPath.Path;
                     Type currEditedPropType =
@@ -1114,8 +1114,8 @@ namespace CyraVik.WPF.Extended
             indentationBinding.UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged;
             indentationBinding.Converter = new IndentationConverter();
 
-            FrameworkElementFactory indentationFactory = new FrameworkElementFactory(typeof(SSITextBlock));
-            indentationFactory.SetBinding(SSITextBlock.TextProperty, indentationBinding);
+            FrameworkElementFactory indentationFactory = new FrameworkElementFactory(typeof(BRASATECTextBlock));
+            indentationFactory.SetBinding(BRASATECTextBlock.TextProperty, indentationBinding);
 
 
             FrameworkElementFactory ToggleButtonfactory = new FrameworkElementFactory(typeof(ToggleButton));
@@ -1153,12 +1153,12 @@ namespace CyraVik.WPF.Extended
             tbabinding.Mode = BindingMode.TwoWay;
             tbabinding.UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged;
 
-            FrameworkElementFactory tbofactory = new FrameworkElementFactory(typeof(SSITextBlock));
-            tbofactory.SetBinding(SSITextBlock.TextProperty, tbabinding);
-            tbofactory.SetBinding(SSITextBlock.ToolTipProperty, tbabinding);
-            tbofactory.SetValue(SSITextBlock.MarginProperty, new Thickness(2, 0, 0, 0));
-            tbofactory.SetValue(SSITextBlock.VerticalAlignmentProperty, VerticalAlignment.Center);
-            tbofactory.SetValue(SSITextBlock.TextTrimmingProperty, TextTrimming.CharacterEllipsis);
+            FrameworkElementFactory tbofactory = new FrameworkElementFactory(typeof(BRASATECTextBlock));
+            tbofactory.SetBinding(BRASATECTextBlock.TextProperty, tbabinding);
+            tbofactory.SetBinding(BRASATECTextBlock.ToolTipProperty, tbabinding);
+            tbofactory.SetValue(BRASATECTextBlock.MarginProperty, new Thickness(2, 0, 0, 0));
+            tbofactory.SetValue(BRASATECTextBlock.VerticalAlignmentProperty, VerticalAlignment.Center);
+            tbofactory.SetValue(BRASATECTextBlock.TextTrimmingProperty, TextTrimming.CharacterEllipsis);
 
             Binding tbiBinding = new Binding("Parent");
             tbiBinding.Converter = new IndentationConverter();
@@ -1407,7 +1407,7 @@ namespace CyraVik.WPF.Extended
 
                     if (source is Enum)
                     {
-                        var desc = EnumExtension.DescriptionAttr(source);
+                        var desc = Helper.ToString2(source);
                         if (!string.IsNullOrWhiteSpace(desc))
                         {
                             name = desc;
@@ -1415,7 +1415,7 @@ namespace CyraVik.WPF.Extended
                         item.Name = name?.ToString();
                     }
 
-                    var col = parameter.Column as SSIDataGridCustomColumn;
+                    var col = parameter.Column as BRASATECDataGridCustomColumn;
                     if (col != null)
                     {
                         var b = col.Binding as Binding;
@@ -1685,7 +1685,7 @@ namespace CyraVik.WPF.Extended
                 Filters[col_name] = filters1;
             }
 
-            SSIDataGridColumnHeaderHelper.SetFilterApplied(parameter, true);
+            BRASATECDataGridColumnHeaderHelper.SetFilterApplied(parameter, true);
             applyFilters(parameter);
 
             if (filterButton != null)
@@ -1740,7 +1740,7 @@ namespace CyraVik.WPF.Extended
 
                         if (source is Enum)
                         {
-                            var desc = EnumExtension.DescriptionAttr(source);
+                            var desc = Helper.ToString2(source);
                             if (!string.IsNullOrWhiteSpace(desc))
                             {
                                 name = desc;
@@ -1749,7 +1749,7 @@ namespace CyraVik.WPF.Extended
 
                         // The converter used here belongs to the header that was clicked. It is
                         // applied to every stored column filter, not only to this one.
-                        var col = parameter.Column as SSIDataGridCustomColumn;
+                        var col = parameter.Column as BRASATECDataGridCustomColumn;
                         if (col != null)
                         {
                             var b = col.Binding as Binding;
@@ -1815,7 +1815,7 @@ namespace CyraVik.WPF.Extended
                 item.IsChecked = false;
                 item.Visible = true;
             }
-            SSIDataGridColumnHeaderHelper.SetFilterApplied(parameter, false);
+            BRASATECDataGridColumnHeaderHelper.SetFilterApplied(parameter, false);
 
             // Clearing the filter for one column applies the filters for the remaining columns
             // again.

@@ -30,13 +30,13 @@ namespace CyraVik.WPF.Extended
         /// Items. Assigning Items calls a handler that throws.
         /// </summary>
         public static readonly DependencyProperty ItemsProperty
-            = DependencyProperty.Register("Items", typeof(ObservableCollection<SSITreeViewItem>), typeof(SSIEnhancedTreeView), new PropertyMetadata(new ObservableCollection<SSITreeViewItem>(), OnItemsPropertyChanged));
+            = DependencyProperty.Register("Items", typeof(ObservableCollection<BRASATECTreeViewItem>), typeof(SSIEnhancedTreeView), new PropertyMetadata(new ObservableCollection<BRASATECTreeViewItem>(), OnItemsPropertyChanged));
 
 
         /// <summary>
         /// Every row maps to one item.
         /// </summary>
-        Dictionary<RowDefinition, SSITreeViewItem> dictionary = new Dictionary<RowDefinition, SSITreeViewItem>();
+        Dictionary<RowDefinition, BRASATECTreeViewItem> dictionary = new Dictionary<RowDefinition, BRASATECTreeViewItem>();
 
         public bool Windows11Style
         {
@@ -62,11 +62,11 @@ namespace CyraVik.WPF.Extended
             }
         }
 
-        public ObservableCollection<SSITreeViewItem> Items
+        public ObservableCollection<BRASATECTreeViewItem> Items
         {
             get
             {
-                return (ObservableCollection<SSITreeViewItem>)GetValue(ItemsProperty);
+                return (ObservableCollection<BRASATECTreeViewItem>)GetValue(ItemsProperty);
             }
             set
             {

@@ -16,7 +16,7 @@ namespace CyraVik.WPF.Extended
     /// Combo box with a text box in its template whose text narrows the listed items, and a style
     /// chosen from the theme.
     /// </summary>
-    public class SSIFilterableComboBox : SSIComboBox, ISSIControl
+    public class SSIFilterableComboBox : BRASATECComboBox, ISSIControl
     {
         public static readonly DependencyProperty ThemeProperty
             = DependencyProperty.Register("Theme", typeof(Theme_e), typeof(SSIFilterableComboBox), new PropertyMetadata(default(Theme_e), OnThemePropertyChanged));

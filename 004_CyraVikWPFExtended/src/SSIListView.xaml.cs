@@ -12,8 +12,12 @@ using System.Windows.Data;
 
 namespace CyraVik.WPF.Extended
 {
-    public class SSIListView : ListView, ISSIControl
+    public partial class SSIListView : ListView, ISSIControl
     {
+        public SSIListView()
+        {
+            InitializeComponent();
+        }
         public static readonly DependencyProperty Windows11StyleProperty =
             DependencyProperty.Register("Windows11Style", typeof(bool), typeof(SSIListView), new PropertyMetadata(defaultValue: true));
         public bool Windows11Style
@@ -34,7 +38,7 @@ namespace CyraVik.WPF.Extended
                 {
                     // Only items implementing ISSIListViewItemsSourceModel are touched; any other
                     // item keeps whatever IsVisible state it had.
-                    if (item is SSIListViewNS.Models.ISSIListViewItemsSourceModel model)
+                    if (item is BRASATECListViewNS.Models.ISSIListViewItemsSourceModel model)
                     {
                         // An empty or whitespace Filter becomes an empty search string, which
                         // IndexOf finds at position 0, so every row is shown. Matching runs on
@@ -82,7 +86,7 @@ namespace CyraVik.WPF.Extended
             // any other source shows no generated columns because Refresh returns early. The
             // handler is never detached, so an old collection keeps rebuilding this control after
             // ItemsSource is replaced.
-            if (newValue is ObservableCollection<SSIListViewNS.Models.ISSIListViewItemsSourceModel> store)
+            if (newValue is ObservableCollection<BRASATECListViewNS.Models.ISSIListViewItemsSourceModel> store)
             {
                 // Each add, remove or reset rebuilds every column, so a newly inserted first item
                 // can change the column set.
@@ -117,7 +121,7 @@ namespace CyraVik.WPF.Extended
         /// </summary>
         public void Refresh()
         {
-            if (!(ItemsSource is ObservableCollection<SSIListViewNS.Models.ISSIListViewItemsSourceModel> store))
+            if (!(ItemsSource is ObservableCollection<BRASATECListViewNS.Models.ISSIListViewItemsSourceModel> store))
             {
                 return;
             }
@@ -236,7 +240,7 @@ namespace CyraVik.WPF.Extended
         }
         protected override DependencyObject GetContainerForItemOverride()
         {
-            return new SSIListViewItem();
+            return new BRASATECListViewItem();
         }
 
         /// <summary>
@@ -266,12 +270,12 @@ namespace CyraVik.WPF.Extended
             SSIListView list = sender as SSIListView;
             // The "as" casts give null unless the event carries these exact array types; in that
             // case only SelectedItems decides the result.
-            var removed = e.RemovedItems as SSIListViewNS.Models.ISSIListViewItemsSourceModel[];
-            var items = e.AddedItems as SSIListViewNS.Models.ISSIListViewItemsSourceModel[];
-            List<SSIListViewNS.Models.ISSIListViewItemsSourceModel> newlist = list.SelectedItems.OfType<SSIListViewNS.Models.ISSIListViewItemsSourceModel>().ToList();
+            var removed = e.RemovedItems as BRASATECListViewNS.Models.ISSIListViewItemsSourceModel[];
+            var items = e.AddedItems as BRASATECListViewNS.Models.ISSIListViewItemsSourceModel[];
+            List<BRASATECListViewNS.Models.ISSIListViewItemsSourceModel> newlist = list.SelectedItems.OfType<BRASATECListViewNS.Models.ISSIListViewItemsSourceModel>().ToList();
             if (removed != null)
             {
-                foreach (SSIListViewNS.Models.ISSIListViewItemsSourceModel item in removed)
+                foreach (BRASATECListViewNS.Models.ISSIListViewItemsSourceModel item in removed)
                 {
                     // Removing and then re-adding the added items moves them to the end of the
                     // list; an item already in SelectedItems may be listed twice.
@@ -280,7 +284,7 @@ namespace CyraVik.WPF.Extended
             }
             if (items != null)
             {
-                foreach (SSIListViewNS.Models.ISSIListViewItemsSourceModel item in items)
+                foreach (BRASATECListViewNS.Models.ISSIListViewItemsSourceModel item in items)
                 {
                     newlist.Add(item);
                 }

@@ -8,8 +8,12 @@ using System.Windows.Controls.Primitives;
 
 namespace CyraVik.WPF.Extended
 {
-    public class SSIToggleButton : ToggleButton, ISSIControl
+    public partial class SSIToggleButton : ToggleButton, ISSIControl
     {
+        public SSIToggleButton()
+        {
+            InitializeComponent();
+        }
         public bool Windows11Style
         {
             get { return (bool)GetValue(Windows11StyleProperty); }
@@ -47,6 +51,14 @@ namespace CyraVik.WPF.Extended
         }
         public static readonly DependencyProperty IOSToggleSwitchProperty =
             DependencyProperty.Register("IOSToggleSwitch", typeof(bool), typeof(SSIToggleButton), new PropertyMetadata(defaultValue: false));
+
+        public string ImageName
+        {
+            get { return (string)GetValue(ImageNameProperty); }
+            set { SetValue(ImageNameProperty, value); }
+        }
+        public static readonly DependencyProperty ImageNameProperty =
+            DependencyProperty.Register("ImageName", typeof(string), typeof(SSIToggleButton), new PropertyMetadata(null));
 
         public static void OnThemePropertyChanged(
             DependencyObject sender,

@@ -1,7 +1,6 @@
 using CyraVik.WPF.Extended.SSICharts;
-using CyraVik.WPF.Extended.SSICharts.Extensions;
-using SSILiveCharts;
-using SSILiveCharts.Wpf;
+using BRASATECLiveCharts;
+using BRASATECLiveCharts.Wpf;
 using System;
 using System.ComponentModel;
 using System.Linq;
@@ -10,8 +9,12 @@ using System.Windows.Media;
 
 namespace CyraVik.WPF.Extended
 {
-    public class SSITornado : SSIWPFChart
+    public partial class SSITornado : SSIWPFChart
     {
+        public SSITornado()
+        {
+            InitializeComponent();
+        }
         public override SSIWPFChartType ChartType => SSIWPFChartType.Tornado;
 
         public static readonly DependencyProperty MinimumXAxisLabelWidthProperty =
@@ -85,7 +88,7 @@ namespace CyraVik.WPF.Extended
 
             // Inside an SSIScrollViewer the viewport height is used, since the chart's own height
             // grows with the MinHeight set here.
-            if (this.Parent is SSIScrollViewer scv)
+            if (this.Parent is BRASATECScrollViewer scv)
             {
                 height = scv.ActualHeight;
             }

@@ -16,7 +16,7 @@ namespace CyraVik.WPF.Extended {
         /// Filled by this control only through HandleSSiTreeViewSizeChanged, and only into a local
         /// copy when coming from a visibility change, so the list itself stays as callers left it.
         /// </summary>
-        public List<SSITreeViewItem> VisibleTreeViewItems = new List<SSITreeViewItem>();
+        public List<BRASATECTreeViewItem> VisibleTreeViewItems = new List<BRASATECTreeViewItem>();
 
         public bool Windows11Style {
             get { return (bool)GetValue(Windows11StyleProperty); }
@@ -151,17 +151,17 @@ namespace CyraVik.WPF.Extended {
 
             var treeViewItemsCount = baseControl.VisibleTreeViewItems.Count;
 
-            List<SSITreeViewItem> tempList = baseControl.VisibleTreeViewItems;
+            List<BRASATECTreeViewItem> tempList = baseControl.VisibleTreeViewItems;
 
             if (ComingFromVisibilityChange) {
                 var temp = baseControl.Items.Count;
-                tempList = (baseControl.Items.OfType<SSITreeViewItem>()).ToList();
+                tempList = (baseControl.Items.OfType<BRASATECTreeViewItem>()).ToList();
 
                 // Items holding data rather than SSITreeViewItem containers get a fresh item each,
                 // with the data as its DataContext; these items are not added to the tree.
                 if (tempList.Count == 0 && baseControl.Items.Count > 0) {
                     foreach (var child in baseControl.Items) {
-                        var tempSSITreeViewItem = new SSITreeViewItem();
+                        var tempSSITreeViewItem = new BRASATECTreeViewItem();
                         tempSSITreeViewItem.DataContext = child;
                         tempList.Add(tempSSITreeViewItem);
                     }
@@ -240,7 +240,7 @@ namespace CyraVik.WPF.Extended {
         /// </summary>
         public static void RefreshChildren(SSITreeView sourceControl, Theme_e theme) {
             try {
-                var list = (FindVisualChildren<SSITreeViewItem>(sourceControl)).ToList();
+                var list = (FindVisualChildren<BRASATECTreeViewItem>(sourceControl)).ToList();
 
 
                 if (list != null) {
@@ -262,8 +262,8 @@ namespace CyraVik.WPF.Extended {
         /// Walks logical Items depth-first. Anything that is not an SSITreeViewItem is skipped
         /// along with its subtree, so data-bound items are not visited.
         /// </summary>
-        public static void Traverse(object item, Action<SSITreeViewItem> action) {
-            if (item is SSITreeViewItem container) {
+        public static void Traverse(object item, Action<BRASATECTreeViewItem> action) {
+            if (item is BRASATECTreeViewItem container) {
                 action?.Invoke(container);
                 var items = container.Items;
                 if (items != null) {
