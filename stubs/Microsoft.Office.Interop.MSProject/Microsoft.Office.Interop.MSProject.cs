@@ -1,3 +1,4 @@
+// Stands in for the MS Project interop assembly: application, selection, task and collection interfaces and enums (from 017).
 using System.Collections;
 using System.Reflection;
 using System.Runtime.CompilerServices;
@@ -10,7 +11,6 @@ namespace Microsoft.Office.Interop.MSProject
 	/// scheduler's numbering; inserting or reordering members would change what is sent over COM.
 	/// </summary>
 	[Guid("EE3D5840-BD84-11CF-B4C6-00A0C905437F")]
-	[TypeIdentifier("a7107640-94df-1068-855e-00dd01075445", "Microsoft.Office.Interop.MSProject.PjFieldType")]
 	public enum PjFieldType
 	{
 		pjTask,
@@ -23,7 +23,6 @@ namespace Microsoft.Office.Interop.MSProject
 	/// keep existing calls meaning the same.
 	/// </summary>
 	[Guid("DB4765B0-2C5B-11D0-8FF5-00A0C903AACF")]
-	[TypeIdentifier("a7107640-94df-1068-855e-00dd01075445", "Microsoft.Office.Interop.MSProject.PjPoolOpen")]
 	public enum PjPoolOpen
 	{
 		pjPromptPool,
@@ -38,7 +37,6 @@ namespace Microsoft.Office.Interop.MSProject
 	/// the default when Save is omitted.
 	/// </summary>
 	[Guid("B8EBEA20-922E-11CF-982C-00AA00322803")]
-	[TypeIdentifier("a7107640-94df-1068-855e-00dd01075445", "Microsoft.Office.Interop.MSProject.PjSaveType")]
 	public enum PjSaveType
 	{
 		pjDoNotSave,
@@ -52,10 +50,8 @@ namespace Microsoft.Office.Interop.MSProject
 	/// </summary>
 	[ComImport]
 	[Guid("00020B01-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
-	[DefaultMember("Item")]
 	[InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
-	public interface Projects : IEnumerable
+	public partial interface Projects : IEnumerable
 	{
 		/// <summary>
 		/// DispId -4 is the standard IDispatch enumerator slot; the custom marshaler turns the
@@ -69,9 +65,8 @@ namespace Microsoft.Office.Interop.MSProject
 
 	[ComImport]
 	[Guid("00020B18-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
 	[InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
-	public interface Selection
+	public partial interface Selection
 	{
 		/// <summary>
 		/// ActiveSelection.Tasks can be empty when nothing is selected, so callers should check it
@@ -89,9 +84,7 @@ namespace Microsoft.Office.Interop.MSProject
 
 	[ComImport]
 	[Guid("00020B1B-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
-	[DefaultMember("Item")]
-	public interface Subprojects : IEnumerable
+	public partial interface Subprojects : IEnumerable
 	{
 		[DispId(65525)]
 		int Count
@@ -108,16 +101,15 @@ namespace Microsoft.Office.Interop.MSProject
 	/// </summary>
 	[ComImport]
 	[Guid("000C0C3F-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
 	[DefaultMember("UniqueID")]
-	public interface Task
+	public partial interface Task
 	{
 		/// <summary>
 		/// Finish is a VARIANT, so callers get an object and must convert it themselves; it cannot
 		/// be assumed to be a DateTime.
 		/// </summary>
 		[DispId(188743716)]
-		object Finish
+		dynamic Finish
 		{
 			[MethodImpl(MethodImplOptions.InternalCall)]
 			[DispId(188743716)]
@@ -146,8 +138,7 @@ namespace Microsoft.Office.Interop.MSProject
 
 	[ComImport]
 	[Guid("000C0C40-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
-	public interface Tasks : IEnumerable
+	public partial interface Tasks : IEnumerable
 	{
 		/// <summary>
 		/// The index is passed as a VARIANT, so an int or a name can both be used, and the
@@ -165,10 +156,9 @@ namespace Microsoft.Office.Interop.MSProject
 
 	[ComImport]
 	[Guid("00020B02-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
 	[DefaultMember("Caption")]
 	[InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
-	public interface Window
+	public partial interface Window
 	{
 		[DispId(0)]
 		string Caption
@@ -184,7 +174,6 @@ namespace Microsoft.Office.Interop.MSProject
 
 	[ComImport]
 	[Guid("5066D7C4-1ED7-48C4-ACE7-299E109D368C")]
-	[TypeIdentifier]
 	[InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
 	public interface _EProjectApp2
 	{
@@ -201,23 +190,26 @@ namespace Microsoft.Office.Interop.MSProject
 	/// ComEventInterface connects the .NET event to the COM connection point; handlers added here
 	/// must be removed, or the COM source keeps the add-in's delegates alive.
 	/// </summary>
-	[ComImport]
 	[ComEventInterface(typeof(_EProjectApp2), typeof(_EProjectApp2))]
-	[TypeIdentifier("a7107640-94df-1068-855e-00dd01075445", "Microsoft.Office.Interop.MSProject._EProjectApp2_Event")]
 	public interface _EProjectApp2_Event
 	{
 		event _EProjectApp2_WindowActivateEventHandler WindowActivate;
 	}
 
-	[TypeIdentifier("a7107640-94df-1068-855e-00dd01075445", "Microsoft.Office.Interop.MSProject._EProjectApp2_WindowActivateEventHandler")]
 	public delegate void _EProjectApp2_WindowActivateEventHandler([MarshalAs(UnmanagedType.Interface)] Window activatedWindow);
+	public delegate void _EProjectDoc_OpenEventHandler([MarshalAs(UnmanagedType.Interface)] Project pj);
+	public delegate void _EProjectDoc_BeforeCloseEventHandler([MarshalAs(UnmanagedType.Interface)] Project pj);
+	public delegate void _EProjectDoc_BeforeSaveEventHandler([MarshalAs(UnmanagedType.Interface)] Project pj);
+	public delegate void _EProjectDoc_BeforePrintEventHandler([MarshalAs(UnmanagedType.Interface)] Project pj);
+	public delegate void _EProjectDoc_CalculateEventHandler([MarshalAs(UnmanagedType.Interface)] Project pj);
+	public delegate void _EProjectDoc_ChangeEventHandler([MarshalAs(UnmanagedType.Interface)] Project pj);
+	public delegate void _EProjectDoc_DeactivateEventHandler([MarshalAs(UnmanagedType.Interface)] Project pj);
 
 	[ComImport]
 	[Guid("00020AFF-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
 	[InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
 	[DefaultMember("Name")]
-	public interface _MSProject
+	public partial interface _MSProject
 	{
 		[DispId(5000)]
 		Projects Projects
@@ -263,6 +255,10 @@ namespace Microsoft.Office.Interop.MSProject
 			set;
 		}
 
+		/// <summary>
+		/// DispId 0 is the default member, matching the DefaultMember attribute; renumbering it
+		/// breaks default-property access.
+		/// </summary>
 		[DispId(0)]
 		string Name
 		{

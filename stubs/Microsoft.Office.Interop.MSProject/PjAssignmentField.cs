@@ -1,3 +1,4 @@
+// Stands in for the MS Project interop assembly: the assignment field enum (from 019).
 using System;
 using System.Runtime.InteropServices;
 
@@ -9,7 +10,6 @@ namespace Microsoft.Office.Interop.MSProject
 	/// assemblies that embed the same type is lost.
 	/// </summary>
 	[Guid("6CC0AB34-3931-11D2-AE4C-00C04FB6F701")]
-	[TypeIdentifier("a7107640-94df-1068-855e-00dd01075445", "Microsoft.Office.Interop.MSProject.PjAssignmentField")]
 	public enum PjAssignmentField
 	{
 		/// <summary>

@@ -1,3 +1,4 @@
+// Stands in for the MS Project interop assembly: the assignment replan enum (from 019).
 using System;
 using System.Runtime.InteropServices;
 
@@ -9,7 +10,6 @@ namespace Microsoft.Office.Interop.MSProject
 	/// equivalent.
 	/// </summary>
 	[Guid("96A31879-912B-40D1-876D-155FF75A217F")]
-	[TypeIdentifier("a7107640-94df-1068-855e-00dd01075445", "Microsoft.Office.Interop.MSProject.PjAssignmentReplanAction")]
 	public enum PjAssignmentReplanAction
 	{
 		/// <summary>

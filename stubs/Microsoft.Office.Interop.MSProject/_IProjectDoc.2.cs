@@ -1,3 +1,4 @@
+// Stands in for the MS Project interop assembly: the project document interface (from 010; a repeat of _IProjectDoc.cs, left out of the build).
 using System;
 using System.Reflection;
 using System.Runtime.CompilerServices;
@@ -14,7 +15,6 @@ namespace Microsoft.Office.Interop.MSProject
     [Guid("00020B00-0000-0000-C000-000000000046")]
     [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     [DefaultMember("Name")]
-    [TypeIdentifier]
     public interface _IProjectDoc
     {
         /// <summary>

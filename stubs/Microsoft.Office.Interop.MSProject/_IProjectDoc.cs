@@ -1,3 +1,4 @@
+// Stands in for the MS Project interop assembly: the project document interface (from 019).
 using System;
 using System.Collections.Generic;
 using System.Reflection;
@@ -16,28 +17,27 @@ namespace Microsoft.Office.Interop.MSProject
     [ComImport]
     [Guid("00020B00-0000-0000-C000-000000000046")]
     [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
-    [TypeIdentifier]
     [DefaultMember("Name")]
-    public interface _IProjectDoc
+    public partial interface _IProjectDoc
     {
         /// <summary>
         /// Dates are typed object because they cross as VARIANTs; a caller should expect a boxed
         /// DateTime or another variant value, and must convert before comparing.
         /// </summary>
         [DispId(7)]
-        object ProjectStart { [MethodImpl(MethodImplOptions.InternalCall)][DispId(7)]get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(7)] set; }
+        dynamic ProjectStart { [MethodImpl(MethodImplOptions.InternalCall)][DispId(7)]get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(7)] set; }
 
         [DispId(8)]
-        object ProjectFinish { [MethodImpl(MethodImplOptions.InternalCall)][DispId(8)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(8)] set; }
+        dynamic ProjectFinish { [MethodImpl(MethodImplOptions.InternalCall)][DispId(8)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(8)] set; }
         [DispId(9)]
-        object CurrentDate { [MethodImpl(MethodImplOptions.InternalCall)][DispId(9)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(9)] set; }
+        dynamic CurrentDate { [MethodImpl(MethodImplOptions.InternalCall)][DispId(9)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(9)] set; }
 
         /// <summary>
         /// Declared out of numeric sequence; the DispId, not position, binds it, so reordering
         /// these declarations is harmless.
         /// </summary>
         [DispId(75)]
-        object StatusDate { [MethodImpl(MethodImplOptions.InternalCall)][DispId(75)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(75)] set; }
+        dynamic StatusDate { [MethodImpl(MethodImplOptions.InternalCall)][DispId(75)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(75)] set; }
 
         [DispId(12)]
         bool ScheduleFromStart { [MethodImpl(MethodImplOptions.InternalCall)][DispId(12)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(12)] set; }
@@ -77,10 +77,10 @@ namespace Microsoft.Office.Interop.MSProject
         bool ShowEstimatedDuration { [MethodImpl(MethodImplOptions.InternalCall)][DispId(6004)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(6004)] set; }
 
         [DispId(143)]
-        object BaselineStart { [MethodImpl(MethodImplOptions.InternalCall)][DispId(143)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(143)] set; }
+        dynamic BaselineStart { [MethodImpl(MethodImplOptions.InternalCall)][DispId(143)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(143)] set; }
 
         [DispId(144)]
-        object BaselineFinish { [MethodImpl(MethodImplOptions.InternalCall)][DispId(144)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(144)] set; }
+        dynamic BaselineFinish { [MethodImpl(MethodImplOptions.InternalCall)][DispId(144)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(144)] set; }
 
         [DispId(5101)]
         string CurrencySymbol { [MethodImpl(MethodImplOptions.InternalCall)][DispId(5101)] get; [MethodImpl(MethodImplOptions.InternalCall)][DispId(5101)] set; }
@@ -125,9 +125,9 @@ namespace Microsoft.Office.Interop.MSProject
         /// property does not compile.
         /// </summary>
         [DispId(142)]
-        object ActualFinish { [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)][DispId(142)][return: MarshalAs(UnmanagedType.Struct)] get; }
+        dynamic ActualFinish { [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)][DispId(142)][return: MarshalAs(UnmanagedType.Struct)] get; }
         [DispId(141)]
-        object ActualStart { [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)][DispId(141)][return: MarshalAs(UnmanagedType.Struct)] get; }
+        dynamic ActualStart { [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)][DispId(141)][return: MarshalAs(UnmanagedType.Struct)] get; }
         /// <summary>
         /// 65524 is the dispatch id used by Office-style object models for the owning Application
         /// object.
@@ -167,9 +167,9 @@ namespace Microsoft.Office.Interop.MSProject
         /// collections can only be reached late-bound, for example through dynamic.
         /// </summary>
         [DispId(53)]
-        object BuiltinDocumentProperties { [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)][DispId(53)][return: MarshalAs(UnmanagedType.IDispatch)] get; }
+        dynamic BuiltinDocumentProperties { [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)][DispId(53)][return: MarshalAs(UnmanagedType.IDispatch)] get; }
         [DispId(54)]
-        object CustomDocumentProperties { [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)][DispId(54)][return: MarshalAs(UnmanagedType.IDispatch)] get; }
+        dynamic CustomDocumentProperties { [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)][DispId(54)][return: MarshalAs(UnmanagedType.IDispatch)] get; }
         [DispId(51)]
         Calendar Calendar { [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)][DispId(51)][return: MarshalAs(UnmanagedType.Interface)] get; }
         [DispId(42)]

@@ -1,3 +1,4 @@
+// Stands in for the MS Project interop assembly: the application interface (from 016; the rest of it is in Microsoft.Office.Interop.MSProject.cs).
 using System;
 using System.Reflection;
 using System.Runtime.CompilerServices;
@@ -11,12 +12,8 @@ namespace Microsoft.Office.Interop.MSProject
     /// DispId must match the real type library, because late-bound IDispatch calls are routed by
     /// these numbers, not by member names.
     /// </summary>
-    [ComImport]
-    [Guid("00020AFF-0000-0000-C000-000000000046")]
-    [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
-    [DefaultMember("Name")]
-    [TypeIdentifier]
-    public interface _MSProject
+    
+    public partial interface _MSProject
     {
         /// <summary>
         /// Dispatch IDs in the 65xxx range are the standard IDispatch members, so this one must
@@ -24,25 +21,6 @@ namespace Microsoft.Office.Interop.MSProject
         /// </summary>
         [DispId(65524)]
         Microsoft.Office.Interop.MSProject.Application Application { [DispId(65524)] [MethodImpl(MethodImplOptions.InternalCall)] get; [DispId(65524)] [MethodImpl(MethodImplOptions.InternalCall)] set; }
-
-        [DispId(5000)]
-        Projects Projects { [DispId(5000)] [MethodImpl(MethodImplOptions.InternalCall)] get; [DispId(5000)] [MethodImpl(MethodImplOptions.InternalCall)] set; }
-
-        [DispId(5032)]
-        Selection ActiveSelection { [DispId(5032)] [MethodImpl(MethodImplOptions.InternalCall)] get; [DispId(5032)] [MethodImpl(MethodImplOptions.InternalCall)] set; }
-
-        [DispId(5002)]
-        Project ActiveProject { [DispId(5002)] [MethodImpl(MethodImplOptions.InternalCall)] get; [DispId(5002)] [MethodImpl(MethodImplOptions.InternalCall)] set; }
-
-        [DispId(5003)]
-        Window ActiveWindow { [DispId(5003)] [MethodImpl(MethodImplOptions.InternalCall)] get; [DispId(5003)] [MethodImpl(MethodImplOptions.InternalCall)] set; }
-
-        /// <summary>
-        /// DispId 0 is the default member, matching the DefaultMember attribute; renumbering it
-        /// breaks default-property access.
-        /// </summary>
-        [DispId(0)]
-        string Name { [DispId(0)] [MethodImpl(MethodImplOptions.InternalCall)] get; [DispId(0)] [MethodImpl(MethodImplOptions.InternalCall)] set; }
 
         [DispId(5150)]
         string UserName { [DispId(5150)] [MethodImpl(MethodImplOptions.InternalCall)] get; [DispId(5150)] [MethodImpl(MethodImplOptions.InternalCall)] set; }
@@ -63,7 +41,7 @@ namespace Microsoft.Office.Interop.MSProject
         [DispId(5025)]
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
         [return: MarshalAs(UnmanagedType.Struct)]
-        object DateDifference([MarshalAs(UnmanagedType.Struct)] object StartDate, [MarshalAs(UnmanagedType.Struct)] object FinishDate, [MarshalAs(UnmanagedType.Struct), Optional] object Calendar);
+        dynamic DateDifference([MarshalAs(UnmanagedType.Struct)] object StartDate, [MarshalAs(UnmanagedType.Struct)] object FinishDate, [MarshalAs(UnmanagedType.Struct), Optional] object Calendar);
         /// <summary>
         /// Returns a display name for a field constant; callers pass PjField values, not strings.
         /// </summary>
@@ -71,9 +49,6 @@ namespace Microsoft.Office.Interop.MSProject
         [DispId(5067)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string FieldConstantToFieldName(PjField Field);
-        [DispId(106)]
-        [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        bool FileSave();
         /// <summary>
         /// Every parameter is optional and is sent as a VARIANT; leaving out an argument lets the
         /// application use its own default, and the Format default is the native file format.
@@ -115,20 +90,6 @@ namespace Microsoft.Office.Interop.MSProject
         [DispId(903)]
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
         bool Sort([MarshalAs(UnmanagedType.Struct), Optional] object Key1, [MarshalAs(UnmanagedType.Struct), Optional] object Ascending1, [MarshalAs(UnmanagedType.Struct), Optional] object Key2, [MarshalAs(UnmanagedType.Struct), Optional] object Ascending2, [MarshalAs(UnmanagedType.Struct), Optional] object Key3, [MarshalAs(UnmanagedType.Struct), Optional] object Ascending3, [MarshalAs(UnmanagedType.Struct), Optional] object Renumber, [MarshalAs(UnmanagedType.Struct), Optional] object Outline);
-        /// <summary>
-        /// openPool defaults to prompting, which can show a modal dialog during automated opens
-        /// unless another value is passed.
-        /// </summary>
-        [DispId(2273)]
-        [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        bool FileOpenEx([MarshalAs(UnmanagedType.Struct), Optional] object Name, [MarshalAs(UnmanagedType.Struct), Optional] object ReadOnly, [MarshalAs(UnmanagedType.Struct), Optional] object Merge, [MarshalAs(UnmanagedType.Struct), Optional] object TaskInformation, [MarshalAs(UnmanagedType.Struct), Optional] object Table, [MarshalAs(UnmanagedType.Struct), Optional] object Sheet, [MarshalAs(UnmanagedType.Struct), Optional] object NoAuto, [MarshalAs(UnmanagedType.Struct), Optional] object UserID, [MarshalAs(UnmanagedType.Struct), Optional] object DatabasePassWord, [MarshalAs(UnmanagedType.Struct), Optional] object FormatID, [MarshalAs(UnmanagedType.Struct), Optional] object Map, [Optional, DefaultParameterValue(PjPoolOpen.pjPromptPool)] PjPoolOpen openPool, [MarshalAs(UnmanagedType.Struct), Optional] object Password, [MarshalAs(UnmanagedType.Struct), Optional] object WriteResPassword, [MarshalAs(UnmanagedType.Struct), Optional] object IgnoreReadOnlyRecommended, [MarshalAs(UnmanagedType.Struct), Optional] object XMLName, [MarshalAs(UnmanagedType.Struct), Optional] object DoNotLoadFromEnterprise);
-        /// <summary>
-        /// Save defaults to prompting the user, so unattended closes should pass an explicit save
-        /// type.
-        /// </summary>
-        [DispId(2259)]
-        [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        bool FileCloseEx([Optional, DefaultParameterValue(PjSaveType.pjPromptSave)] PjSaveType Save, [MarshalAs(UnmanagedType.Struct), Optional] object NoAuto, [MarshalAs(UnmanagedType.Struct), Optional] object CheckIn);
         [DispId(2262)]
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
         bool OptionsViewEx([MarshalAs(UnmanagedType.Struct), Optional] object DefaultView, [MarshalAs(UnmanagedType.Struct), Optional] object DateFormat, [MarshalAs(UnmanagedType.Struct), Optional] object ProjectSummary, [MarshalAs(UnmanagedType.Struct), Optional] object DisplayStatusBar, [MarshalAs(UnmanagedType.Struct), Optional] object DisplayEntryBar, [MarshalAs(UnmanagedType.Struct), Optional] object DisplayScrollBars, [MarshalAs(UnmanagedType.Struct), Optional] object CurrencySymbol, [MarshalAs(UnmanagedType.Struct), Optional] object SymbolPlacement, [MarshalAs(UnmanagedType.Struct), Optional] object CurrencyDigits, [MarshalAs(UnmanagedType.Struct), Optional] object ProjectCurrency, [MarshalAs(UnmanagedType.Struct), Optional] object DisplayOutlineNumber, [MarshalAs(UnmanagedType.Struct), Optional] object DisplayOutlineSymbols, [MarshalAs(UnmanagedType.Struct), Optional] object DisplayNameIndent, [MarshalAs(UnmanagedType.Struct), Optional] object DisplaySummaryTasks, [MarshalAs(UnmanagedType.Struct), Optional] object DisplayOLEIndicator, [MarshalAs(UnmanagedType.Struct), Optional] object DisplayExternalSuccessors, [MarshalAs(UnmanagedType.Struct), Optional] object DisplayExternalPredecessors, [MarshalAs(UnmanagedType.Struct), Optional] object CrossProjectLinksInfo, [MarshalAs(UnmanagedType.Struct), Optional] object AcceptNewExternalData, [MarshalAs(UnmanagedType.Struct), Optional] object DisplayWindowsInTaskbar, [MarshalAs(UnmanagedType.Struct), Optional] object DisplayScreentips, [MarshalAs(UnmanagedType.Struct), Optional] object CalendarType, [MarshalAs(UnmanagedType.Struct), Optional] object Use3DLook);
@@ -138,16 +99,6 @@ namespace Microsoft.Office.Interop.MSProject
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
         [DispId(5213)]
         bool Undo([Optional, DefaultParameterValue(1)] int HowManyUndos);
-        /// <summary>
-        /// Must be paired with CloseUndoTransaction, or later edits keep joining the same undo
-        /// entry.
-        /// </summary>
-        [DispId(5219)]
-        [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        void OpenUndoTransaction([MarshalAs(UnmanagedType.BStr)] string Label, [MarshalAs(UnmanagedType.Struct), Optional] object Guid);
-        [DispId(5220)]
-        [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        void CloseUndoTransaction();
         /// <summary>
         /// With no arguments the filter type defaults to clearing the AutoFilter.
         /// </summary>

@@ -1,3 +1,4 @@
+// Stands in for the MS Project interop assembly: the VBA code module interface (Microsoft.Vbe.Interop, from 019).
 namespace Microsoft.Vbe.Interop
 {
   using System;
@@ -7,7 +8,6 @@ namespace Microsoft.Vbe.Interop
 
   [Guid("0002E16E-0000-0000-C000-000000000046")]
   [ComImport]
-  [TypeIdentifier]
   public interface _CodeModule
   {
     /// <summary>
@@ -31,9 +31,10 @@ namespace Microsoft.Vbe.Interop
     /// This indexer is exposed as ProcCountLines, so the name and the kind together select one
     /// procedure; a property's Get, Let and Set count separately.
     /// </summary>
-    [IndexerName("ProcCountLines")]
     [DispId(1610743820)]
-    int this[[In][MarshalAs(UnmanagedType.BStr)] string ProcName, [In] vbext_ProcKind ProcKind] { [DispId(1610743820), MethodImpl(MethodImplOptions.InternalCall)] get; }
+    [MethodImpl(MethodImplOptions.InternalCall)]
+    [SpecialName]
+    int get_ProcCountLines([In][MarshalAs(UnmanagedType.BStr)] string ProcName, [In] vbext_ProcKind ProcKind);
 
     /// <summary>
     /// This returns the name of the procedure containing Line and reports its kind through the out

@@ -1,3 +1,4 @@
+// Stands in for the MS Project interop assembly: the VBA procedure kind enum (Microsoft.Vbe.Interop, from 019).
 namespace Microsoft.Vbe.Interop
 {
   using System.Diagnostics.CodeAnalysis;
@@ -7,7 +8,6 @@ namespace Microsoft.Vbe.Interop
   /// <summary>
   /// Member order fixes the underlying values from 0 to 3, which must match the COM enum.
   /// </summary>
-  [TypeIdentifier("0002e157-0000-0000-c000-000000000046", "Microsoft.Vbe.Interop.vbext_ProcKind")]
   public enum vbext_ProcKind
   {
     vbext_pk_Proc,
