@@ -483,7 +483,7 @@ namespace CyraVik.Common
         /// Checks for updates.
         /// </summary>
         /// <returns></returns>
-        public SSIUpdateInfo CheckForUpdates()
+        public BRASATECUpdateInfo CheckForUpdates()
         {
             // The check date and session flag are set even if the updater finds nothing, so a
             // failed check still counts for the frequency rules.

@@ -50,7 +50,7 @@ namespace CyraVik.Common
         ISSIActivationDetails ActivateUser(string LicenseKeyValue, string UserEmail);
         bool AskToDownloadUpdates();
 
-        SSIUpdateInfo CheckForUpdates();
+        BRASATECUpdateInfo CheckForUpdates();
 
         /// <summary>
         /// Item1 tells whether checking is allowed, and Item2 gives the reason to show the user.

@@ -9,7 +9,7 @@ namespace CyraVik.Common.API
 {
 	public class SSIWebAPIService : ISSIWebAPIService
 	{
-		public string SSIWebsiteURL { get; } = "https://addins.example/";
+		public string SSIWebsiteURL { get; } = SSIServiceAddresses.LicensingServiceURL;
 
 		public T GetAPIData<T>(string apiUrl)
 		{
@@ -87,7 +87,7 @@ namespace CyraVik.Common.API
 
 			// GetAPIData throws on network or parse failures, so this method returns false only
 			// when the response is null or its status is not "Activated".
-			var mntDetails = GetAPIData<SSIMaintenanceAndSupportDetails>(mntInfoApiUrl);
+			var mntDetails = GetAPIData<BRASATECMaintenanceAndSupportDetails>(mntInfoApiUrl);
 
 			if (mntDetails != null)
 			{

@@ -89,7 +89,7 @@ namespace CyraVik.Common.Files
                         _progressIndicator.Text = $"Downloading {Path.GetFileName(DownloadUrl)}...";
                         // The URL is changed only after the indicator text is set, so the user
                         // sees the plain file name and not the altered URL.
-                        DownloadUrl = SSIUpdatesHelper.AssignRandomNumberToUrl(DownloadUrl);
+                        DownloadUrl = BRASATECUpdatesHelper.AssignRandomNumberToUrl(DownloadUrl);
                         if (ShowProgressBar)
 						{
                             // The wait indicator has to be shown on the WPF dispatcher thread, and

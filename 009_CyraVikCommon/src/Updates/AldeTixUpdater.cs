@@ -29,6 +29,7 @@ namespace CyraVik.Common.Updates
         }
 
         public IAldeTix BRASATECApp { get; set; }
+        IAldeTix IAldeTixUpdater.SSIApp { get => BRASATECApp; set => BRASATECApp = value; }
 
         public AldeTixUpdater(
             ISSILogger Logger,
@@ -59,7 +60,7 @@ namespace CyraVik.Common.Updates
         {
             _logger.Log("CheckIfUpdatesAreAvailable() Method Called");
 
-            if (BRASATECApp.UpdateSettings.UpdateMethod == BRASATECUpdateMethod.Online)
+            if (BRASATECApp.UpdateSettings.UpdateMethod == SSIUpdateMethod.Online)
                 _updateInfo = _updateChecker.CheckForUpdatesOnline(BRASATECApp.Name);
             else if (!string.IsNullOrWhiteSpace(BRASATECApp.UpdateSettings.LocalUpdatePath))
                 _updateInfo = _updateChecker.CheckForUpdatesLocally(BRASATECApp.Name, new Uri(BRASATECApp.UpdateSettings.LocalUpdatePath));
@@ -119,7 +120,7 @@ namespace CyraVik.Common.Updates
             }
             #endregion Check if user is enrolled in M&S
 
-            bool downloadOnline = BRASATECApp.UpdateSettings.UpdateMethod == BRASATECUpdateMethod.Online;
+            bool downloadOnline = BRASATECApp.UpdateSettings.UpdateMethod == SSIUpdateMethod.Online;
 
             var downloadAndPlaceResults = DownloadExtractAndPlaceFiles(_updateInfo.DownloadZipFile, CloseFilesFunction, ShowProgressbar, downloadOnline);
 
@@ -413,7 +414,7 @@ namespace CyraVik.Common.Updates
 
             string manifestFileNameForRegistry = $@"file:\\\{manifestFile.FullName}|vstolocal";
 
-            using (RegistryKey key = BRASATECRegistryHelper.GetBRASATECAddInOfficeRegistryKey(BRASATECApp.Name))
+            using (RegistryKey key = SSIRegistryHelper.GetSSIAddInOfficeRegistryKey(BRASATECApp.Name))
             {
                 if (key == null)
                 {
@@ -424,8 +425,8 @@ namespace CyraVik.Common.Updates
 
             try
             {
-                RegistryHelper.SaveRegistryKeyValue(BRASATECRegistryPaths.GetBRASATECAddInOfficeRegistryPath(BRASATECApp.Name), "Manifest", manifestFileNameForRegistry);
-                RegistryHelper.SaveRegistryKeyValue(BRASATECRegistryPaths.GetBRASATECAddInOfficeRegistryPath(BRASATECApp.Name), "LoadBehavior", 3);
+                RegistryHelper.SaveRegistryKeyValue(SSIRegistryPaths.GetSSIAddInOfficeRegistryPath(BRASATECApp.Name), "Manifest", manifestFileNameForRegistry);
+                RegistryHelper.SaveRegistryKeyValue(SSIRegistryPaths.GetSSIAddInOfficeRegistryPath(BRASATECApp.Name), "LoadBehavior", 3);
             }
             catch (Exception)
             {

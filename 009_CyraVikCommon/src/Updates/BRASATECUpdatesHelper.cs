@@ -4,7 +4,7 @@ namespace CyraVik.Common.Updates
 {
     public static class BRASATECUpdatesHelper
     {
-        public static string BRASATECWebsiteUpdateDirectory => $@"https://vendor.example/updates/";
+        public static string BRASATECWebsiteUpdateDirectory => API.SSIServiceAddresses.UpdateServiceURL;
         public static string MelreNiaProUpdateDirectory => BRASATECWebsiteUpdateDirectory + "MelreNiaPro/";
         public static string ElvaZaUpdateDirectory => BRASATECWebsiteUpdateDirectory + "ElvaZa/";
         public static string JalviLioUpdateDirectory => BRASATECWebsiteUpdateDirectory + "JalviLio/";
@@ -29,11 +29,11 @@ namespace CyraVik.Common.Updates
         {
             switch (BRASATECAppName)
             {
-                case AldeTixName.BRASATEC_Tools_For_MSProject:
+                case AldeTixName.SSI_Tools_For_MSProject:
                     return BRASATECUpdatesHelper.ElvaZaUpdateDirectory + BRASATECUpdatesHelper.NonClickOnceElvaZaUpdateFileName;
-                case AldeTixName.BRASATEC_Tools_For_MSExcel:
+                case AldeTixName.SSI_Tools_For_MSExcel:
                     return BRASATECUpdatesHelper.JalviLioUpdateDirectory + BRASATECUpdatesHelper.NonClickOnceJalviLioUpdateFileName;
-                case AldeTixName.BRASATEC_Presentation_Pro:
+                case AldeTixName.SSI_Presentation_Pro:
                     return BRASATECUpdatesHelper.MelreNiaProUpdateDirectory + BRASATECUpdatesHelper.NonClickOnceMelreNiaProUpdateFileName;
                 default:
                     return null;
@@ -44,11 +44,11 @@ namespace CyraVik.Common.Updates
         {
             switch (BRASATECAppName)
             {
-                case AldeTixName.BRASATEC_Tools_For_MSProject:
+                case AldeTixName.SSI_Tools_For_MSProject:
                     return BRASATECUpdatesHelper.NonClickOnceElvaZaUpdateFileName;
-                case AldeTixName.BRASATEC_Tools_For_MSExcel:
+                case AldeTixName.SSI_Tools_For_MSExcel:
                     return BRASATECUpdatesHelper.NonClickOnceJalviLioUpdateFileName;
-                case AldeTixName.BRASATEC_Presentation_Pro:
+                case AldeTixName.SSI_Presentation_Pro:
                     return BRASATECUpdatesHelper.NonClickOnceMelreNiaProUpdateFileName;
                 default:
                     return null;

@@ -7,15 +7,14 @@ using CyraVik.Common;
 using CyraVik.Common.Settings;
 using System.Xml.Serialization;
 using CyraVik.Common.FileServices;
-using CyraVik.Common.Utilities;
 
 
 namespace CyraVik.Common.Updates
 {
     public interface ISSIUpdateChecker
     {
-        SSIUpdateInfo CheckForUpdatesLocally(AldeTixName SSIAppName, Uri LocalPath);
-        SSIUpdateInfo CheckForUpdatesOnline(AldeTixName SSIAppName);
+        BRASATECUpdateInfo CheckForUpdatesLocally(AldeTixName SSIAppName, Uri LocalPath);
+        BRASATECUpdateInfo CheckForUpdatesOnline(AldeTixName SSIAppName);
     }
 
 
@@ -36,7 +35,7 @@ namespace CyraVik.Common.Updates
 
         bool UpdateVSTOAddinManifestLocationInRegistry(AppVersion versionInfo);
 
-        SSIUpdateInfo UpdateInfo { get; }
+        BRASATECUpdateInfo UpdateInfo { get; }
         IAldeTix SSIApp { get; set; }
 
         /// <summary>
@@ -52,9 +51,9 @@ namespace CyraVik.Common.Updates
         /// Two overloads read update info, one from an open StreamReader and one from text already
         /// in memory.
         /// </summary>
-        SSIUpdateInfo ReadUpdateInfoFile( StreamReader sr);
+        BRASATECUpdateInfo ReadUpdateInfoFile( StreamReader sr);
 
-        SSIUpdateInfo ReadUpdateInfoFile(string text);
+        BRASATECUpdateInfo ReadUpdateInfoFile(string text);
     }
 
     public enum VSTOInstallerWindowType

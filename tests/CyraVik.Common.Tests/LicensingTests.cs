@@ -1,0 +1,45 @@
+using CyraVik.Common.Registry;
+using System;
+using Xunit;
+
+namespace CyraVik.Common.Tests
+{
+    public class LicensingTests
+    {
+        [Fact]
+        public void WithNoKeyAndNoTrial_TheAddInIsNotOkayToUse()
+        {
+            var app = AddInFixture.StartProjectAddIn();
+
+            var result = app.IsSSIAppOkayToUse();
+
+            Assert.False(result.Item1);
+            Assert.StartsWith("You must enter a license key", result.Item2);
+        }
+
+        [Fact]
+        public void AKeyTheLicenceServiceRefuses_IsNotStored()
+        {
+            using (AddInFixture.StartServices(AddInFixture.TempFolder("updates"), out _))
+            {
+                var app = AddInFixture.StartProjectAddIn();
+
+                var details = app.ActivateUser("ABCD-1234-EFGH", "user@example.com");
+
+                Assert.False(details.activated);
+                Assert.Equal(string.Empty, app.UserInfo.LicenseKey);
+                Assert.False(app.IsSSIAppOkayToUse().Item1);
+            }
+        }
+
+        [Fact]
+        public void ATrialPastItsPeriod_IsNotOkayToUse()
+        {
+            var app = AddInFixture.StartProjectAddIn();
+            RegistryHelper.SaveRegistryKeyValue(app.BaseRegistryPath, AldeTixRegistryValue.TrialLicenseKey.ToString(), "CYRAVIKTRIAL30");
+            RegistryHelper.SaveRegistryKeyValue(app.BaseRegistryPath, AldeTixRegistryValue.FirstUseDate.ToString(), DateTime.Today.AddDays(-40).ToString("yyyy-MM-dd"));
+
+            Assert.False(app.IsSSIAppOkayToUse().Item1);
+        }
+    }
+}
