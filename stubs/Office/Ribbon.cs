@@ -23,7 +23,7 @@ namespace Microsoft.Office.Core
     }
 
     /// <summary>Plain ribbon state a host stand-in hands to callbacks: the control ids the add-in asked to refresh.</summary>
-    public class RibbonUI : IRibbonUI
+    public class HostRibbonUI : IRibbonUI
     {
         public System.Collections.Generic.List<string> Invalidated { get; } = new System.Collections.Generic.List<string>();
         public void Invalidate() => Invalidated.Add("*");
@@ -31,9 +31,9 @@ namespace Microsoft.Office.Core
     }
 
     /// <summary>Plain control a host stand-in passes to a callback.</summary>
-    public class RibbonControl : IRibbonControl
+    public class HostRibbonControl : IRibbonControl
     {
-        public RibbonControl(string id, string tag = null, object context = null) { Id = id; Tag = tag; Context = context; }
+        public HostRibbonControl(string id, string tag = null, object context = null) { Id = id; Tag = tag; Context = context; }
         public string Id { get; }
         public object Context { get; }
         public string Tag { get; }
