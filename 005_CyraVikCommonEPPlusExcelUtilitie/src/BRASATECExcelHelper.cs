@@ -30,7 +30,7 @@ namespace CyraVik.Common.EPPlusExcelUtilities
 
                 // The header row takes row 1 and the data starts in row 2, so column i+1 holds the
                 // i-th public property of T.
-                var datasource = xlWorkSheet.Cells["A1"].LoadFromCollection(GenericList, true, OfficeOpenXml.Table.TableStyles.Light9);
+                var datasource = xlWorkSheet.Cells["A1"].LoadFromCollectionWithAttributes(GenericList, true, OfficeOpenXml.Table.TableStyles.Light9);
                 xlWorkSheet.Row(1).Style.HorizontalAlignment = OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
 
                 // Set date/time number formats per the current culture.
@@ -60,7 +60,7 @@ namespace CyraVik.Common.EPPlusExcelUtilities
             {
                 xlWorkSheet = workbook.Worksheets.Add(WorkSheetName);
 
-                var datasource = xlWorkSheet.Cells["A1"].LoadFromCollection(GenericList, true, OfficeOpenXml.Table.TableStyles.Light9);
+                var datasource = xlWorkSheet.Cells["A1"].LoadFromCollectionWithAttributes(GenericList, true, OfficeOpenXml.Table.TableStyles.Light9);
                 xlWorkSheet.Row(1).Style.HorizontalAlignment = OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
                 // Set date/time number formats per the current culture.
                 SetSheetDateTimeFormats<T>(xlWorkSheet);

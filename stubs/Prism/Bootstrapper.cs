@@ -38,13 +38,13 @@ namespace Prism
             foreach (var type in _moduleCatalog.Modules)
             {
                 var module = (IModule)Container.Resolve(type);
-                module.RegisterTypes(_containerExtension);
+                WithoutWpf(() => module.RegisterTypes(_containerExtension));
                 module.OnInitialized(_containerExtension);
             }
             OnInitialized();
         }
 
-        // Under Mono there is no PresentationFramework: a step whose code needs it (WPF shell, WPF region adapters) is skipped.
+        // Under Mono there is no PresentationFramework: a step whose code needs it (WPF shell, WPF region adapters, a module naming WPF views) is skipped.
         static void WithoutWpf(Action step)
         {
             try { step(); }

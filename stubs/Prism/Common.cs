@@ -23,11 +23,7 @@ namespace Prism.Common
 
         public int Count => _entries.Count;
 
-        public IEnumerable<string> Keys => _entries.Select(e => e.Key);
-
         public void Add(string key, object value) => _entries.Add(new KeyValuePair<string, object>(key, value));
-
-        public bool ContainsKey(string key) => _entries.Any(e => e.Key == key);
 
         public T GetValue<T>(string key)
         {

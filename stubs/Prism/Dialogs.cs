@@ -2,6 +2,7 @@
 // view model is opened with its parameters, and the result it raises through RequestClose goes to the callback.
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using Prism.Common;
 using Prism.Ioc;
 
@@ -12,9 +13,7 @@ namespace Prism.Services.Dialogs
     public interface IDialogParameters
     {
         int Count { get; }
-        IEnumerable<string> Keys { get; }
         void Add(string key, object value);
-        bool ContainsKey(string key);
         T GetValue<T>(string key);
         bool TryGetValue<T>(string key, out T value);
     }
@@ -100,7 +99,7 @@ namespace Prism.Services.Dialogs
         // The view model registered with RegisterDialog<TView, TViewModel>, else the DataContext of the registered view.
         protected IDialogAware ResolveViewModel(string name)
         {
-            object vm = ViewModelTypes.TryGetValue(name, out var type) ? Container.Resolve(type) : null;
+            object vm = ViewModelTypes.TryGetValue(name, out var type) || (type = ViewModelByConvention(name)) != null ? Container.Resolve(type) : null;
             if (vm == null)
             {
                 var view = Container.Resolve(typeof(object), name);
@@ -108,5 +107,11 @@ namespace Prism.Services.Dialogs
             }
             return vm as IDialogAware ?? throw new ArgumentException($"The ViewModel of dialog '{name}' must implement the IDialogAware interface.");
         }
+
+        // Where the module naming the views could not run (no WPF under Mono), the dialog's view model is found by
+        // Prism's naming convention: dialog (view) X -> view model XViewModel.
+        static Type ViewModelByConvention(string name) => AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic)
+            .SelectMany(a => { try { return a.GetTypes(); } catch (System.Reflection.ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
+            .FirstOrDefault(t => t.Name == name + "ViewModel" && typeof(IDialogAware).IsAssignableFrom(t));
     }
 }

@@ -17,7 +17,6 @@ namespace Prism.Ioc
         IContainerRegistry Register(Type from, Type to, string name = null);
         IContainerRegistry RegisterSingleton(Type from, Type to, string name = null);
         IContainerRegistry RegisterInstance(Type type, object instance);
-        bool IsRegistered(Type type);
     }
 
     public interface IContainerExtension : IContainerProvider, IContainerRegistry { }
@@ -40,8 +39,6 @@ namespace Prism.Ioc
         public static IContainerRegistry RegisterSingleton<T>(this IContainerRegistry r) => r.RegisterSingleton(typeof(T), typeof(T));
 
         public static IContainerRegistry RegisterInstance<T>(this IContainerRegistry r, T instance) => r.RegisterInstance(typeof(T), instance);
-
-        public static bool IsRegistered<T>(this IContainerRegistry r) => r.IsRegistered(typeof(T));
 
         // A view reached by name through IRegion.RequestNavigate.
         public static IContainerRegistry RegisterForNavigation<TView>(this IContainerRegistry r, string name = null) => r.Register(typeof(object), typeof(TView), name ?? typeof(TView).Name);
@@ -97,7 +94,5 @@ namespace Prism.Unity
         public IContainerRegistry RegisterSingleton(Type from, Type to, string name = null) { Instance.RegisterType(from, to, name, new ContainerControlledLifetimeManager()); return this; }
 
         public IContainerRegistry RegisterInstance(Type type, object instance) { Instance.RegisterInstance(type, instance); return this; }
-
-        public bool IsRegistered(Type type) => Instance.IsRegistered(type);
     }
 }

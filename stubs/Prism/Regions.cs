@@ -148,6 +148,8 @@ namespace Prism.Regions
 
         public static readonly DependencyProperty RegionNameProperty = DependencyProperty.RegisterAttached("RegionName", typeof(string), typeof(RegionManager));
 
+        static readonly DependencyProperty RegionProperty = DependencyProperty.RegisterAttached("Region", typeof(IRegion), typeof(RegionManager));
+
         public static void SetRegionManager(DependencyObject target, IRegionManager value) { target.SetValue(RegionManagerProperty, value); CreateRegion(target); }
 
         public static IRegionManager GetRegionManager(DependencyObject target) => (IRegionManager)target.GetValue(RegionManagerProperty);
@@ -156,15 +158,16 @@ namespace Prism.Regions
 
         public static string GetRegionName(DependencyObject regionTarget) => (string)regionTarget.GetValue(RegionNameProperty);
 
-        // Once an element has both a region manager and a region name, its region is made through the adapter mapped to its type.
+        // Once an element has both a region manager and a region name, its one region is made through the adapter mapped to its type.
         static void CreateRegion(DependencyObject d)
         {
             var manager = GetRegionManager(d);
             var name = GetRegionName(d);
-            if (manager == null || name == null) return;
+            if (manager == null || name == null || d.GetValue(RegionProperty) != null) return;
             var adapter = ContainerLocator.Container?.Resolve<RegionAdapterMappings>().GetMapping(d.GetType());
             var region = adapter?.Initialize(d, name) ?? new Region { Name = name };
             manager.Regions.Add(region);
+            d.SetValue(RegionProperty, region);
         }
     }
 
