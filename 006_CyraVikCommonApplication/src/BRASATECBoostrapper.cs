@@ -12,6 +12,7 @@ using CyraVik.Common.Forms.Utilities;
 using CyraVik.Common.Forms.ViewModels;
 using CyraVik.Common.Forms.Views;
 using CyraVik.Common.Modules;
+using CyraVik.Common.TextServices;
 using CyraVik.WPF.Extended;
 using System;
 using System.Collections.Specialized;
@@ -47,7 +48,10 @@ namespace CyraVik.Common.Application
         bool _showWelcomePage;
         bool _alreadyShowedDaysLeftBeforeNeedToEnterLicenseKeyMessage;
 
-        public ShellWindow LicensingWindow { get; set; }
+        // Held as a DependencyObject (WindowsBase) so that this class also loads where PresentationFramework is missing (Mono).
+        DependencyObject _licensingWindow;
+
+        public ShellWindow LicensingWindow { get { return (ShellWindow)_licensingWindow; } set { _licensingWindow = value; } }
 
 
         public bool ShowWelcomePage 
@@ -262,7 +266,7 @@ namespace CyraVik.Common.Application
         /// </summary>
         public virtual bool IsAldeTixOkayToUse(IntPtr windowHandle)
         {
-            var isOkayToUse = BRASATECApp.IsBRASATECAppOkayToUse();
+            var isOkayToUse = BRASATECApp.IsSSIAppOkayToUse();
 
             var isAppOkayToUse = isOkayToUse.Item1;
             var message = isOkayToUse.Item2;

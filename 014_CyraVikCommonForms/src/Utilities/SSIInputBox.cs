@@ -11,7 +11,7 @@ namespace CyraVik.Common.Forms.Utilities
     /// </summary>
     public static class SSIInputBox
     {
-        public static SSIInputBoxResult Show(string title, string prompt, string defaultInput, char[] illegalCharacters, bool allowEmptyInput = false)
+        public static SSIInputBoxResult Show(string title, string prompt, string defaultInput = null, char[] illegalCharacters = null, bool allowEmptyInput = false)
         {
             SSIInputBoxResult output = new SSIInputBoxResult();
             DialogParameters parameters = new DialogParameters();

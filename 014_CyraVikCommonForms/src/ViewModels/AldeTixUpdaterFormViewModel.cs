@@ -125,7 +125,7 @@ namespace CyraVik.Common.Forms.ViewModels
             {
                 if (CheckLocally == true)
                 {
-                    SSIApp.UpdateSettings.UpdateMethod = SSIUpdateMethod.Local;
+                    SSIApp.UpdateSettings.UpdateMethod = SSIUpdateMethod.Locally;
                     CheckOnline = false;
                 }
             }
@@ -154,7 +154,7 @@ namespace CyraVik.Common.Forms.ViewModels
                 CheckLocally = false;
             }
 
-            if (SSIApp.UpdateSettings.UpdateMethod == SSIUpdateMethod.Local)
+            if (SSIApp.UpdateSettings.UpdateMethod == SSIUpdateMethod.Locally)
             {
                 CheckOnline = false;
                 CheckLocally = true;
@@ -232,7 +232,7 @@ namespace CyraVik.Common.Forms.ViewModels
             IsCheckingForUpdate = true;
             // The check runs on a worker thread so the dialog stays responsive; a null result
             // means no update information was found.
-            SSIUpdateInfo updateInfo = await CheckForUpdatesAsync();
+            BRASATECUpdateInfo updateInfo = await CheckForUpdatesAsync();
 
             if (updateInfo != null)
             {
@@ -280,7 +280,7 @@ namespace CyraVik.Common.Forms.ViewModels
             return !IsBusy;
         }
 
-        Task<SSIUpdateInfo> CheckForUpdatesAsync()
+        Task<BRASATECUpdateInfo> CheckForUpdatesAsync()
         {
             return Task.Run(() => { return SSIApp.CheckForUpdates(); });
         }

@@ -70,7 +70,7 @@ namespace CyraVik.Common.Forms.ViewModels
 				// The activation details are passed to the success page under
 				// CONST_LICENSE_RETURN_KEY.
 				navParams.Add(CONST_LICENSE_RETURN_KEY, details);
-				this.regionManager.Regions["SSIEnterLicenseKeyOnly"]
+				this.regionManager.Regions["BRASATECEnterLicenseKeyOnly"]
 					.RequestNavigate("SSIStartupSuccessPage", navParams);
 			}
 

@@ -23,9 +23,9 @@ namespace CyraVik.Common.Forms.ViewModels
 			}
 		}
 
-		private SSIUpdateInfo _updateInfo;
+		private BRASATECUpdateInfo _updateInfo;
 
-		public SSIUpdateInfo UpdateInfo
+		public BRASATECUpdateInfo UpdateInfo
 		{
 			get => _updateInfo; set
 			{
@@ -90,7 +90,7 @@ namespace CyraVik.Common.Forms.ViewModels
 			// null if its parameter is missing.
 			this.SSIAppName = parameters?.GetValue<String>("AppName");
 
-			this.UpdateInfo = parameters?.GetValue<SSIUpdateInfo>("UpdateInfo");
+			this.UpdateInfo = parameters?.GetValue<BRASATECUpdateInfo>("UpdateInfo");
 		}
 
 	}
