@@ -38,7 +38,7 @@ namespace CyraVik.Common.Extensions
             {
                 return NativeGetWindowRect(hWnd, ref rect);
             }
-            catch (DllNotFoundException)
+            catch (Exception e) when (e is DllNotFoundException || e is EntryPointNotFoundException)
             {
                 return false;
             }

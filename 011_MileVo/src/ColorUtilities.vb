@@ -107,16 +107,16 @@ Public Class ColorUtilities
         Return New System.Windows.Media.SolidColorBrush(System.Windows.Media.Color.FromArgb(CByte(byteColor(3)), CByte(byteColor(2)), CByte(byteColor(1)), CByte(byteColor(0))))
     End Function
 
-    Public Shared Function ARGBtoSSIColor(ARGBInt As Integer) As SSIColor
-        Dim mySSIColor As New SSIColor
+    Public Shared Function ARGBtoSSIColor(ARGBInt As Integer) As BRASATECColor
+        Dim mySSIColor As New BRASATECColor
 
         mySSIColor.Value = ARGBtoSolidColorBrush(ARGBInt)
 
         Return mySSIColor
     End Function
 
-    Public Shared Function RGBtoSSIColor(RGBInt As Integer) As SSIColor
-        Dim mySSIColor As New SSIColor
+    Public Shared Function RGBtoSSIColor(RGBInt As Integer) As BRASATECColor
+        Dim mySSIColor As New BRASATECColor
         Dim ARGBInt As Integer = RGBtoARGB(RGBInt)
         mySSIColor.Value = ARGBtoSolidColorBrush(ARGBInt)
 

@@ -1942,18 +1942,18 @@ Public Class ComboBoxPopulator
             ' added after the Clear.
             Select Case tlFormat
 
-                Case TimelineFormat.Hourly, TimelineFormat.HourlyWithoutDayHeader
+                Case TimelineFormat.Hourly, TimelineFormat.DailyAndHourly
                     ' Enum.GetValues returns members sorted by underlying value, not in
                     ' declaration order. Item positions follow the numeric values of the enum.
                     For Each Gridlines As HourlyGridlineFrequency In [Enum].GetValues(GetType(HourlyGridlineFrequency))
                         .Items.Add(Gridlines.DescriptionAttr())
                     Next
-                Case TimelineFormat.Daily, TimelineFormat.DailyWithoutMonthHeader
+                Case TimelineFormat.Daily, TimelineFormat.MonthlyAndDaily
                     For Each Gridlines As DailyGridlineFrequency In [Enum].GetValues(GetType(DailyGridlineFrequency))
                         .Items.Add(Gridlines.DescriptionAttr())
                     Next
                 ' QuarterlyWithMonths takes the monthly frequency list, not the quarterly one.
-                Case TimelineFormat.QuarterlyWithMonths, TimelineFormat.Monthly
+                Case TimelineFormat.QuarterlyAndMonthly, TimelineFormat.Monthly
                     For Each Gridlines As MonthlyGridlineFrequency In [Enum].GetValues(GetType(MonthlyGridlineFrequency))
                         .Items.Add(Gridlines.DescriptionAttr())
                     Next
@@ -1962,8 +1962,8 @@ Public Class ComboBoxPopulator
                         .Items.Add(Gridlines.DescriptionAttr())
                     Next
                 Case TimelineFormat.Yearly
-                    ' Yearly offers a single choice, the description of GridlineFrequency.None.
-                    .Items.Add(GridlineFrequency.None.DescriptionAttr())
+                    ' Yearly offers a single choice, the description of GridlineFrequency.EveryYear.
+                    .Items.Add(GridlineFrequency.EveryYear.DescriptionAttr())
 
             End Select
 
@@ -1982,15 +1982,15 @@ Public Class ComboBoxPopulator
 
             Select Case tlFormat
 
-                Case TimelineFormat.Hourly, TimelineFormat.HourlyWithoutDayHeader
+                Case TimelineFormat.Hourly, TimelineFormat.DailyAndHourly
                     For Each Gridlines As HourlyGridlineFrequency In [Enum].GetValues(GetType(HourlyGridlineFrequency))
                         .Items.Add(Gridlines.DescriptionAttr())
                     Next
-                Case TimelineFormat.Daily, TimelineFormat.DailyWithoutMonthHeader
+                Case TimelineFormat.Daily, TimelineFormat.MonthlyAndDaily
                     For Each Gridlines As DailyGridlineFrequency In [Enum].GetValues(GetType(DailyGridlineFrequency))
                         .Items.Add(Gridlines.DescriptionAttr())
                     Next
-                Case TimelineFormat.QuarterlyWithMonths, TimelineFormat.Monthly
+                Case TimelineFormat.QuarterlyAndMonthly, TimelineFormat.Monthly
                     For Each Gridlines As MonthlyGridlineFrequency In [Enum].GetValues(GetType(MonthlyGridlineFrequency))
                         .Items.Add(Gridlines.DescriptionAttr())
                     Next
@@ -1999,7 +1999,7 @@ Public Class ComboBoxPopulator
                         .Items.Add(Gridlines.DescriptionAttr())
                     Next
                 Case TimelineFormat.Yearly
-                    .Items.Add(GridlineFrequency.None.DescriptionAttr())
+                    .Items.Add(GridlineFrequency.EveryYear.DescriptionAttr())
 
             End Select
 

@@ -582,7 +582,7 @@ Public Class MSPImporter
         Dim legendTT As String = "Task"
         Dim tskShpTxt$
         Dim tskShp As Microsoft.Office.Interop.PowerPoint.Shape
-        Dim shpStyle$ = Globals.PresentationPro.Defaults.Item("Task").LegendShapeStyle
+        Dim shpStyle$ = Globals.PresentationPro.Defaults.LegendDefaults("Task").LegendShapeStyle
 
         Dim progBar As New ProgressBarIncrementer(_prjApp.ActiveSelection.Tasks.Count)
         progBar.ShowProgressBarForm("Processing...")
@@ -642,9 +642,9 @@ Public Class MSPImporter
                         secondaryType = "Milestone"
                         legendTT = taskType & "/" & secondaryType
                         With Globals.PresentationPro.Defaults
-                            shpStyle = .Item(taskType).LegendShapeStyle
+                            shpStyle = .LegendDefaults(taskType).LegendShapeStyle
                             If ShapeStyles.ShapeStyleIsMilestoneShape(shpStyle) = False Then
-                                .Item(taskType).LegendShapeStyle = .Item("Milestone").LegendShapeStyle
+                                .LegendDefaults(taskType).LegendShapeStyle = .LegendDefaults("Milestone").LegendShapeStyle
                             End If
                         End With
                     End If
@@ -658,7 +658,7 @@ Public Class MSPImporter
                         End If
                         ' Puts back the type's own style changed above; code added in between must
                         ' not leave the method before this line.
-                        Globals.PresentationPro.Defaults.Item(taskType).LegendShapeStyle = shpStyle
+                        Globals.PresentationPro.Defaults.LegendDefaults(taskType).LegendShapeStyle = shpStyle
                     End If
                     Call TextTools.SetTextAlignment(Globals.PresentationPro.Defaults.TaskDefaults.TextAlignment, tskShp)
                     ' Format: "MSP UIDs:<uid>,MSP MF:<match field>,MSP CF:<code field>,MSP
@@ -806,13 +806,13 @@ Public Class MSPImporter
         shtStyle = "Milestone"
         ' Prefer the primary type's own style when it is already a milestone shape; otherwise use
         ' the generic Milestone style and its font settings.
-        If ShapeStyles.ShapeStyleIsMilestoneShape(prjDefs.Item(Task.GetTaskShapePrimaryType(tskShp)).LegendShapeStyle) = True Then shtStyle = Task.GetTaskShapePrimaryType(tskShp)
-        Task.UpdateTaskShapeStyle(tskShp, prjDefs.Item(shtStyle).LegendShapeStyle)
-        tskShp.TextFrame.TextRange.Font.Size = prjDefs.Item(shtStyle).FontSize
-        tskShp.TextFrame.TextRange.Font.Bold = prjDefs.Item(shtStyle).FontBold
-        tskShp.TextFrame.TextRange.Font.Italic = prjDefs.Item(shtStyle).FontItalic
-        tskShp.TextFrame.TextRange.Font.Underline = prjDefs.Item(shtStyle).FontUnderline
-        tskShp.TextFrame.TextRange.Font.Color.RGB = ColorUtilities.ARGBToRGB(prjDefs.Item(shtStyle).FontColorARGB)
+        If ShapeStyles.ShapeStyleIsMilestoneShape(prjDefs.LegendDefaults(Task.GetTaskShapePrimaryType(tskShp)).LegendShapeStyle) = True Then shtStyle = Task.GetTaskShapePrimaryType(tskShp)
+        Task.UpdateTaskShapeStyle(tskShp, prjDefs.LegendDefaults(shtStyle).LegendShapeStyle)
+        tskShp.TextFrame.TextRange.Font.Size = prjDefs.LegendDefaults(shtStyle).FontSize
+        tskShp.TextFrame.TextRange.Font.Bold = prjDefs.LegendDefaults(shtStyle).FontBold
+        tskShp.TextFrame.TextRange.Font.Italic = prjDefs.LegendDefaults(shtStyle).FontItalic
+        tskShp.TextFrame.TextRange.Font.Underline = prjDefs.LegendDefaults(shtStyle).FontUnderline
+        tskShp.TextFrame.TextRange.Font.Color.RGB = ColorUtilities.ARGBToRGB(prjDefs.LegendDefaults(shtStyle).FontColorARGB)
     End Sub
 
     Private Sub AddProgressBarToTaskImportedTask(TaskShape As Microsoft.Office.Interop.PowerPoint.Shape, Pct As String)
@@ -913,7 +913,7 @@ Public Class MSPImporter
         If LegendType.ToLower = "smilestone" Or LegendType.ToLower = "fmilestone" Then LegendType = "Milestone"
         If LegendType.ToLower = "smilestone complete" Or LegendType.ToLower = "fmilestone complete" Then LegendType = "Milestone Complete"
         If Legend.ReturnLegendShape(_pres, _slideID, LegendType) Is Nothing = True Then
-            Call Legend.AddLegend(LegendType, Globals.PresentationPro.Defaults.Item(LegendType).LegendShapeStyle, Nothing)
+            Call Legend.AddLegend(LegendType, Globals.PresentationPro.Defaults.LegendDefaults(LegendType).LegendShapeStyle, Nothing)
         End If
     End Sub
 
@@ -990,7 +990,7 @@ Public Class MSPImporter
         ' exactly 100, plus either complete legends requested or one already on the slide.
         If _overrideTaskTypes And Not String.IsNullOrWhiteSpace(_overridingTaskType) Then
             retStr = _overridingTaskType
-        ElseIf (Legend.CompleteLegendExistsOnSlide(_pres, _slideID, CompleteLegendType.SummaryComplete) = True Or _addCompleteLegends = True) AndAlso MSPUtilities.GetHammockPercentComplete(UIDArray, _prjApp.ActiveProject, PjPercentCompleteField.PercentComplete) = 100 Then
+        ElseIf (Legend.CompleteLegendExistsOnSlide(_pres, _slideID, CompleteLegendType.SummaryComplete) = True Or _addCompleteLegends = True) AndAlso MSPUtilities.GetHammockPercentComplete(UIDArray, _prjApp.ActiveProject, PjPercentCompleteField.PctComplete) = 100 Then
             retStr = "Summary Complete"
         End If
         Return retStr

@@ -1586,11 +1586,11 @@ Public Class MSPUtilities
             ' value, because the function result is never assigned.
             Select Case pctCompleteField.ToLower
                 Case "% complete"
-                    GetPjPercentCompleteFieldFromString = PjPercentCompleteField.PercentComplete
+                    GetPjPercentCompleteFieldFromString = PjPercentCompleteField.PctComplete
                 Case "physical % complete"
-                    GetPjPercentCompleteFieldFromString = PjPercentCompleteField.PhysicalPercentComplete
+                    GetPjPercentCompleteFieldFromString = PjPercentCompleteField.PhysicalPctComplete
                 Case "% work complete"
-                    GetPjPercentCompleteFieldFromString = PjPercentCompleteField.WorkPercentComplete
+                    GetPjPercentCompleteFieldFromString = PjPercentCompleteField.PctWorkComplete
                 Case "number1"
                     GetPjPercentCompleteFieldFromString = PjPercentCompleteField.Number1
                 Case "number2"
@@ -1634,7 +1634,7 @@ Public Class MSPUtilities
             End Select
         Else
             ' A blank name gives PercentComplete.
-            Return PjPercentCompleteField.PercentComplete
+            Return PjPercentCompleteField.PctComplete
         End If
     End Function
 

@@ -185,12 +185,12 @@ Public Class OldVersionConverter
         Next
     End Function
     Private Sub ConvertTimelineGridLine(shp As PowerPoint.Shape)
-        shp.Name = "BRASATEC Timeline Shape - " & CStr(shp.Id) & ",gridline"
+        shp.Name = "SSI Timeline Shape - " & CStr(shp.Id) & ",gridline"
     End Sub
     Private Sub ConvertTimelineIncrement(shp As PowerPoint.Shape, baseRGB As Integer)
         ' For example, id 12 and "QStart:1/1/2020" in a non-base colour give "BRASATEC Timeline
         ' Shape - 12,increment,contrasting,Quarter,Q#-yyyy,1/1/2020".
-        Dim strBase As String = "BRASATEC Timeline Shape - " & CStr(shp.Id) & ",increment"
+        Dim strBase As String = "SSI Timeline Shape - " & CStr(shp.Id) & ",increment"
         Dim strContrast As String
         Dim strUnit As String
         Dim strMajorFormat As String
@@ -227,7 +227,7 @@ Public Class OldVersionConverter
             ' 3/1/2021, "2020" gets 12/1/2020 and "2021" gets Finish itself, formatted with the
             ' current culture.
             If shp.Name.ToLower = "year:" Then
-                strBase = "BRASATEC Timeline Shape - " & CStr(shp.Id) & ",increment"
+                strBase = "SSI Timeline Shape - " & CStr(shp.Id) & ",increment"
                 year = shp.TextFrame.TextRange.Text
                 If CInt(year) < Finish.Year Then
                     shp.Name = strBase & ",not contrasting,Year,yyyy,12/1/" & year

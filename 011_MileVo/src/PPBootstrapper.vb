@@ -18,7 +18,7 @@ Public Class PPBootstrapper
         Dim _BRASATECApp As IAldeTix = Container.Resolve(Of IAldeTix)()
         ' The application is initialized before it is stored on the base class, so BRASATECApp is
         ' never exposed half-initialized.
-        _BRASATECApp.Initialize(AldeTixName.Presentation_Professional, releaseDate, version, Nothing)
+        _BRASATECApp.Initialize(AldeTixName.SSI_Presentation_Pro, releaseDate, version, Nothing)
         MyBase.BRASATECApp = _BRASATECApp
     End Sub
 

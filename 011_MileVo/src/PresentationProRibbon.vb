@@ -607,7 +607,7 @@ Public Class PresentationProRibbon
                     ' Repeats until the user gives a new name or an empty one. A duplicate name
                     ' shows a message and asks again.
                     Do
-                        newLegendType = InputBox("Please enter the name of your custom legend", "Add custom legend", "")
+                        newLegendType = Interaction.InputBox("Please enter the name of your custom legend", "Add custom legend", "")
                         If newLegendType <> "" Then
                             ' The duplicate check is case-insensitive under the current culture
                             ' and checks only LegendTypesArray, not the combo items.
@@ -658,7 +658,7 @@ Public Class PresentationProRibbon
 
         ' Looks up the stored defaults by the exact legend type text. A custom type gets its
         ' defaults at the step above, before this lookup runs.
-        Dim txt As String = Globals.PresentationPro.Defaults.Item(cboLegendType.Text).LegendShapeStyle
+        Dim txt As String = Globals.PresentationPro.Defaults.LegendDefaults(cboLegendType.Text).LegendShapeStyle
         cboLegendShape.Text = txt
     End Sub
 

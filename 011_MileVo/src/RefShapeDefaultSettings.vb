@@ -118,13 +118,13 @@ Public MustInherit Class RefShapeDefaultSettings
             relSize = refmilestoneSettings.RelativeSize
             textAlign = refmilestoneSettings.TextAlignment
       End Select
-      Dim legendSettings As LegendDefaultSettings = Globals.PresentationPro.Defaults.Item(type)
+      Dim legendSettings As LegendDefaultSettings = Globals.PresentationPro.Defaults.LegendDefaults(type)
       toolsize = 8
       ' Fill and font colours are converted from ARGB to RGB before being passed to ShapeStyles.
       Dim styles As New ShapeStyles(shpStyle, legendSettings.GradientFill, 0, CInt(ColorUtilities.ARGBToRGB(FillColor)), 0, legendSettings.IncludeOutline, 0, legendSettings.OutlineWidth, legendSettings.TopBevel, legendSettings.shadow, ColorUtilities.ARGBToRGB(legendSettings.FontColorARGB), toolsize, textAlign, legendSettings.FontBold, legendSettings.FontItalic, legendSettings.FontUnderline)
       ' A font size below 1 falls back to the Task legend font size.
       If styles.FontSize < 1 Then
-         styles.FontSize = Globals.PresentationPro.Defaults.Item("Task").FontSize
+         styles.FontSize = Globals.PresentationPro.Defaults.LegendDefaults("Task").FontSize
       End If
       legendSettings = Nothing
       Return styles

@@ -132,7 +132,7 @@ Public Class ShapeUtilities
     ''' </summary>
     Public Shared Sub ChangeShapeHeight(Shp As PowerPoint.Shape, Increment As Double)
         Try
-            If Shp.Name.ToLower.Contains("ssi task shape") Then
+            If Shp.Name.ToLower.Contains("brasatec task shape") Then
                 If Task.IsTaskTypeAMilestoneType(Shp) Then
                     Shp.Height += Increment
                     ' Width follows height so a milestone stays square.

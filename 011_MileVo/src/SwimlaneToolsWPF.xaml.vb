@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports System.Windows
 Imports CyraVik.WPF.Extended
 
-Public Class SwimlaneToolsWPF : Inherits BRASATECUserControl
+Public Class SwimlaneToolsWPF : Inherits SSIUserControl
     Implements ITaskPane
 
     Private _firstTimeOpening As Boolean = True
@@ -59,7 +59,7 @@ Public Class SwimlaneToolsWPF : Inherits BRASATECUserControl
             Else
                 radSolidFill.IsChecked = True
             End If
-            cpSwimlaneColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.SwimlaneFillColorARGB)
+            cpSwimlaneColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(.SwimlaneFillColorARGB)
 
             If .Outline Then
                 radIncludeOutline.IsChecked = True
@@ -67,11 +67,11 @@ Public Class SwimlaneToolsWPF : Inherits BRASATECUserControl
                 radNoOutline.IsChecked = True
             End If
 
-            cpOutlineColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.OutlineColorARGB)
+            cpOutlineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(.OutlineColorARGB)
             numOutlineWeight.Value = .OutlineWidth
             chkAddBevel.IsChecked = .Bevel
             chkAddShadow.IsChecked = .shadow
-            cpFontColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.FontColorARGB)
+            cpFontColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(.FontColorARGB)
             cboFontSize.Text = .FontSize
             chkFontBold.IsChecked = .FontBold
             chkFontItalic.IsChecked = .FontItalic
@@ -143,7 +143,7 @@ Public Class SwimlaneToolsWPF : Inherits BRASATECUserControl
         If chkAutoDetermineMarginAndHeight.IsChecked Then
             Dim SwimlaneSlideMaster As New Swimlane(PPTUtilities.GetActivePpt(), PPTUtilities.GetActiveSlideID(),
                                                     txtSwimlaneText.Text, radTextDirectionVertical.IsChecked,
-                                                    Math.Round(numSwimlaneLeftMargin.Value, 2), SwimlaneShapeStyles)
+                                                    Math.Round(CDbl(numSwimlaneLeftMargin.Value), 2), SwimlaneShapeStyles)
         Else
             ' The manual branch converts inches to points, so a 3 in height becomes 216 pt. The
             ' left margin is not passed here.

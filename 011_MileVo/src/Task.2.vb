@@ -276,7 +276,7 @@ Partial Public Class Task
 
         ' Reference shapes take dates from the text shape itself. Other shapes look up the task
         ' shape by the ID in the main shape's name.
-        If ShapeIsBRASATECReferenceShape(MainTaskShape) Or ShapeIsBRASATECReferenceShape(TextShp) Then
+        If ShapeIsSSIReferenceShape(MainTaskShape) Or ShapeIsSSIReferenceShape(TextShp) Then
             TaskShape = TextShp
         Else
             TaskShape = GetTaskShapeByID(ShapeUtilities.GetShapePresentation(MainTaskShape), ShapeUtilities.GetShapeSlideID(MainTaskShape), GetTaskShapeID(MainTaskShape))

@@ -421,7 +421,7 @@ Partial Public Class Task
         End Try
     End Sub
 
-    Public Shared Function CreateReferenceTaskShape(OGTask As PowerPoint.Shape, refTaskType As FentaLin.TaskReferenceType, RefStart As Date, RefFinish As Date, RefText As String, RefTextAlignment As String, RelativeSizeToOGTaskPct As Integer,
+    Public Shared Function CreateReferenceTaskShape(OGTask As PowerPoint.Shape, refTaskType As TaskReferenceType, RefStart As Date, RefFinish As Date, RefText As String, RefTextAlignment As String, RelativeSizeToOGTaskPct As Integer,
                                          RefTaskStyles As ShapeStyles, Optional FillRGB As Integer = -1) As PowerPoint.Shape
         Dim refTaskShape As PowerPoint.Shape = Nothing
         ' A Nothing Date equals Date.MinValue, so this rejects a MinValue start, a MinValue or
@@ -447,7 +447,7 @@ Partial Public Class Task
         Return refTaskShape
     End Function
 
-    Public Shared Function CreateReferenceMilestone(OGMilestone As PowerPoint.Shape, refMSType As FentaLin.TaskReferenceType, RefDate As Date, RefText As String, RefTextAlignment As String, RelativeSizeToOGMilestonePct As Integer, RefMSStyles As ShapeStyles, Optional FillRGB As Integer = -1, Optional HasConnector As Boolean = False) As PowerPoint.Shape
+    Public Shared Function CreateReferenceMilestone(OGMilestone As PowerPoint.Shape, refMSType As TaskReferenceType, RefDate As Date, RefText As String, RefTextAlignment As String, RelativeSizeToOGMilestonePct As Integer, RefMSStyles As ShapeStyles, Optional FillRGB As Integer = -1, Optional HasConnector As Boolean = False) As PowerPoint.Shape
         Dim refMSShape As PowerPoint.Shape = Nothing
         ' This is computed before the shape exists, and the position checks below assume the new
         ' shape's height equals it.

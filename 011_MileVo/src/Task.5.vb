@@ -35,7 +35,7 @@ Partial Public Class Task
         ' VB "And" evaluates both sides, so GetLegendType runs on every shape on the slide, not
         ' only on legend shapes.
         LegendList = (From s As Shape In ShapeList
-                      Where s.Name.ToLower.Contains("ssi legend shape") _
+                      Where s.Name.ToLower.Contains("brasatec legend shape") _
                         And Legend.GetLegendType(s).ToLower <> "timeline" _
                       Select s).ToList
 
@@ -141,7 +141,7 @@ Partial Public Class Task
                 Dim Shapes As List(Of Shape) = Extentions.ToList(GetShapeRangeThatCanHaveLegends(Pres, SlideID))
                 For Each tempShp In Shapes
 
-                    If tempShp.Name.ToLower.Contains("ssi task shape") Then
+                    If tempShp.Name.ToLower.Contains("brasatec task shape") Then
 
                         Dim tmpFontProp As TextProperties
 
@@ -211,10 +211,10 @@ Partial Public Class Task
                                     ' any ",Display Dates:" part; that part is added back further
                                     ' down.
                                     If GetShapePlaneNumber(hj_Shp) = -1 Then
-                                        hj_Shp.Name = "SSI Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
+                                        hj_Shp.Name = "BRASATEC Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
                                         ",Rectangle - Center," & GetTaskShapeStart(hj_Shp) & "," & GetTaskShapeFinish(hj_Shp)
                                     Else
-                                        hj_Shp.Name = "SSI Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
+                                        hj_Shp.Name = "BRASATEC Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
                                         ",Rectangle - Center," & GetTaskShapeStart(hj_Shp) & "," & GetTaskShapeFinish(hj_Shp) &
                                         ",Plane:" & GetShapePlaneNumber(hj_Shp)
                                     End If
@@ -239,10 +239,10 @@ Partial Public Class Task
                                 If GetShapePlaneNumber(hj_Shp) = -1 Then
                                     ' Same name layout as above, but using the legend's style, or
                                     ' the shape's own style for milestone alt-types.
-                                    hj_Shp.Name = "SSI Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
+                                    hj_Shp.Name = "BRASATEC Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
                                     "," & ShpStyle.ShapeStyle & "," & GetTaskShapeStart(hj_Shp) & "," & GetTaskShapeFinish(hj_Shp)
                                 Else
-                                    hj_Shp.Name = "SSI Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
+                                    hj_Shp.Name = "BRASATEC Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
                                     "," & ShpStyle.ShapeStyle & "," & GetTaskShapeStart(hj_Shp) & "," & GetTaskShapeFinish(hj_Shp) &
                                     ",Plane:" & GetShapePlaneNumber(hj_Shp)
                                 End If
@@ -335,7 +335,7 @@ Partial Public Class Task
     Private Shared Function GetSSITaskShapeList(ByVal Pres As Presentation, ByVal SlideID As Integer) As List(Of Shape)
         Dim ShapeList As List(Of Shape) = Extentions.ToList(Pres.Slides.FindBySlideID(SlideID).Shapes)
         GetSSITaskShapeList = (From s As Shape In ShapeList
-                               Where s.Name.ToLower.Contains("ssi task shape")).ToList
+                               Where s.Name.ToLower.Contains("brasatec task shape")).ToList
     End Function
 
     ''' <summary>
@@ -435,7 +435,7 @@ Partial Public Class Task
                                     shps(ii).Left = RefShp.Left + RefShp.Width - RefShp.Height
                                 End If
                                 TempGroup = pres.Slides.FindBySlideID(slideID).Shapes.Range(New String() {RefShp.Name, shps(i).Name, shps(ii).Name}).Group()
-                                TempGroup.Name = "SSI Task Shape," & GetTaskShapeID(RefShp) & "," & GetTaskShapePrimaryType(RefShp) & "," & GetTaskShapeStyle(RefShp) &
+                                TempGroup.Name = "BRASATEC Task Shape," & GetTaskShapeID(RefShp) & "," & GetTaskShapePrimaryType(RefShp) & "," & GetTaskShapeStyle(RefShp) &
                                                  "," & GetTaskShapeStart(RefShp) & "," & GetTaskShapeFinish(RefShp) & ",Chevron both"
                                 SetDisplayDatesInShapeName(RefShp, TempGroup)
                                 TempGroup.AlternativeText = RefShp.AlternativeText
@@ -456,13 +456,13 @@ Partial Public Class Task
                         ' goes to the right edge.
                         If shps(i).Name.ToLower.Contains("chevron clip - left") Then
                             shps(i).Left = RefShp.Left
-                            TempGroup.Name = "SSI Task Shape," & GetTaskShapeID(RefShp) & "," & GetTaskShapePrimaryType(RefShp) & "," & GetTaskShapeStyle(RefShp) &
+                            TempGroup.Name = "BRASATEC Task Shape," & GetTaskShapeID(RefShp) & "," & GetTaskShapePrimaryType(RefShp) & "," & GetTaskShapeStyle(RefShp) &
                                              "," & GetTaskShapeStart(RefShp) & "," & GetTaskShapeFinish(RefShp) & ",Chevron left"
                             SetDisplayDatesInShapeName(RefShp, TempGroup)
                             TempGroup.AlternativeText = RefShp.AlternativeText
                         Else
                             shps(i).Left = RefShp.Left + RefShp.Width - RefShp.Height
-                            TempGroup.Name = "SSI Task Shape," & GetTaskShapeID(RefShp) & "," & GetTaskShapePrimaryType(RefShp) & "," & GetTaskShapeStyle(RefShp) &
+                            TempGroup.Name = "BRASATEC Task Shape," & GetTaskShapeID(RefShp) & "," & GetTaskShapePrimaryType(RefShp) & "," & GetTaskShapeStyle(RefShp) &
                                              "," & GetTaskShapeStart(RefShp) & "," & GetTaskShapeFinish(RefShp) & ",Chevron right"
                             SetDisplayDatesInShapeName(RefShp, TempGroup)
                             TempGroup.AlternativeText = RefShp.AlternativeText
@@ -507,7 +507,7 @@ Partial Public Class Task
 
 #Region "Get Reference Shapes"
     ''' <summary>
-    ''' Looks the gantt line up by the exact name "SSI Task Shape,&lt;id&gt;,Gantt Line". The
+    ''' Looks the gantt line up by the exact name "BRASATEC Task Shape,&lt;id&gt;,Gantt Line". The
     ''' indexer throws when no shape has that name, which is turned into Nothing.
     ''' </summary>
     Public Shared Function GetTaskGanttLineShp(ByVal TaskShp As Shape) As Shape
@@ -518,7 +518,7 @@ Partial Public Class Task
         GetTaskGanttLineShp = Nothing
 
         Try
-            GetTaskGanttLineShp = pres.Slides.FindBySlideID(slideID).Shapes(("SSI Task Shape," & GetTaskShapeID(TaskShp) & ",Gantt Line"))
+            GetTaskGanttLineShp = pres.Slides.FindBySlideID(slideID).Shapes(("BRASATEC Task Shape," & GetTaskShapeID(TaskShp) & ",Gantt Line"))
         Catch ex As Exception
             GetTaskGanttLineShp = Nothing
         End Try
@@ -567,7 +567,7 @@ Partial Public Class Task
     Public Shared Function ShapeIsSSITaskShape(ByVal shp As Shape) As Boolean
         Dim Response As Boolean = False
         If shp IsNot Nothing Then
-            If shp.Name.ToLower.Contains("ssi task shape") Then
+            If shp.Name.ToLower.Contains("brasatec task shape") Then
                 Response = True
             End If
         End If
@@ -591,9 +591,9 @@ Partial Public Class Task
             Dim ii As Integer
             For ii = 0 To UBound(refs)
                 Try
-                    If pres.Slides.FindBySlideID(slideID).Shapes(("SSI Task Shape," & GetTaskShapeID(TaskShp) & ",Reference Connector," & refs(ii).Id)) IsNot Nothing Then
+                    If pres.Slides.FindBySlideID(slideID).Shapes(("BRASATEC Task Shape," & GetTaskShapeID(TaskShp) & ",Reference Connector," & refs(ii).Id)) IsNot Nothing Then
                         ReDim Preserve ConnectorShape(i)
-                        ConnectorShape(i) = pres.Slides.FindBySlideID(slideID).Shapes(("SSI Task Shape," & GetTaskShapeID(TaskShp) & ",Reference Connector," & refs(ii).Id))
+                        ConnectorShape(i) = pres.Slides.FindBySlideID(slideID).Shapes(("BRASATEC Task Shape," & GetTaskShapeID(TaskShp) & ",Reference Connector," & refs(ii).Id))
                         i += 1
                     End If
                 Catch ex As Exception

@@ -189,7 +189,7 @@ Partial Public Class Task
         End If
     End Sub
     Public Shared Sub UnlinkTaskShapeFromMSProject(ByVal TaskShape As PowerPoint.Shape)
-        If ShapeIsBRASATECTaskShape(TaskShape) Then
+        If ShapeIsSSITaskShape(TaskShape) Then
             ' The link data is kept in AlternativeText (see the "MSP DF:" values below), so
             ' clearing it on the shape and each group item unlinks it.
             TaskShape.AlternativeText = ""
@@ -239,9 +239,9 @@ Partial Public Class Task
         If TaskShape IsNot Nothing Then
 
             ' Non-task types and plain milestones fall through and are returned unchanged.
-            If ShapeIsBRASATECTaskShape(TaskShape) And TaskShapeIsNotATask(TaskShape) = False And Not (GetTaskShapeSecondaryType(TaskShape).ToLower() = "milestone" Or GetTaskShapeSecondaryType(TaskShape).ToLower() = "milestone complete") Then
+            If ShapeIsSSITaskShape(TaskShape) And TaskShapeIsNotATask(TaskShape) = False And Not (GetTaskShapeSecondaryType(TaskShape).ToLower() = "milestone" Or GetTaskShapeSecondaryType(TaskShape).ToLower() = "milestone complete") Then
 
-                Dim TLineShape As PowerPoint.Shape = Timeline.ReturnTimelineObject(TaskShape.Presentation, TaskShape.SlideID)
+                Dim TLineShape As Timeline = Timeline.ReturnTimelineObject(TaskShape.Presentation, TaskShape.SlideID)
 
                 Dim TaskShapeMilestoneType As String
                 If finish Then
@@ -398,7 +398,7 @@ Partial Public Class Task
         If shapelist.Any Then
             ' Proceeds when at least one selected shape is a milestone.
             If shapelist.All(Function(s) IsTaskTypeAMilestoneType(s) = False) = False Then
-                shapelist.ToList.ForEach(Sub(shp) ConvertMilestoneTaskShapeToTaskOrSummary(shp, ConvertToTask))
+                shapelist.ToList.ForEach(Sub(shp) ConvertMilestoneToTaskOrSummary(shp, ConvertToTask))
 
                 Dependencies.ReconnectDependencyLines(shapelist.FirstOrDefault.Presentation, shapelist.FirstOrDefault.SlideID)
 

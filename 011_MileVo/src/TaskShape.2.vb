@@ -170,7 +170,7 @@ Partial Public Class Task
 
             ' Frozen shapes and shapes flagged as not a task are not placed in any plane, so
             ' spacing and ordering leave them alone.
-            If ShapeIsBRASATECTaskShape(shp) AndAlso (Not TaskShapeIsNotATask(shp) And Not GetFrozenState(shp)) Then
+            If ShapeIsSSITaskShape(shp) AndAlso (Not TaskShapeIsNotATask(shp) And Not GetFrozenState(shp)) Then
 
                 Dim CurrentPlaneNumber As Integer = GetShapePlaneNumber(shp)
 
@@ -666,5 +666,19 @@ Partial Public Class Task
         Return False
 
     End Function
+
+    ''' <summary>
+    ''' Moves an existing reference shape to new dates: the dates in its name, then its place on the timeline.
+    ''' </summary>
+    Public Shared Sub UpdateDateRangeTaskShape(ByVal RefShape As PowerPoint.Shape, ByVal NewStart As Date, ByVal NewFinish As Date)
+        UpdateTaskShapeStartDate(RefShape, NewStart)
+        UpdateTaskShapeFinishDate(RefShape, NewFinish)
+        Dim tl As Timeline = Timeline.ReturnTimelineObject(ShapeUtilities.GetShapePresentation(RefShape), ShapeUtilities.GetShapeSlideID(RefShape))
+        If tl IsNot Nothing Then AdjustTaskToTimeline(tl, RefShape)
+    End Sub
+
+    Public Shared Sub UpdateReferenceMilestoneShape(ByVal TaskShape As PowerPoint.Shape, ByVal RefShape As PowerPoint.Shape, ByVal NewDate As Date)
+        UpdateDateRangeTaskShape(RefShape, NewDate, NewDate)
+    End Sub
 
 End Class

@@ -7,7 +7,7 @@ Partial Public Class Task
     Public Shared Sub ReconnectReferenceConnectors(pres As Presentation, slideID As Integer)
         Dim shplist As List(Of Shape) = pres.Slides.FindBySlideID(slideID).Shapes.ToList
         ' Only non-reference milestone tasks have reference connectors reattached.
-        Dim milestoneShapes As IEnumerable(Of Shape) = shplist.Where(Function(shp) ShapeIsBRASATECTaskShape(shp) And (IsTaskTypeAMilestoneType(shp) And Not ShapeIsBRASATECReferenceShape(shp)))
+        Dim milestoneShapes As IEnumerable(Of Shape) = shplist.Where(Function(shp) ShapeIsSSITaskShape(shp) And (IsTaskTypeAMilestoneType(shp) And Not ShapeIsSSIReferenceShape(shp)))
         If milestoneShapes.Any Then
             For Each taskShp As Shape In milestoneShapes
                 Dim taskRefShapes() As Shape = GetTaskReferenceShapes(taskShp)
@@ -371,7 +371,7 @@ Partial Public Class Task
         Dim slist As New List(Of Shape)
         slist = pres.Slides.FindBySlideID(slideID).Shapes.ToList
         If slist.Count > 0 Then
-            Return slist.Where(Function(shp) ShapeIsBRASATECTaskShape(shp) And Not TaskShapeIsNotATask(shp)).Select(Function(shp) shp).ToList
+            Return slist.Where(Function(shp) ShapeIsSSITaskShape(shp) And Not TaskShapeIsNotATask(shp)).Select(Function(shp) shp).ToList
         Else
             ' An empty slide yields the empty list unchanged.
             Return slist
@@ -383,7 +383,7 @@ Partial Public Class Task
         Dim slist As List(Of Shape) = ShapeUtilities.GetSelectedShapes.ToList
         If Not slist Is Nothing Then
             If slist.Count > 0 Then
-                slist = slist.Where(Function(shp) ShapeIsBRASATECTaskShape(shp) And Not TaskShapeIsNotATask(shp)).Select(Function(shp) shp).ToList
+                slist = slist.Where(Function(shp) ShapeIsSSITaskShape(shp) And Not TaskShapeIsNotATask(shp)).Select(Function(shp) shp).ToList
             End If
         Else
             slist = New List(Of Shape)

@@ -235,11 +235,11 @@ Partial Public Class TaskToolsUC
         If refTaskShps Is Nothing = False Then
             Dim refLineShp As PPT.Shape
             Try
-                ' The connector is found by name, in the form "SSI Task Shape,<task ID>,Reference
+                ' The connector is found by name, in the form "BRASATEC Task Shape,<task ID>,Reference
                 ' Connector,<ID of the first reference shape>". A missing name throws and leaves
                 ' refLineShp as Nothing. This one lookup sets the connector flag for every
                 ' milestone type below.
-                refLineShp = PPTUtilities.GetActivePpt.Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes("SSI Task Shape," & Task.GetTaskShapeID(_existingTask) & ",Reference Connector," & refTaskShps(0).Id)
+                refLineShp = PPTUtilities.GetActivePpt.Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes("BRASATEC Task Shape," & Task.GetTaskShapeID(_existingTask) & ",Reference Connector," & refTaskShps(0).Id)
             Catch ex As Exception
                 refLineShp = Nothing
             End Try
@@ -405,7 +405,7 @@ Partial Public Class TaskToolsUC
                 ' Only parts of the lowest task are checked, matched by their task ID. Any part
                 ' named "gantt" marks the task as Gantt, and a "gantt line" part supplies the line
                 ' style and colour.
-                If shp.Name.ToLower.Contains("ssi task shape") Then
+                If shp.Name.ToLower.Contains("brasatec task shape") Then
                     If Task.GetTaskShapeID(shp) = lowestTaskOfSelectedType.Id Then
                         If shp.Name.ToLower.Contains("gantt") Then
                             firstGanttShape = True

@@ -21,15 +21,15 @@ Partial Public Class TaskToolsUC
 
                 ' Every shift is 30 pixels times ScalePct, the same spacing used when the box is
                 ' shown again.
-                chkAddLegend.Top -= 30 * PresentationPro.ScalePct
-                tabShapeStyles.Top -= 30 * PresentationPro.ScalePct
+                chkAddLegend.Top -= 30 * Globals.PresentationPro.ScalePct
+                tabShapeStyles.Top -= 30 * Globals.PresentationPro.ScalePct
 
                 If spltShapeStyles.Panel2Collapsed = False Then
-                    spltShapeStyles.Height -= 30 * PresentationPro.ScalePct
+                    spltShapeStyles.Height -= 30 * Globals.PresentationPro.ScalePct
                 End If
 
                 If firstTimeOpening = True Then
-                    shapeStylesSplitContainer.AddPanel2Height(-30 * PresentationPro.ScalePct)
+                    shapeStylesSplitContainer.AddPanel2Height(-30 * Globals.PresentationPro.ScalePct)
                 End If
             End If
 
@@ -39,15 +39,15 @@ Partial Public Class TaskToolsUC
                 chkFollowLegend.Checked = False
                 chkFollowLegend.Visible = False
 
-                chkAddLegend.Top -= 30 * PresentationPro.ScalePct
-                tabShapeStyles.Top -= 30 * PresentationPro.ScalePct
+                chkAddLegend.Top -= 30 * Globals.PresentationPro.ScalePct
+                tabShapeStyles.Top -= 30 * Globals.PresentationPro.ScalePct
 
                 If spltShapeStyles.Panel2Collapsed = False Then
-                    spltShapeStyles.Height -= 30 * PresentationPro.ScalePct
+                    spltShapeStyles.Height -= 30 * Globals.PresentationPro.ScalePct
                 End If
 
                 If firstTimeOpening = True Then
-                    shapeStylesSplitContainer.AddPanel2Height(-30 * PresentationPro.ScalePct)
+                    shapeStylesSplitContainer.AddPanel2Height(-30 * Globals.PresentationPro.ScalePct)
                 End If
             End If
         End If
@@ -61,13 +61,13 @@ Partial Public Class TaskToolsUC
         Select Case timelineFormat.ToLower
             Case "monthly & daily", "daily"
                 ComboBoxPopulator.PopulateDateFormatDaily(cboDisplayDateFormat)
-                cboDisplayDateFormat.Text = PresentationPro.Defaults.TaskDefaults.DailyDateFormat
+                cboDisplayDateFormat.Text = Globals.PresentationPro.Defaults.TaskDefaults.DailyDateFormat
             Case "daily & hourly", "hourly"
                 ComboBoxPopulator.PopulateDateFormatHourly(cboDisplayDateFormat)
-                cboDisplayDateFormat.Text = PresentationPro.Defaults.TaskDefaults.HourlyDateFormat
+                cboDisplayDateFormat.Text = Globals.PresentationPro.Defaults.TaskDefaults.HourlyDateFormat
             Case Else
                 ComboBoxPopulator.PopulateDateFormatShort(cboDisplayDateFormat)
-                cboDisplayDateFormat.Text = PresentationPro.Defaults.TaskDefaults.ShortDateFormat
+                cboDisplayDateFormat.Text = Globals.PresentationPro.Defaults.TaskDefaults.ShortDateFormat
         End Select
     End Sub
 
@@ -75,9 +75,9 @@ Partial Public Class TaskToolsUC
     Public Sub MoveMainButton()
         ' Places the button 5 scaled pixels below the styles container. When scaled, a further 10
         ' unscaled pixels are added.
-        btnMake.Top = spltShapeStyles.Top + spltShapeStyles.Height + (5 * PresentationPro.ScalePct)
+        btnMake.Top = spltShapeStyles.Top + spltShapeStyles.Height + (5 * Globals.PresentationPro.ScalePct)
 
-        If PresentationPro.ScalePct <> 1 Then
+        If Globals.PresentationPro.ScalePct <> 1 Then
             btnMake.Top += 10
         End If
     End Sub
@@ -91,7 +91,7 @@ Partial Public Class TaskToolsUC
         ' unchanged. This includes an unknown task type or a width outside the NumericUpDown's
         ' range.
         Try
-            With PresentationPro.Defaults.Item(cboTaskType.Text)
+            With Globals.PresentationPro.Defaults.LegendDefaults(cboTaskType.Text)
 
                 lblFillColor.BackColor = System.Drawing.Color.FromArgb(.MainShapeARGB)
                 lblLeftShapeFillColor.BackColor = System.Drawing.Color.FromArgb(.LeftShapeARGB)
@@ -139,29 +139,29 @@ Partial Public Class TaskToolsUC
     Private Sub chkFollowTaskLegend_CheckedChanged(sender As Object, e As EventArgs) Handles chkFollowLegend.CheckedChanged
         If chkFollowLegend.Checked Then
             chkFollowLegend.Visible = True
-            chkFollowLegend.Top = 10 * PresentationPro.ScalePct
+            chkFollowLegend.Top = 10 * Globals.PresentationPro.ScalePct
             chkAddLegend.Visible = False
             tabShapeStyles.Visible = False
 
 
             If spltShapeStyles.Panel2Collapsed = False Then
-                spltShapeStyles.Height = 65 * PresentationPro.ScalePct
+                spltShapeStyles.Height = 65 * Globals.PresentationPro.ScalePct
             Else
                 ' While collapsed, only the stored expanded height changes. Expanding later opens
                 ' at 65 scaled pixels less the splitter distance and a 10-pixel margin.
-                shapeStylesSplitContainer.Panel2ExpandedHeight = (65 * PresentationPro.ScalePct - spltShapeStyles.SplitterDistance - (10 * PresentationPro.ScalePct))
+                shapeStylesSplitContainer.Panel2ExpandedHeight = (65 * Globals.PresentationPro.ScalePct - spltShapeStyles.SplitterDistance - (10 * Globals.PresentationPro.ScalePct))
             End If
 
         Else
             chkAddLegend.Visible = True
-            chkAddLegend.Top = chkFollowLegend.Top + 30 * PresentationPro.ScalePct
+            chkAddLegend.Top = chkFollowLegend.Top + 30 * Globals.PresentationPro.ScalePct
             tabShapeStyles.Visible = True
-            tabShapeStyles.Top = chkAddLegend.Top + 30 * PresentationPro.ScalePct
+            tabShapeStyles.Top = chkAddLegend.Top + 30 * Globals.PresentationPro.ScalePct
 
             If spltShapeStyles.Panel2Collapsed = False Then
-                spltShapeStyles.Height += chkAddLegend.Height + 30 * PresentationPro.ScalePct + tabShapeStyles.Height
+                spltShapeStyles.Height += chkAddLegend.Height + 30 * Globals.PresentationPro.ScalePct + tabShapeStyles.Height
             Else
-                shapeStylesSplitContainer.Panel2ExpandedHeight += chkAddLegend.Height + 30 * PresentationPro.ScalePct + tabShapeStyles.Height - (spltShapeStyles.SplitterDistance + 10 * PresentationPro.ScalePct)
+                shapeStylesSplitContainer.Panel2ExpandedHeight += chkAddLegend.Height + 30 * Globals.PresentationPro.ScalePct + tabShapeStyles.Height - (spltShapeStyles.SplitterDistance + 10 * Globals.PresentationPro.ScalePct)
             End If
 
         End If
@@ -187,7 +187,7 @@ Partial Public Class TaskToolsUC
         End If
 
         Try
-            PresentationPro.Defaults.Item(cboTaskType.Text).IncludeOutline = radIncludeOutline.Checked
+            Globals.PresentationPro.Defaults.LegendDefaults(cboTaskType.Text).IncludeOutline = radIncludeOutline.Checked
         Catch ex As Exception
             'Couldn't save settings
         End Try
@@ -295,17 +295,17 @@ Partial Public Class TaskToolsUC
                 dtStart.Enabled = False
                 dtStart.Visible = False
                 lblStart.Visible = False
-                lblTaskFinish.Top -= 30 * PresentationPro.ScalePct
-                dtFinish.Top -= 30 * PresentationPro.ScalePct
-                lblTaskText.Top -= 30 * PresentationPro.ScalePct
-                txtTaskText.Top -= 30 * PresentationPro.ScalePct
-                panelManualEntry.Height -= 30 * PresentationPro.ScalePct
+                lblTaskFinish.Top -= 30 * Globals.PresentationPro.ScalePct
+                dtFinish.Top -= 30 * Globals.PresentationPro.ScalePct
+                lblTaskText.Top -= 30 * Globals.PresentationPro.ScalePct
+                txtTaskText.Top -= 30 * Globals.PresentationPro.ScalePct
+                panelManualEntry.Height -= 30 * Globals.PresentationPro.ScalePct
                 ' The alignment row and the basics container move only in manual entry mode; the
                 ' linked-mode layout is not shifted.
                 If radManuallyEntry.Checked = True Then
-                    lblBasicsTextAlignment.Top = panelManualEntry.Top + panelManualEntry.Height + (5 * PresentationPro.ScalePct)
-                    cboTextAlignment.Top = panelManualEntry.Top + panelManualEntry.Height + (5 * PresentationPro.ScalePct)
-                    basicsSplitContainer.AddPanel2Height(-30 * PresentationPro.ScalePct)
+                    lblBasicsTextAlignment.Top = panelManualEntry.Top + panelManualEntry.Height + (5 * Globals.PresentationPro.ScalePct)
+                    cboTextAlignment.Top = panelManualEntry.Top + panelManualEntry.Height + (5 * Globals.PresentationPro.ScalePct)
+                    basicsSplitContainer.AddPanel2Height(-30 * Globals.PresentationPro.ScalePct)
                 End If
                 lblTaskFinish.Text = "Milestone date:"
             End If
@@ -314,15 +314,15 @@ Partial Public Class TaskToolsUC
                 dtStart.Enabled = True
                 dtStart.Visible = True
                 lblStart.Visible = True
-                lblTaskFinish.Top += 30 * PresentationPro.ScalePct
-                dtFinish.Top += 30 * PresentationPro.ScalePct
-                lblTaskText.Top += 30 * PresentationPro.ScalePct
-                txtTaskText.Top += 30 * PresentationPro.ScalePct
-                panelManualEntry.Height += 30 * PresentationPro.ScalePct
+                lblTaskFinish.Top += 30 * Globals.PresentationPro.ScalePct
+                dtFinish.Top += 30 * Globals.PresentationPro.ScalePct
+                lblTaskText.Top += 30 * Globals.PresentationPro.ScalePct
+                txtTaskText.Top += 30 * Globals.PresentationPro.ScalePct
+                panelManualEntry.Height += 30 * Globals.PresentationPro.ScalePct
                 If radManuallyEntry.Checked = True Then
-                    lblBasicsTextAlignment.Top = panelManualEntry.Top + panelManualEntry.Height + (5 * PresentationPro.ScalePct)
-                    cboTextAlignment.Top = panelManualEntry.Top + panelManualEntry.Height + (5 * PresentationPro.ScalePct)
-                    basicsSplitContainer.AddPanel2Height(30 * PresentationPro.ScalePct)
+                    lblBasicsTextAlignment.Top = panelManualEntry.Top + panelManualEntry.Height + (5 * Globals.PresentationPro.ScalePct)
+                    cboTextAlignment.Top = panelManualEntry.Top + panelManualEntry.Height + (5 * Globals.PresentationPro.ScalePct)
+                    basicsSplitContainer.AddPanel2Height(30 * Globals.PresentationPro.ScalePct)
                 End If
                 lblTaskFinish.Text = "Finish date:"
             End If
@@ -336,17 +336,17 @@ Partial Public Class TaskToolsUC
             ' the right size; an open panel resizes now. Both directions move by the group height
             ' plus 20 scaled pixels, so the two branches must stay symmetric.
             If spltDisplayType.Panel2Collapsed = True Then
-                displaySplitContainer.Panel2ExpandedHeight -= grpGanttOptions.Height + 20 * PresentationPro.ScalePct
+                displaySplitContainer.Panel2ExpandedHeight -= grpGanttOptions.Height + 20 * Globals.PresentationPro.ScalePct
             Else
-                displaySplitContainer.AddPanel2Height(-1 * (grpGanttOptions.Height + 20 * PresentationPro.ScalePct))
+                displaySplitContainer.AddPanel2Height(-1 * (grpGanttOptions.Height + 20 * Globals.PresentationPro.ScalePct))
             End If
 
         Else
             grpGanttOptions.Visible = True
             If spltDisplayType.Panel2Collapsed = True Then
-                displaySplitContainer.Panel2ExpandedHeight += grpGanttOptions.Height + 20 * PresentationPro.ScalePct
+                displaySplitContainer.Panel2ExpandedHeight += grpGanttOptions.Height + 20 * Globals.PresentationPro.ScalePct
             Else
-                displaySplitContainer.AddPanel2Height(grpGanttOptions.Height + 20 * PresentationPro.ScalePct)
+                displaySplitContainer.AddPanel2Height(grpGanttOptions.Height + 20 * Globals.PresentationPro.ScalePct)
             End If
 
         End If
@@ -365,9 +365,9 @@ Partial Public Class TaskToolsUC
         If spltShapeStyles.Panel2Collapsed = False And firstTimeOpening = False Then
             Try
                 ' For example, at scale 1 a 300-pixel container stores 300 - 25 - 10 = 265.
-                shapeStylesSplitContainer.Panel2ExpandedHeight = spltShapeStyles.Height - (25 * PresentationPro.ScalePct)
-                If PresentationPro.ScalePct = 1 Then
-                    shapeStylesSplitContainer.Panel2ExpandedHeight -= 10 * PresentationPro.ScalePct
+                shapeStylesSplitContainer.Panel2ExpandedHeight = spltShapeStyles.Height - (25 * Globals.PresentationPro.ScalePct)
+                If Globals.PresentationPro.ScalePct = 1 Then
+                    shapeStylesSplitContainer.Panel2ExpandedHeight -= 10 * Globals.PresentationPro.ScalePct
                 End If
             Catch ex As Exception
             End Try
@@ -399,17 +399,17 @@ Partial Public Class TaskToolsUC
                 btnSelectRightShapeColor.Visible = True
 
                 If spltShapeFill.Panel2Collapsed = False Then
-                    shapeFillSplitContainer.AddPanel2Height(60 * PresentationPro.ScalePct)
-                    tabShapeStyles.Height += 60 * PresentationPro.ScalePct
+                    shapeFillSplitContainer.AddPanel2Height(60 * Globals.PresentationPro.ScalePct)
+                    tabShapeStyles.Height += 60 * Globals.PresentationPro.ScalePct
                     If chkFollowLegend.Checked = False Then
                         If spltShapeStyles.Panel2Collapsed = True Then
-                            shapeStylesSplitContainer.Panel2ExpandedHeight += 60 * PresentationPro.ScalePct
+                            shapeStylesSplitContainer.Panel2ExpandedHeight += 60 * Globals.PresentationPro.ScalePct
                         Else
-                            shapeStylesSplitContainer.AddPanel2Height(60 * PresentationPro.ScalePct)
+                            shapeStylesSplitContainer.AddPanel2Height(60 * Globals.PresentationPro.ScalePct)
                         End If
                     End If
                 Else
-                    shapeFillSplitContainer.Panel2ExpandedHeight += 60 * PresentationPro.ScalePct
+                    shapeFillSplitContainer.Panel2ExpandedHeight += 60 * Globals.PresentationPro.ScalePct
                 End If
             End If
         ElseIf InStr(taskShapeStyle.ToLower, "w/bar") <> 0 Or (taskShapeStyle = "" And firstTimeOpening = True) Then
@@ -421,11 +421,11 @@ Partial Public Class TaskToolsUC
             btnSelectRightShapeColor.Visible = False
 
             If spltShapeFill.Panel2Collapsed = False Then
-                shapeFillSplitContainer.AddPanel2Height(-60 * PresentationPro.ScalePct)
-                tabShapeStyles.Height -= 60 * PresentationPro.ScalePct
-                shapeStylesSplitContainer.AddPanel2Height(-60 * PresentationPro.ScalePct)
+                shapeFillSplitContainer.AddPanel2Height(-60 * Globals.PresentationPro.ScalePct)
+                tabShapeStyles.Height -= 60 * Globals.PresentationPro.ScalePct
+                shapeStylesSplitContainer.AddPanel2Height(-60 * Globals.PresentationPro.ScalePct)
             Else
-                shapeFillSplitContainer.Panel2ExpandedHeight -= 60 * PresentationPro.ScalePct
+                shapeFillSplitContainer.Panel2ExpandedHeight -= 60 * Globals.PresentationPro.ScalePct
             End If
         End If
         ' Recorded after resizing so the next change compares against this choice.
@@ -445,7 +445,7 @@ Partial Public Class TaskToolsUC
         If InputIsOkay() = True Then
 
             ' Groups every shape made below into a single PowerPoint undo step.
-            PresentationPro.PPTApp.StartNewUndoEntry()
+            Globals.PresentationPro.PPTApp.StartNewUndoEntry()
 
             If _existingTask Is Nothing Then
                 If radManuallyEntry.Checked = True Then

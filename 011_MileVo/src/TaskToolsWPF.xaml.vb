@@ -99,7 +99,7 @@ Public Class TaskToolsWPF
         End If
 
         cboGanttLineStyle.Text = sets.GanttLineStyle
-        cpGanttLineColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(sets.GanttLineColorARGB)
+        cpGanttLineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(sets.GanttLineColorARGB)
         numGanttLineWeight.Value = CDbl(sets.GanttLineWidth)
         chkAddAddtionalGanttText.IsChecked = False
         cboAdditionGanttTextMSPField.Text = "Duration"
@@ -212,19 +212,19 @@ Public Class TaskToolsWPF
             Else
                 radSolidFill.IsChecked = True
             End If
-            cpLeftShapeFillColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(legendDefaults.LeftShapeARGB)
-            cpMainShapeFillColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(legendDefaults.MainShapeARGB)
-            cpRightShapeFillColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(legendDefaults.RightShapeARGB)
+            cpLeftShapeFillColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(legendDefaults.LeftShapeARGB)
+            cpMainShapeFillColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(legendDefaults.MainShapeARGB)
+            cpRightShapeFillColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(legendDefaults.RightShapeARGB)
             If legendDefaults.IncludeOutline = True Then
                 radIncludeOutline.IsChecked = True
             Else
                 radNotOutline.IsChecked = True
             End If
-            cpOutlineColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(legendDefaults.OutlineColorARGB)
+            cpOutlineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(legendDefaults.OutlineColorARGB)
             numOutlineWeight.Value = CDbl(legendDefaults.OutlineWidth)
             chkAddBevel.IsChecked = legendDefaults.TopBevel
             chkAddShadow.IsChecked = legendDefaults.shadow
-            cpFontColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(legendDefaults.FontColorARGB)
+            cpFontColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(legendDefaults.FontColorARGB)
             cboFontSize.Text = legendDefaults.FontSize
             chkFontBold.IsChecked = legendDefaults.FontBold
             chkFontItalic.IsChecked = legendDefaults.FontItalic
@@ -284,12 +284,12 @@ Public Class TaskToolsWPF
                 radSolidFill.IsChecked = True
             End If
 
-            cpLeftShapeFillColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(shpStyles.LeftShapeFillColorRGB)
-            cpMainShapeFillColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(shpStyles.FillColorRGB)
-            cpRightShapeFillColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(shpStyles.RightShapeFillColorRGB)
+            cpLeftShapeFillColor.CurrentColor = ColorUtilities.RGBtoSSIColor(shpStyles.LeftShapeFillColorRGB)
+            cpMainShapeFillColor.CurrentColor = ColorUtilities.RGBtoSSIColor(shpStyles.FillColorRGB)
+            cpRightShapeFillColor.CurrentColor = ColorUtilities.RGBtoSSIColor(shpStyles.RightShapeFillColorRGB)
             If shpStyles.HasOutline = True Then
                 radIncludeOutline.IsChecked = True
-                cpOutlineColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(shpStyles.OutlineColorRGB)
+                cpOutlineColor.CurrentColor = ColorUtilities.RGBtoSSIColor(shpStyles.OutlineColorRGB)
                 numOutlineWeight.Value = CDbl(shpStyles.ShapeOutlineWeight)
             Else
                 radNotOutline.IsChecked = True
@@ -331,7 +331,7 @@ Public Class TaskToolsWPF
             radDisplayGantt.IsChecked = True
             Try
                 cboGanttLineStyle.Text = GanttFormatter.GetGanttLineDashStyle(Task.GetTaskGanttLineShp(_existingTask))
-                cpGanttLineColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(Task.GetTaskGanttLineShp(_existingTask).Line.ForeColor.RGB)
+                cpGanttLineColor.CurrentColor = ColorUtilities.RGBtoSSIColor(Task.GetTaskGanttLineShp(_existingTask).Line.ForeColor.RGB)
             Catch ex As Exception
 
             End Try
@@ -452,19 +452,19 @@ Public Class TaskToolsWPF
             Else
                 radSolidFill.IsChecked = True
             End If
-            cpLeftShapeFillColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(.LeftShapeFillColorRGB)
-            cpMainShapeFillColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(.FillColorRGB)
-            cpRightShapeFillColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(.RightShapeFillColorRGB)
+            cpLeftShapeFillColor.CurrentColor = ColorUtilities.RGBtoSSIColor(.LeftShapeFillColorRGB)
+            cpMainShapeFillColor.CurrentColor = ColorUtilities.RGBtoSSIColor(.FillColorRGB)
+            cpRightShapeFillColor.CurrentColor = ColorUtilities.RGBtoSSIColor(.RightShapeFillColorRGB)
             If .HasOutline = True Then
                 radIncludeOutline.IsChecked = True
             Else
                 radNotOutline.IsChecked = True
             End If
-            cpOutlineColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(.OutlineColorRGB)
+            cpOutlineColor.CurrentColor = ColorUtilities.RGBtoSSIColor(.OutlineColorRGB)
             numOutlineWeight.Value = CDbl(.ShapeOutlineWeight)
             chkAddBevel.IsChecked = .TopBevel
             chkAddShadow.IsChecked = .Shadow
-            cpFontColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(.FontColorRGB)
+            cpFontColor.CurrentColor = ColorUtilities.RGBtoSSIColor(.FontColorRGB)
             cboFontSize.Text = .FontSize
             chkFontBold.IsChecked = .FontBold
             chkFontItalic.IsChecked = .FontItalic
@@ -1586,7 +1586,7 @@ Public Class TaskToolsWPF
 
         If _advOps IsNot Nothing Then
             advOptForm.chkAddProgressBar.Checked = _advOps.HasProgressBar
-            advOptForm.cpProgressBarColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(_advOps.ProgressBarRGB)
+            advOptForm.cpProgressBarColor.CurrentColor = ColorUtilities.RGBtoSSIColor(_advOps.ProgressBarRGB)
             advOptForm.cboProgressBarPosition.Text = _advOps.ProgressBarPosition
             advOptForm.cboPctCompleteTextAlignment.Text = _advOps.PctCompleteTextAlignment
             advOptForm.chkAutoCalcPctComplete.Checked = _advOps.AutoCalcPctCpt
@@ -1600,14 +1600,14 @@ Public Class TaskToolsWPF
             advOptForm.dtRefTaskFinish.Value = _advOps.OtherRefTaskFinish
             advOptForm.cboRefTaskShapeStyle.Text = _advOps.OtherRefTaskShapeStyle
             advOptForm.numUpDownRefTaskRelSize.Value = _advOps.OtherRefTaskRelativeSizePercentage
-            advOptForm.cpRefTaskColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(_advOps.OtherRefTaskShapeColorRGB)
+            advOptForm.cpRefTaskColor.CurrentColor = ColorUtilities.RGBtoSSIColor(_advOps.OtherRefTaskShapeColorRGB)
             advOptForm.txtRefTaskText.Text = _advOps.OtherRefTaskText
             advOptForm.cboRefTaskTextAlignment.Text = _advOps.OtherRefTaskTextAlignment
 
             advOptForm.dtRefMSDate.Value = _advOps.OtherRefMSDate
             advOptForm.cboRefMSShapeStyle.Text = _advOps.OtherRefMSShapeStyle
             advOptForm.numUpDownRefMSRelSize.Value = _advOps.OtherRefMSRelativeSizePercentage
-            advOptForm.cpRefMSColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(_advOps.OtherRefMSShapeColorRGB)
+            advOptForm.cpRefMSColor.CurrentColor = ColorUtilities.RGBtoSSIColor(_advOps.OtherRefMSShapeColorRGB)
             advOptForm.txtRefMSText.Text = _advOps.OtherRefMSText
             advOptForm.cboRefMSTextAlignment.Text = _advOps.OtherRefMSTextAlignment
             advOptForm.chkAddRefMSConnectingLine.Checked = _advOps.HasOtherRefMSConnector

@@ -40,7 +40,7 @@ Public Class TaskTypeOverrider
     ''' </summary>
     Public Shared Sub OverrideTaskShapeType(s As PowerPoint.Shape, overridingType As String, matchLegend As Boolean)
         If s Is Nothing Then Return
-        If Not (Task.ShapeIsBRASATECTaskShape(s) And Task.TaskShapeIsEditable(s)) Then Return
+        If Not (Task.ShapeIsSSITaskShape(s) And Task.TaskShapeIsEditable(s)) Then Return
 
         If matchLegend = True Then
             ' Text formatting is captured before restyling and reapplied as the last step.

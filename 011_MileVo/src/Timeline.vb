@@ -1155,11 +1155,11 @@ Public Class Timeline
         ' Frequencies not listed here keep every gridline.
         Select Case _gridlineFrequency
 
-            Case GridlineFrequency.JanAprJulOct
+            Case GridlineFrequency.EveryQuarter
                 'remove all grid lines not in those months
                 RemoveGridlines(incrementrows, gridlines, New List(Of Integer) From {1, 4, 7, 10})
 
-            Case GridlineFrequency.StartMonthOf4thQuarter
+            Case GridlineFrequency.EveryHalfYear
                 ' Any "f" in the lower-cased quarter format selects the fiscal month set.
                 If Me._quarterFormat.ToLower.Contains("f") Then
                     'fiscal quarters need to start in October
@@ -1169,7 +1169,7 @@ Public Class Timeline
                     RemoveGridlines(incrementrows, gridlines, New List(Of Integer) From {1, 7})
 
                 End If
-            Case GridlineFrequency.StartMonthOfEachQuarter
+            Case GridlineFrequency.EveryYear
                 If Me._quarterFormat.ToLower.Contains("f") Then
                     'fiscal quarters need to start in October
                     RemoveGridlines(incrementrows, gridlines, New List(Of Integer) From {10})
@@ -1178,14 +1178,14 @@ Public Class Timeline
                     RemoveGridlines(incrementrows, gridlines, New List(Of Integer) From {1})
 
                 End If
-            Case GridlineFrequency.MontlyWeek1and3
+            Case GridlineFrequency.Every5Days
                 RemoveGridlinesLessThanMonthly(gridlines, 5)
-            Case GridlineFrequency.MonthlyWeek2and4
+            Case GridlineFrequency.Every7Days
                 RemoveGridlinesLessThanMonthly(gridlines, 7)
 
-            Case GridlineFrequency.Weekly1234
+            Case GridlineFrequency.Every3Hours
                 RemoveGridlinesLessThanMonthly(gridlines, 3)
-            Case GridlineFrequency.WeeklyAltWeeks
+            Case GridlineFrequency.Every6Hours
                 RemoveGridlinesLessThanMonthly(gridlines, 6)
             Case GridlineFrequency.EveryMonth
                 RemoveGridlinesLessThanMonthly(gridlines, 12)
@@ -1811,7 +1811,7 @@ Public Class Timeline
         If shp.Fill.ForeColor.RGB <> color Then contrastingShades = True
     End Sub
     Public Shared Function GetDefaultTimelineShapeStyles() As ShapeStyles
-        Dim TL As LegendDefaultSettings = Globals.PresentationPro.Defaults.Item("Timeline")
+        Dim TL As LegendDefaultSettings = Globals.PresentationPro.Defaults.LegendDefaults("Timeline")
         ' Reads the saved settings from the registry on each call. Colours are stored as ARGB and
         ' converted to RGB.
         TL.GetRegistryKeyValues()
@@ -1838,7 +1838,7 @@ Public Class Timeline
                 newTimeline = New Timeline(Start, Finish, def.LeftMargin * 72, def.RightMargin * 72, def.TopMargin * 72, _
                                            def.IncrementHeight * 72, def.AddYearLabels, "Daily & Hourly", def.ContrastingShades, _
                                            def.QuarterFormat, def.MonthFormat, def.DayFormat, def.HourFormat, _
-                                           def.AddVerticalGrid, def.VerticalGridHeight, GetRecommendedGridlineFrequency(FentaLin.Timeline.TimelineFormat.DailyHourly), _
+                                           def.AddVerticalGrid, def.VerticalGridHeight, GetRecommendedGridlineFrequency(FentaLin.Timeline.TimelineFormat.DailyAndHourly), _
                                            ColorUtilities.ARGBToRGB(def.GridColorARGB), GetExistingTimelineLegendShapeStyles())
 
 
@@ -1847,7 +1847,7 @@ Public Class Timeline
                 newTimeline = New Timeline(Start, Finish, def.LeftMargin * 72, def.RightMargin * 72, def.TopMargin * 72, _
                                            def.IncrementHeight * 72, def.AddYearLabels, "Monthly & Daily", def.ContrastingShades, _
                                            def.QuarterFormat, def.MonthFormat, def.DayFormat, def.HourFormat, def.AddVerticalGrid, _
-                                           def.VerticalGridHeight, GetRecommendedGridlineFrequency(FentaLin.Timeline.TimelineFormat.MonthlyDaily), ColorUtilities.ARGBToRGB(def.GridColorARGB), GetExistingTimelineLegendShapeStyles())
+                                           def.VerticalGridHeight, GetRecommendedGridlineFrequency(FentaLin.Timeline.TimelineFormat.MonthlyAndDaily), ColorUtilities.ARGBToRGB(def.GridColorARGB), GetExistingTimelineLegendShapeStyles())
 
 
             Case DateDiff(DateInterval.Month, Start, Finish) <= 24 And DateDiff(DateInterval.Month, Start, Finish) <= 24
@@ -1873,7 +1873,7 @@ Public Class Timeline
                 newTimeline = New Timeline(Start, Finish, def.LeftMargin * 72, def.RightMargin * 72, def.TopMargin * 72, _
                                            def.IncrementHeight * 72, def.AddYearLabels, "Quarterly & Monthly", def.ContrastingShades, _
                                            def.QuarterFormat, def.MonthFormat, def.DayFormat, def.HourFormat, _
-                                           def.AddVerticalGrid, def.VerticalGridHeight, GetRecommendedGridlineFrequency(FentaLin.Timeline.TimelineFormat.QuarterlyMonthly), _
+                                           def.AddVerticalGrid, def.VerticalGridHeight, GetRecommendedGridlineFrequency(FentaLin.Timeline.TimelineFormat.QuarterlyAndMonthly), _
                                            ColorUtilities.ARGBToRGB(def.GridColorARGB), GetExistingTimelineLegendShapeStyles())
 
 
@@ -2206,15 +2206,15 @@ Public Class Timeline
             Case "hourly"
                 Return FentaLin.Timeline.TimelineFormat.Hourly
             Case "daily & hourly"
-                Return FentaLin.Timeline.TimelineFormat.DailyHourly
+                Return FentaLin.Timeline.TimelineFormat.DailyAndHourly
             Case "daily"
                 Return FentaLin.Timeline.TimelineFormat.Daily
             Case "monthly & daily"
-                Return FentaLin.Timeline.TimelineFormat.MonthlyDaily
+                Return FentaLin.Timeline.TimelineFormat.MonthlyAndDaily
             Case "monthly"
                 Return FentaLin.Timeline.TimelineFormat.Monthly
             Case "quarterly & monthly"
-                Return FentaLin.Timeline.TimelineFormat.QuarterlyMonthly
+                Return FentaLin.Timeline.TimelineFormat.QuarterlyAndMonthly
             Case "quarterly"
                 Return FentaLin.Timeline.TimelineFormat.Quarterly
             Case "yearly"
@@ -2233,7 +2233,7 @@ Public Class Timeline
             End If
 
         Next
-        Return GridlineFrequency.Monthly
+        Return GridlineFrequency.EveryMonth
     End Function
     Public Shared Function IsSavedGridlineFrequencyInList(ByVal box As System.Windows.Forms.ComboBox) As Boolean
         If box.Items.Contains(Globals.PresentationPro.Defaults.TimelineDefaults.GLFrequency.DescriptionAttr) Then
@@ -2259,21 +2259,21 @@ Public Class Timeline
     Public Shared Function GetGridlineFrequencyList(ByVal tlFormat As FentaLin.Timeline.TimelineFormat) As List(Of GridlineFrequency)
         Dim glList As New List(Of GridlineFrequency)
         Select Case tlFormat
-            Case FentaLin.Timeline.TimelineFormat.MonthlyDaily, FentaLin.Timeline.TimelineFormat.Daily
+            Case FentaLin.Timeline.TimelineFormat.MonthlyAndDaily, FentaLin.Timeline.TimelineFormat.Daily
                 ' Members of the narrower enums are added by number, so each maps to the
                 ' GridlineFrequency member with the same underlying value.
                 For Each freq As DailyGridlineFrequency In [Enum].GetValues(GetType(DailyGridlineFrequency))
                     glList.Add(freq)
                 Next
 
-            Case FentaLin.Timeline.TimelineFormat.DailyHourly, FentaLin.Timeline.TimelineFormat.Hourly
+            Case FentaLin.Timeline.TimelineFormat.DailyAndHourly, FentaLin.Timeline.TimelineFormat.Hourly
                 For Each freq As HourlyGridlineFrequency In [Enum].GetValues(GetType(HourlyGridlineFrequency))
 
                     glList.Add(freq)
 
                 Next
 
-            Case FentaLin.Timeline.TimelineFormat.QuarterlyMonthly, FentaLin.Timeline.TimelineFormat.Monthly
+            Case FentaLin.Timeline.TimelineFormat.QuarterlyAndMonthly, FentaLin.Timeline.TimelineFormat.Monthly
                 For Each freq As MonthlyGridlineFrequency In [Enum].GetValues(GetType(MonthlyGridlineFrequency))
 
                     glList.Add(freq)
@@ -2286,7 +2286,7 @@ Public Class Timeline
 
                 Next
             Case FentaLin.Timeline.TimelineFormat.Yearly
-                glList.Add(GridlineFrequency.StartMonthOfEachQuarter)
+                glList.Add(GridlineFrequency.EveryYear)
 
         End Select
         Return glList
@@ -2305,16 +2305,16 @@ Public Class Timeline
     Private Shared Function GetDefaultGridlineFrequency(ByVal tlFormat As FentaLin.Timeline.TimelineFormat) As GridlineFrequency
 
         Select Case tlFormat
-            Case FentaLin.Timeline.TimelineFormat.MonthlyDaily, FentaLin.Timeline.TimelineFormat.Daily
+            Case FentaLin.Timeline.TimelineFormat.MonthlyAndDaily, FentaLin.Timeline.TimelineFormat.Daily
                 Return GridlineFrequency.EveryDay
-            Case FentaLin.Timeline.TimelineFormat.DailyHourly, FentaLin.Timeline.TimelineFormat.Hourly
-                Return GridlineFrequency.Daily
-            Case FentaLin.Timeline.TimelineFormat.QuarterlyMonthly, FentaLin.Timeline.TimelineFormat.Monthly
-                Return GridlineFrequency.Monthly
+            Case FentaLin.Timeline.TimelineFormat.DailyAndHourly, FentaLin.Timeline.TimelineFormat.Hourly
+                Return GridlineFrequency.EveryDay
+            Case FentaLin.Timeline.TimelineFormat.QuarterlyAndMonthly, FentaLin.Timeline.TimelineFormat.Monthly
+                Return GridlineFrequency.EveryMonth
             Case FentaLin.Timeline.TimelineFormat.Quarterly
-                Return GridlineFrequency.JanAprJulOct
+                Return GridlineFrequency.EveryQuarter
             Case FentaLin.Timeline.TimelineFormat.Yearly
-                Return GridlineFrequency.StartMonthOfEachQuarter
+                Return GridlineFrequency.EveryYear
         End Select
 
     End Function

@@ -196,7 +196,7 @@ Public Class TimelineToolsUC
         Dim timeVerticalGrid As Boolean = chkAddVerticalGrid.Checked
         ' Passed as text because it may be a phrase such as "page height" rather than a number.
         Dim timeVerticalGridHeight As String = cboGridHeight.Text
-        Dim timeVertGridFrequency As Timeline.GridlineFrequency = Timeline.GridlineFrequency.AllGridlines
+        Dim timeVertGridFrequency As FentaLin.Timeline.GridlineFrequency = FentaLin.Timeline.GridlineFrequency.EveryHour
         ' The picker colour is held as ARGB, but the timeline is given RGB.
         Dim timeVertGridColor As Integer = ColorUtilities.ARGBToRGB(lblGridLineColor.BackColor.ToArgb)
         Dim newTimeline As New Timeline(DateS, DateF, timeLeft, timeRight, timeTop, timeIncHeight, timeYearLabels,

@@ -14,7 +14,7 @@ Public Class TimelineToolsWPF
 
     Private Sub UserControl_Loaded(sender As Object, e As RoutedEventArgs)
         _ttUtilities = New TimelineToolsUtilities
-        PopulateTimelineToolsComboBoxes()
+        PopulateComboBoxes()
     End Sub
 
     Private Sub PopulateComboBoxes() Implements ITaskPane.PopulateComboBoxes
@@ -55,19 +55,19 @@ Public Class TimelineToolsWPF
             Me.cboIncrementHeight.Text = .IncrementHeight
 
             Me.chkAddGrid.IsChecked = .AddVerticalGrid
-            Me.cpGridColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.GridColorARGB)
+            Me.cpGridColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(.GridColorARGB)
 
             Me.chkUseContrastingShades.IsChecked = .ContrastingShades
         End With
 
-        With Globals.PresentationPro.Defaults.Item("Timeline")
+        With Globals.PresentationPro.Defaults.LegendDefaults("Timeline")
             If .GradientFill = True Then
                 Me.radGradientFill.IsChecked = True
             Else
                 Me.radSolidFill.IsChecked = True
             End If
 
-            Me.cpFillColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.MainShapeARGB)
+            Me.cpFillColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(.MainShapeARGB)
 
             If .IncludeOutline = True Then
                 Me.radIncludeOutline.IsChecked = True
@@ -75,12 +75,12 @@ Public Class TimelineToolsWPF
                 Me.radNotOutline.IsChecked = True
             End If
 
-            Me.cpOutlineColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.OutlineColorARGB)
+            Me.cpOutlineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(.OutlineColorARGB)
             Me.numOutlineWeight.Value = .OutlineWidth
             Me.chkAddBevel.IsChecked = .TopBevel
             Me.chkAddShadow.IsChecked = .shadow
 
-            Me.cpFontColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.FontColorARGB)
+            Me.cpFontColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(.FontColorARGB)
             Me.cboFontSize.Text = .FontSize
             Me.chkFontBold.IsChecked = .FontBold
             Me.chkFontItalic.IsChecked = .FontItalic
@@ -136,7 +136,7 @@ Public Class TimelineToolsWPF
                 ' The grid height is shown in inches to one decimal, the same unit InputIsOkay
                 ' checks against the slide height.
                 Me.cboGridHeight.Text = Math.Round(.VerticalGridHeight / 72, 1)
-                Me.cpGridColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(.GridLineColorRGB)
+                Me.cpGridColor.CurrentColor = ColorUtilities.RGBtoSSIColor(.GridLineColorRGB)
 
                 If .HasGradient = True Then
                     Me.radGradientFill.IsChecked = True
@@ -144,16 +144,16 @@ Public Class TimelineToolsWPF
                     Me.radSolidFill.IsChecked = True
                 End If
 
-                Me.cpFillColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(.FillColorRGB)
+                Me.cpFillColor.CurrentColor = ColorUtilities.RGBtoSSIColor(.FillColorRGB)
 
                 If .HasOutline = True Then Me.radIncludeOutline.IsChecked = True Else Me.radNotOutline.IsChecked = True
 
-                Me.cpOutlineColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(.OutlineColorRGB)
+                Me.cpOutlineColor.CurrentColor = ColorUtilities.RGBtoSSIColor(.OutlineColorRGB)
                 Me.numOutlineWeight.Value = .OutlineWeight
                 Me.chkAddBevel.IsChecked = .HasBevel
                 Me.chkAddShadow.IsChecked = .HasShadow
 
-                Me.cpFontColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(.FontColorRGB)
+                Me.cpFontColor.CurrentColor = ColorUtilities.RGBtoSSIColor(.FontColorRGB)
                 Me.cboFontSize.Text = .FontSize
                 Me.chkFontBold.IsChecked = .FontBold
                 Me.chkFontItalic.IsChecked = .FontItalic

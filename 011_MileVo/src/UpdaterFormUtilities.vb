@@ -428,7 +428,7 @@ Public Class UpdaterFormUtilities
     ''' </summary>
     Private Sub AddNewLegendForUpdate(ByVal shp As PP.Shape)
         Dim legendType As String = GetTaskShapePrimaryType(shp)
-        If shp.Name.ToLower.Contains("ssi task shape") Then
+        If shp.Name.ToLower.Contains("brasatec task shape") Then
             If TaskShapesThatCantHaveLegends.Contains(GetTaskShapePrimaryType(shp), StringComparer.CurrentCultureIgnoreCase) = _
                     False Then
 

@@ -10,10 +10,10 @@ Public Class UpdatesFilePlacer
 		' Ordered by creation time, so the last entry is the newest folder; folder names are
 		' never compared.
 		Dim latestDirectory = directories.OrderBy(Function(dir) dir.CreationTime).Select(Function(dir) dir).LastOrDefault()
-		Dim latestFile = Path.Combine(latestDirectory.FullName, BRASATECFileHelper.MelreNiaProVSTOFileName)
+		Dim latestFile = Path.Combine(latestDirectory.FullName, SSIFileHelper.MelreNiaProVSTOFileName)
 		If File.Exists(latestFile) Then
 			' Overwrite is set, so any copy already in the install folder is replaced.
-			File.Copy(latestFile, Path.Combine(installDirectory, BRASATECFileHelper.MelreNiaProVSTOFileName), True)
+			File.Copy(latestFile, Path.Combine(installDirectory, SSIFileHelper.MelreNiaProVSTOFileName), True)
 			Return True
 		Else
 			' False means the newest folder has no such file and nothing was copied.

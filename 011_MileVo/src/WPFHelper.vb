@@ -21,21 +21,21 @@ Public Class WPFHelper
 		End If
 
 		' Palettes are added in a fixed order: Light1, Dark1, Light2, Dark2, then the accents.
-		Dim palette As CyraVik.WPF.Extended.BRASATECColorPalette = GetPaletteFromOfficeColor(oCurrentColorScheme.Colors(Microsoft.Office.Core.MsoThemeColorSchemeIndex.msoThemeLight1), CyraVik.WPF.Extended.LanviZoOffice.PaletteColorType.BackgroundDark)
+		Dim palette As CyraVik.WPF.Extended.BRASATECColorPalette = GetPaletteFromOfficeColor(oCurrentColorScheme.Colors(Microsoft.Office.Core.MsoThemeColorSchemeIndex.msoThemeLight1), CyraVik.WPF.Extended.LanviZoOffice.PaletteColorType.Light)
 		cp.Palettes.Add(palette)
 
-		palette = GetPaletteFromOfficeColor(oCurrentColorScheme.Colors(Microsoft.Office.Core.MsoThemeColorSchemeIndex.msoThemeDark1), CyraVik.WPF.Extended.LanviZoOffice.PaletteColorType.ForegroundLight)
+		palette = GetPaletteFromOfficeColor(oCurrentColorScheme.Colors(Microsoft.Office.Core.MsoThemeColorSchemeIndex.msoThemeDark1), CyraVik.WPF.Extended.LanviZoOffice.PaletteColorType.Dark)
 		cp.Palettes.Add(palette)
 
-		palette = GetPaletteFromOfficeColor(oCurrentColorScheme.Colors(Microsoft.Office.Core.MsoThemeColorSchemeIndex.msoThemeLight2), CyraVik.WPF.Extended.LanviZoOffice.PaletteColorType.BackgroundDark)
+		palette = GetPaletteFromOfficeColor(oCurrentColorScheme.Colors(Microsoft.Office.Core.MsoThemeColorSchemeIndex.msoThemeLight2), CyraVik.WPF.Extended.LanviZoOffice.PaletteColorType.Light)
 		cp.Palettes.Add(palette)
 
-		palette = GetPaletteFromOfficeColor(oCurrentColorScheme.Colors(Microsoft.Office.Core.MsoThemeColorSchemeIndex.msoThemeDark2), CyraVik.WPF.Extended.LanviZoOffice.PaletteColorType.ForegroundLight)
+		palette = GetPaletteFromOfficeColor(oCurrentColorScheme.Colors(Microsoft.Office.Core.MsoThemeColorSchemeIndex.msoThemeDark2), CyraVik.WPF.Extended.LanviZoOffice.PaletteColorType.Dark)
 		cp.Palettes.Add(palette)
 
 		' Scheme indexes 5 to 10 are the six accent colors, Accent1 through Accent6.
 		For i As Integer = 5 To 10
-			palette = GetPaletteFromOfficeColor(oCurrentColorScheme.Colors(i), CyraVik.WPF.Extended.LanviZoOffice.PaletteColorType.Accent)
+			palette = GetPaletteFromOfficeColor(oCurrentColorScheme.Colors(i), CyraVik.WPF.Extended.LanviZoOffice.PaletteColorType.Generic)
 			cp.Palettes.Add(palette)
 		Next
 	End Sub

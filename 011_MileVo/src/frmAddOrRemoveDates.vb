@@ -125,7 +125,7 @@ Public Class frmAddOrRemoveDates
                     If Not Task.TaskShapesThatArentTasks.Contains(Task.GetTaskShapePrimaryType(ss_currentShape), StringComparer.CurrentCultureIgnoreCase) Then
                         foundTask = True
                     Else
-                        If (Task.GetTaskShapePrimaryType(ss_currentShape).ToLower.Contains("gantt text") Or (Task.ShapeIsBRASATECReferenceShape(ss_currentShape))) Then
+                        If (Task.GetTaskShapePrimaryType(ss_currentShape).ToLower.Contains("gantt text") Or (Task.ShapeIsSSIReferenceShape(ss_currentShape))) Then
                             foundTask = True
                         End If
                     End If

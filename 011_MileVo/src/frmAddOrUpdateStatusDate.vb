@@ -32,7 +32,7 @@ Public Class frmAddOrUpdateStatusDate
                             cboStatusLineStyle.Text = "Dashed"
                     End Select
 
-                    cpStatusLineColor.CurrentColor = ColorUtilities.RGBtoBRASATECColor(sld.Line.ForeColor.RGB)
+                    cpStatusLineColor.CurrentColor = ColorUtilities.RGBtoSSIColor(sld.Line.ForeColor.RGB)
 
                     Exit For
                 End If
@@ -50,7 +50,7 @@ Public Class frmAddOrUpdateStatusDate
                 ' NumericUpDown throws if the value is outside its 0.25 to 6 range, so the saved
                 ' weight must fall within it.
                 numLineWidth.Value = .LineWeight
-                cpStatusLineColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.LineColorARGB)
+                cpStatusLineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(.LineColorARGB)
             End With
 
             If MSPUtilities.ProjectIsOpen Then

@@ -126,7 +126,7 @@ Public Class frmAdvancedMSPImport
         cboGanttLineStyle.Text = ganttDefaults.GanttLineStyle
         ' The allowed range is 0.25 to 6, in steps of 0.25.
         numGanttLineWidth.Value = CDec(ganttDefaults.GanttLineWidth)
-        cpGanttLineColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(ganttDefaults.GanttLineColorARGB)
+        cpGanttLineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(ganttDefaults.GanttLineColorARGB)
         ganttDefaults = Nothing
 
         'Global settings

@@ -276,7 +276,7 @@ Public Class frmAdvancedTaskOptionsMSPLink
     ''' Re-validates a combo box on every text change, including typed text that is not one of its
     ''' items.
     ''' </summary>
-    Private Sub cbos_TextChanged(sender As Object, e As EventArgs) Handles cboBaselineRefMSShapeStyle.TextChanged, cboOtherRefMSShapeStyle.TextChanged, cboDeadlineRefMSShapeStyle.TextChanged, cboOtherRefMSTextAlignment.TextChanged, cboDeadlineRefMSTextAlignment.TextChanged, cboBaselineRefMSTextAlignment.TextChanged, cboOtherRefTaskDateFields.TextChanged, cboProjectPctCompleteField.TextChanged, cboOtherRefTaskTextAlignment.TextChanged, cboOtherRefTaskShapeStyle.TextChanged, cboBaselineRefTaskTextAlignment.TextChanged, cboBaselineRefTaskShapeStyle.TextChanged, cboProgressBarPosition.TextChanged, cboPctCompleteTextAlignment.TextChanged
+    Private Sub cbos_TextChanged(sender As Object, e As EventArgs) Handles cboBaselineRefMSShapeStyle.TextChanged, cboOtherRefMSShapeStyle.TextChanged, cboDeadlineRefMSShapeStyle.TextChanged, cboOtherRefMSTextAlignment.TextChanged, cboDeadlineRefMSTextAlignment.TextChanged, cboBaselineRefMSTextAlignment.TextChanged, cboOtherRefTaskDateFields.TextChanged, cboOtherRefMSDateField.TextChanged, cboProjectPctCompleteField.TextChanged, cboOtherRefTaskTextAlignment.TextChanged, cboOtherRefTaskShapeStyle.TextChanged, cboBaselineRefTaskTextAlignment.TextChanged, cboBaselineRefTaskShapeStyle.TextChanged, cboProgressBarPosition.TextChanged, cboPctCompleteTextAlignment.TextChanged
         InputValidation.CheckComboBoxIsValidOption(CType(sender, ComboBox), True)
     End Sub
 #End Region

@@ -108,9 +108,9 @@ Public Class frmLegendDefualtOptions
             End If
 
 
-            Me.cpMainShapeFill.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.MainShapeARGB)
-            Me.cpLeftShapeFill.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.LeftShapeARGB)
-            Me.cpRightShapeFill.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.RightShapeARGB)
+            Me.cpMainShapeFill.CurrentColor = ColorUtilities.ARGBtoSSIColor(.MainShapeARGB)
+            Me.cpLeftShapeFill.CurrentColor = ColorUtilities.ARGBtoSSIColor(.LeftShapeARGB)
+            Me.cpRightShapeFill.CurrentColor = ColorUtilities.ARGBtoSSIColor(.RightShapeARGB)
 
 
             If .IncludeOutline = True Then
@@ -120,7 +120,7 @@ Public Class frmLegendDefualtOptions
             End If
 
 
-            Me.cpOutlineColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.OutlineColorARGB)
+            Me.cpOutlineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(.OutlineColorARGB)
 
             ' NumericUpDown.Value throws if a value lies outside Minimum and Maximum. Stored
             ' values must therefore stay within 0.25 to 6 for outline width, 0.1 to 1 for center
@@ -129,7 +129,7 @@ Public Class frmLegendDefualtOptions
             Me.chkAddTopBevel.Checked = .TopBevel
             Me.chkAddshadow.Checked = .shadow
             Me.cboTextAlignment.Text = .TextAlignment
-            Me.cpFontColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(.FontColorARGB)
+            Me.cpFontColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(.FontColorARGB)
 
             Me.cboFontSize.Text = (.FontSize)
             Me.chkBold.Checked = .FontBold

@@ -62,7 +62,7 @@ Public Class frmOldVersionConverterWizard
         ' exactly one.
         If Me.cboMatchField.Text = "Category + Unique ID" Then
             'browse for multiple project files
-            Dim prj() As String = CyraVik.Common.Application.MSPUtilities.BrowseForProjectFiles()
+            Dim prj() As String = MSPUtilities.BrowseForProjectFiles()
             For i = 0 To UBound(prj)
                 Me.lstPrjFiles.Items.Add(prj(i))
             Next

@@ -147,7 +147,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
         ' text has to match the descriptions the gridline frequency list was built with.
         Me.cboGridlineFrequency.Text = settings.GLFrequency.DescriptionAttr()
         'grid color picker
-        Me.cpGridColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.GridColorARGB)
+        Me.cpGridColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.GridColorARGB)
         Me.chkContrastingShades.Checked = settings.ContrastingShades
         settings = Nothing
     End Sub
@@ -164,7 +164,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
         End If
         Me.cboGanttLineStyle.Text = settings.GanttLineStyle
         'gantt line color picker
-        Me.cpGanttLineColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.GanttLineColorARGB)
+        Me.cpGanttLineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.GanttLineColorARGB)
         ' A NumericUpDown throws ArgumentOutOfRangeException when Value is set outside its
         ' Minimum..Maximum, so a stored width, margin or height beyond the control's range stops
         ' the load here.
@@ -194,21 +194,21 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
             Me.radSwimlaneSolidFill.Checked = True
         End If
         'swimlane fill color picker
-        Me.cpSwimlaneFillColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.SwimlaneFillColorARGB)
+        Me.cpSwimlaneFillColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.SwimlaneFillColorARGB)
         If settings.Outline = True Then
             Me.radSwimlaneIncludeOutline.Checked = True
         Else
             Me.radSwimlaneNoOutline.Checked = True
         End If
         'swimlane outline color picker
-        Me.cpSwimlaneOutlineColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.OutlineColorARGB)
+        Me.cpSwimlaneOutlineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.OutlineColorARGB)
         ' A stored outline width outside this control's range throws, as it does for the task
         ' numeric fields.
         Me.nudSwimlaneOutlineWidth.Value = settings.OutlineWidth
         Me.chkSwimlaneAddTopBevel.Checked = settings.Bevel
         Me.chkSwimlaneAddshadow.Checked = settings.shadow
         'swimlane font color picker
-        Me.cpSwimlaneFontColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.FontColorARGB)
+        Me.cpSwimlaneFontColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.FontColorARGB)
         Me.cboSwimlaneFontSize.Text = settings.FontSize
         Me.chkSwimlaneBoldFont.Checked = settings.FontBold
         Me.chkSwimlaneItalicFont.Checked = settings.FontItalic
@@ -219,7 +219,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
     Private Sub LoadProgressBarDefaults()
         Dim settings As ProgressbarDefaultSettings = Globals.PresentationPro.Defaults.ProgressBarDefaults
         'progress bar fill color picker
-        Me.cpProgressBarColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.ProgressBarFillColorARGB)
+        Me.cpProgressBarColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.ProgressBarFillColorARGB)
         Me.cboProgressBarPosition.Text = settings.Position
         Me.cboPctCompleteTextAlignment.Text = settings.TextAlignment
         settings = Nothing
@@ -233,7 +233,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
         ' numeric fields.
         Me.numBaselineRefTaskRelSize.Value = settings.RelativeSize
         'baseline reference task fill color picker
-        Me.cpBLRefTaskColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.FillColorARGB)
+        Me.cpBLRefTaskColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.FillColorARGB)
         Me.cboBaselineRefTaskTextAlignment.Text = settings.TextAlignment
         settings = Nothing
         'other reference task defaults
@@ -241,7 +241,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
         Me.cboOtherRefTaskShapeStyle.Text = settings.ShapeStyle
         Me.numOtherRefTaskRelSize.Value = settings.RelativeSize
         'other reference task fill color picker
-        Me.cpOtherRefTaskColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.FillColorARGB)
+        Me.cpOtherRefTaskColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.FillColorARGB)
         Me.cboOtherRefTaskTextAlignment.Text = settings.TextAlignment
         settings = Nothing
     End Sub
@@ -252,7 +252,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
         Me.cboBaselineRefMSShapeStyle.Text = settings.ShapeStyle
         Me.numBaselineRefMSRelSize.Value = settings.RelativeSize
         'baseline reference milestone fill color picker
-        Me.cpBLRefMSColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.FillColorARGB)
+        Me.cpBLRefMSColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.FillColorARGB)
         Me.cboBaselineRefMSTextAlignment.Text = settings.TextAlignment
         Me.chkAddBaselineRefMSConnectingLine.Checked = settings.AddConnectingLine
         settings = Nothing
@@ -261,7 +261,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
         Me.cboDeadlineRefMSShapeStyle.Text = settings.ShapeStyle
         Me.numDeadlineRefMSRelSize.Value = settings.RelativeSize
         'deadline reference milestone fill color picker
-        Me.cpDeadlineRefMSColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.FillColorARGB)
+        Me.cpDeadlineRefMSColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.FillColorARGB)
         Me.cboDeadlineRefMSTextAlignment.Text = settings.TextAlignment
         Me.chkAddDeadlineRefMSConnectingLine.Checked = settings.AddConnectingLine
         settings = Nothing
@@ -270,7 +270,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
         Me.cboOtherRefMSShapeStyle.Text = settings.ShapeStyle
         Me.numOtherRefMSRelSize.Value = settings.RelativeSize
         'other reference milestone fill color picker
-        Me.cpOtherRefMSColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.FillColorARGB)
+        Me.cpOtherRefMSColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.FillColorARGB)
         Me.cboOtherRefMSTextAlignment.Text = settings.TextAlignment
         Me.chkAddOtherRefMSConnectingLine.Checked = settings.AddConnectingLine
         settings = Nothing
@@ -280,7 +280,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
         Dim settings As StatusLineDefaultSettings = Globals.PresentationPro.Defaults.StatusLineDefaults
         Me.cboStatusLineStyle.Text = settings.LineStyle
         'status line color picker
-        Me.cpStatusLineColor.CurrentColor = ColorUtilities.ARGBtoBRASATECColor(settings.LineColorARGB)
+        Me.cpStatusLineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(settings.LineColorARGB)
         Me.numStatusLineWidth.Value = settings.LineWeight
         settings = Nothing
     End Sub

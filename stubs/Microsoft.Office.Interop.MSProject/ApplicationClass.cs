@@ -11,7 +11,7 @@ namespace Microsoft.Office.Interop.MSProject
 {
     [ComVisible(true)]
     [ProgId("MSProject.Application")]
-    public class ApplicationClass : Application
+    public partial class ApplicationClass : Application
     {
         static ApplicationClass current;
         static readonly List<ProjectClass> projects = new List<ProjectClass>();
@@ -75,6 +75,19 @@ namespace Microsoft.Office.Interop.MSProject
         public PjDateFormat DefaultDateFormat { get; set; } = PjDateFormat.pjDateDefault;
         public PjWeekday StartWeekOn { get; set; } = PjWeekday.pjSunday;
         public object StatusBar { get; set; } = false;
+        public string Caption { get; set; } = "Microsoft Project";
+        /// <summary>Progress through the date (as pj0to100Percent): 100% when finished by then, else the share of working time done.</summary>
+        public bool UpdateProject(object All, object UpdateDate, object Action)
+        {
+            if (active == null) return false;
+            var date = Convert.ToDateTime(UpdateDate ?? active.CurrentDate);
+            foreach (var t in (All is true ? active.TaskList : selection.Tasks).Where(t => !Convert.ToBoolean(t.Summary)))
+            {
+                DateTime s = Convert.ToDateTime(t.Start), f = Convert.ToDateTime(t.Finish);
+                t.PercentComplete = date <= s ? 0 : date >= f ? 100 : 100 * (int)DateDifference(s, date, null) / Math.Max(1, (int)DateDifference(s, f, null));
+            }
+            return true;
+        }
 
         static _EProjectApp2_WindowActivateEventHandler windowActivate;
         event _EProjectApp2_WindowActivateEventHandler _EProjectApp2_Event.WindowActivate { add => windowActivate += value; remove => windowActivate -= value; }
@@ -149,7 +162,7 @@ namespace Microsoft.Office.Interop.MSProject
         public bool FindEx(object Field, object Test, object Value, object Next, object MatchCase, object FieldID, object TestID)
         {
             if (active == null) return false;
-            var f = FieldID is PjField id ? id : FieldNameToFieldConstant(Convert.ToString(Field));
+            var f = FieldID is PjField id ? id : Field is PjField fc ? fc : FieldNameToFieldConstant(Convert.ToString(Field));
             var test = (Convert.ToString(Test) ?? "equals").ToLowerInvariant();
             var value = Convert.ToString(Value) ?? "";
             var cmp = MatchCase is true ? StringComparison.Ordinal : StringComparison.OrdinalIgnoreCase;

@@ -205,7 +205,7 @@ namespace Microsoft.Office.Interop.MSProject
         public object Cost8 { get => O(); set => S(value); }
         public object Cost9 { get => O(); set => S(value); }
         public object CostVariance { get => O(); set => S(value); }
-        public object Created { get => O(); set => S(value); }
+        public object Created { get => Values.ContainsKey(nameof(Created)) ? O() : Made; set => S(value); }
         public object Critical { get => O(); set => S(value); }
         public object Date1 { get => O(); set => S(value); }
         public object Date10 { get => O(); set => S(value); }
@@ -247,8 +247,8 @@ namespace Microsoft.Office.Interop.MSProject
         public string DurationText { get => T(); set => S(value); }
         public object DurationVariance { get => O(); set => S(value); }
         public object EAC { get => O(); set => S(value); }
-        public object EarlyFinish { get => O(); set => S(value); }
-        public object EarlyStart { get => O(); set => S(value); }
+        public object EarlyFinish { get => Values.ContainsKey(nameof(EarlyFinish)) ? O() : Finish; set => S(value); }
+        public object EarlyStart { get => Values.ContainsKey(nameof(EarlyStart)) ? O() : Start; set => S(value); }
         public PjEarnedValueMethod EarnedValueMethod { get => G<PjEarnedValueMethod>(); set => S(value); }
         public object EffortDriven { get => O(); set => S(value); }
         public object EnterpriseCost1 { get => O(); set => S(value); }
@@ -666,8 +666,8 @@ namespace Microsoft.Office.Interop.MSProject
         public object IsFinishValid { get => O(); set => S(value); }
         public object IsPublished { get => O(); set => S(value); }
         public object IsStartValid { get => O(); set => S(value); }
-        public object LateFinish { get => O(); set => S(value); }
-        public object LateStart { get => O(); set => S(value); }
+        public object LateFinish { get => Values.ContainsKey(nameof(LateFinish)) ? O() : Finish; set => S(value); }
+        public object LateStart { get => Values.ContainsKey(nameof(LateStart)) ? O() : Start; set => S(value); }
         public object LevelIndividualAssignments { get => O(); set => S(value); }
         public object LevelingCanSplit { get => O(); set => S(value); }
         public object LevelingDelay { get => O(); set => S(value); }
@@ -742,9 +742,9 @@ namespace Microsoft.Office.Interop.MSProject
         public object SPI { get => O(); set => S(value); }
         public object SV { get => O(); set => S(value); }
         public object SVPercent { get => O(); set => S(value); }
-        public object ScheduledDuration { get => O(); set => S(value); }
-        public object ScheduledFinish { get => O(); set => S(value); }
-        public object ScheduledStart { get => O(); set => S(value); }
+        public object ScheduledDuration { get => Values.ContainsKey(nameof(ScheduledDuration)) ? O() : Duration; set => S(value); }
+        public object ScheduledFinish { get => Values.ContainsKey(nameof(ScheduledFinish)) ? O() : Finish; set => S(value); }
+        public object ScheduledStart { get => Values.ContainsKey(nameof(ScheduledStart)) ? O() : Start; set => S(value); }
         public object Start { get => O(); set => S(value); }
         public object Start1 { get => O(); set => S(value); }
         public object Start10 { get => O(); set => S(value); }

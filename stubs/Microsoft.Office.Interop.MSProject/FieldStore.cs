@@ -48,8 +48,8 @@ namespace Microsoft.Office.Interop.MSProject
         static readonly Regex date = new Regex(@"(Start|Finish|Date|Deadline|Resume|Stop|Created|EarlierThan)\d*$"),
             duration = new Regex(@"(Duration\d*|Slack|StartVariance|FinishVariance|DurationVariance|Delay|Lag)$"),
             work = new Regex(@"Work\d*$|WorkVariance$"), percent = new Regex(@"Percent\w*Complete$"),
-            number = new Regex(@"(Cost\d*|CostVariance|Rate|CostPerUse|ACWP|BCWP|BCWS|EAC|VAC|CV|SV|Units|Number\d+|Priority)$"),
-            flag = new Regex(@"^(Critical|Milestone|Summary|Active|Manual|Estimated|Marked|Rollup|HideBar|ExternalTask|Recurring|EffortDriven|IsSubproject\w*|Overallocated|Path\w+|GroupBySummary|IgnoreResourceCalendar|Level\w+|Placeholder|IsPublished|ResumeValid|Confirmed|\w*Pending|UpdateNeeded|\w*Flag\d+|\w+Estimated)$");
+            number = new Regex(@"(CPI|SPI|TCPI|CVPercent|SVPercent|Cost\d*|CostVariance|Rate|CostPerUse|ACWP|BCWP|BCWS|EAC|VAC|CV|SV|Units|Number\d+|Priority)$"),
+            flag = new Regex(@"^(FixedDuration|LinkedFields|SubProjectReadOnly|Warning|IgnoreWarnings|Is\w+Valid|Critical|Milestone|Summary|Active|Manual|Estimated|Marked|Rollup|HideBar|ExternalTask|Recurring|EffortDriven|IsSubproject\w*|Overallocated|Path\w+|GroupBySummary|IgnoreResourceCalendar|Level\w+|Placeholder|IsPublished|ResumeValid|Confirmed|\w*Pending|UpdateNeeded|\w*Flag\d+|\w+Estimated)$");
 
         internal static PropertyInfo Prop(Type t, string name)
         {
@@ -61,10 +61,10 @@ namespace Microsoft.Office.Interop.MSProject
         }
 
         internal static bool IsDate(string n) => date.IsMatch(n) && !n.EndsWith("Text");
-        internal static bool IsDuration(string n) => duration.IsMatch(n) && !n.EndsWith("Text");
+        internal static bool IsDuration(string n) => duration.IsMatch(n) && !n.EndsWith("Text") && n != "FixedDuration";
 
         /// <summary>What a member answers when nothing was stored: NA for dates, 0 for amounts, false for flags, "" else.</summary>
-        static object Unset(string n) => IsDate(n) ? "NA" : IsDuration(n) || percent.IsMatch(n) ? 0 : work.IsMatch(n) || number.IsMatch(n) ? (object)0d : flag.IsMatch(n) ? false : (object)"";
+        static object Unset(string n) => IsDate(n) ? "NA" : IsDuration(n) || percent.IsMatch(n) || n == "Objects" || n == "RecalcFlags" ? 0 : work.IsMatch(n) || number.IsMatch(n) ? (object)0d : flag.IsMatch(n) ? false : (object)"";
 
         internal static object To(object v, Type t, string n)
         {
@@ -263,6 +263,8 @@ namespace Microsoft.Office.Interop.MSProject
     {
         internal readonly List<TaskClass> Tasks = new List<TaskClass>();
         Tasks Selection.Tasks => Tasks.Count == 0 ? null : new TasksClass(ApplicationClass.Active, Tasks.Cast<Task>());
+        internal readonly List<Resource> Resources = new List<Resource>();
+        Resources Selection.Resources => Resources.Count == 0 ? null : new ResourcesClass(Resources);
     }
     public class EventInfoClass : EventInfo { public bool Cancel { get; set; } }
 }

@@ -1576,9 +1576,15 @@ namespace Microsoft.Office.Interop.MSProject
         int Count { get; }
         WorkWeek this[object Index] { get; }
     }
+    public partial interface Selection
+    {
+        Resources Resources { get; }
+    }
     public partial interface _MSProject
     {
         PjCalculation Calculation { get; set; }
+        string Caption { get; set; }
+        bool UpdateProject([Optional] object All, [Optional] object UpdateDate, [Optional] object Action);
         PjDateFormat DefaultDateFormat { get; set; }
         PjWeekday StartWeekOn { get; set; }
         dynamic StatusBar { get; set; }

@@ -191,7 +191,7 @@ namespace Microsoft.Office.Interop.MSProject
 	/// must be removed, or the COM source keeps the add-in's delegates alive.
 	/// </summary>
 	[ComEventInterface(typeof(_EProjectApp2), typeof(_EProjectApp2))]
-	public interface _EProjectApp2_Event
+	public partial interface _EProjectApp2_Event
 	{
 		event _EProjectApp2_WindowActivateEventHandler WindowActivate;
 	}

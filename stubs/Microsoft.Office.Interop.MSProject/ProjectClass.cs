@@ -10,7 +10,7 @@ using Microsoft.Office.Core;
 
 namespace Microsoft.Office.Interop.MSProject
 {
-    public class ProjectClass : Project
+    public partial class ProjectClass : Project
     {
         internal readonly List<TaskClass> TaskList = new List<TaskClass>();
         internal readonly List<LinkClass> Links = new List<LinkClass>();
@@ -64,8 +64,8 @@ namespace Microsoft.Office.Interop.MSProject
         public object ProjectFinish { get; set; }
         public object CurrentDate { get; set; }
         public object StatusDate { get; set; } = "NA";
-        public object BaselineStart { get; set; }
-        public object BaselineFinish { get; set; }
+        public object BaselineStart { get; set; } = "NA";
+        public object BaselineFinish { get; set; } = "NA";
         public object ActualStart => TaskList.Select(t => t.ActualStart).OfType<DateTime>().DefaultIfEmpty().Min() is DateTime d && d != default ? d : (object)"NA";
         public object ActualFinish => TaskList.Count > 0 && TaskList.All(t => t.ActualFinish is DateTime) ? TaskList.Max(t => (DateTime)t.ActualFinish) : (object)"NA";
         public bool ScheduleFromStart { get; set; }

@@ -12,6 +12,7 @@ namespace Microsoft.Office.Interop.MSProject
     public partial class TaskClass : FieldItem, Task
     {
         internal List<SplitPart> Parts;
+        internal readonly DateTime Made = DateTime.Now;
         public int UniqueID { get => G<int>(); set => S(value); }
         public object Finish { get => O(); set => S(value); }
         public int ID { get => P == null || this == P.Summary ? 0 : P.TaskList.IndexOf(this) + 1; set { } }

@@ -1,4 +1,3 @@
-using CyraVik.Common.Framework;
 using BRASATECShapeStyles = FentaLin.ShapeStyles;
 
 namespace FentaLin

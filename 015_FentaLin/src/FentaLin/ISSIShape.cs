@@ -1,5 +1,4 @@
 using PPT = Microsoft.Office.Interop.PowerPoint;
-using CyraVik.Common.Framework;
 using BRASATECShapeStyles = FentaLin.ShapeStyles;
 
 namespace FentaLin

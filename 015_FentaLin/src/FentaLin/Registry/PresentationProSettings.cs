@@ -1,6 +1,6 @@
 using FentaLin.Timeline;
 
-namespace FentaLin.Registry
+namespace FentaLin
 {
     /// <summary>
     /// Holds the timeline settings; the property raises no change notification, unlike the bindable

@@ -44,14 +44,14 @@ namespace FentaLin.Timeline
         public static bool IsQuarterFormatFiscal(USAQuarterFormat usaQtrFormat)
         {
             bool fterm = false;
-            if (usaQtrFormat == USAQuarterFormat.Q2_Num |
-                    usaQtrFormat == USAQuarterFormat.Q2_Roman |
-                    usaQtrFormat == USAQuarterFormat.Q3_Num |
-                    usaQtrFormat == USAQuarterFormat.Q3_Roman |
-                    usaQtrFormat == USAQuarterFormat.Q4_Num |
-                    usaQtrFormat == USAQuarterFormat.Q4_Roman |
-                    usaQtrFormat == USAQuarterFormat.Q1_Num |
-                    usaQtrFormat == USAQuarterFormat.Q1_Roman)
+            if (usaQtrFormat == USAQuarterFormat.GFQ_Num |
+                    usaQtrFormat == USAQuarterFormat.GFQ_Num_yy |
+                    usaQtrFormat == USAQuarterFormat.GFQ_Num_yyyy |
+                    usaQtrFormat == USAQuarterFormat.Q_Num_FYyy |
+                    usaQtrFormat == USAQuarterFormat.Q_Num_FYyyyy |
+                    usaQtrFormat == USAQuarterFormat.Q_Num_Fiscal |
+                    usaQtrFormat == USAQuarterFormat.Q_Num_yy_Fiscal |
+                    usaQtrFormat == USAQuarterFormat.Q_Num_yyyy_Fiscal)
             {
                 fterm = true;
             }
@@ -64,7 +64,7 @@ namespace FentaLin.Timeline
         public static bool IsYearFormatFiscal(USAYearFormat usaYrFormat)
         {
             bool fterm = false;
-            if (usaYrFormat == USAYearFormat.FFYY | usaYrFormat == USAYearFormat.FFYYYY)
+            if (usaYrFormat == USAYearFormat.FY_yy | usaYrFormat == USAYearFormat.FY_yyyy)
             {
                 fterm = true;
             }

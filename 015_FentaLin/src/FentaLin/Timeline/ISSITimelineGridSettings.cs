@@ -1,5 +1,4 @@
 using PPT = Microsoft.Office.Interop.PowerPoint;
-using CyraVik.Common.Framework;
 using BRASATECShapeStyles = FentaLin.ShapeStyles;
 using System.ComponentModel;
 
@@ -36,7 +35,7 @@ namespace FentaLin.Timeline
     /// <summary>
     /// Hourly values take 0 to 3, the lowest block of the shared gridline numbering.
     /// </summary>
-    [TypeConverter(typeof(EnumMarkupExtention.EnumDescriptionTypeConverter))]
+    [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum HourlyGridlineFrequency
     {
         [Description("Every hour")]
@@ -57,7 +56,7 @@ namespace FentaLin.Timeline
     /// Continues after Every12Hours (3), so EveryDay = 4, Every5Days = 5 and Every7Days = 6, with
     /// no overlap with the hourly values.
     /// </summary>
-    [TypeConverter(typeof(EnumMarkupExtention.EnumDescriptionTypeConverter))]
+    [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum DailyGridlineFrequency
     {
         [Description("Every day")]
@@ -76,7 +75,7 @@ namespace FentaLin.Timeline
     /// Union of the hourly, daily and monthly values, so a cast from any sub-enum keeps its
     /// meaning: 0 to 3 hourly, 4 to 6 daily, 7 to 10 month through year.
     /// </summary>
-    [TypeConverter(typeof(EnumMarkupExtention.EnumDescriptionTypeConverter))]
+    [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum GridlineFrequency
     {
         [Description("Every hour")]

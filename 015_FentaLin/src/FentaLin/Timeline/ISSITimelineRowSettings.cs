@@ -43,7 +43,7 @@ namespace FentaLin.Timeline
     /// 7, Month 3, Week 4, Day 5, Hour 6. FiscalQuarter is pinned to 7 so the later members keep 3
     /// to 6; giving another member 7 would create a duplicate.
     /// </summary>
-    [TypeConverter(typeof(EnumMarkupExtention.EnumDescriptionTypeConverter))]
+    [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum TimelineIncrementType
     {
         [Description("Calendar Year")]
@@ -77,7 +77,7 @@ namespace FentaLin.Timeline
     /// and month from 26 (M_Num), so an insertion anywhere shifts every later value and the derived
     /// USAQuarterFormat constants.
     /// </summary>
-    [TypeConverter(typeof(EnumMarkupExtention.EnumDescriptionTypeConverter))]
+    [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum TimelineIncrementFormat
     {
         #region Year

@@ -1,6 +1,5 @@
 using System;
 using PPT = Microsoft.Office.Interop.PowerPoint;
-using CyraVik.Common.Framework;
 using BRASATECShapeStyles = FentaLin.ShapeStyles;
 using FentaLin.Timeline;
 

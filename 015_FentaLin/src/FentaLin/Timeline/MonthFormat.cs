@@ -8,7 +8,7 @@ namespace FentaLin.Timeline
     /// Same member order as the month block of TimelineIncrementFormat, which starts at 26, so a
     /// value here plus 26 maps across; changing the order breaks that link.
     /// </summary>
-    [TypeConverter(typeof(EnumMarkupExtention.EnumDescriptionTypeConverter))]
+    [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum MonthFormat
     {
         #region Calendar
@@ -180,7 +180,7 @@ namespace FentaLin.Timeline
     /// Continues the shared gridline numbering after Every7Days (6): EveryMonth 7, EveryQuarter 8,
     /// EveryHalfYear 9, EveryYear 10.
     /// </summary>
-    [TypeConverter(typeof(EnumMarkupExtention.EnumDescriptionTypeConverter))]
+    [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum MonthlyGridlineFrequency
     {
         [Description("Every month")]

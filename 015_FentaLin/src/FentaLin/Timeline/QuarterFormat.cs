@@ -8,7 +8,7 @@ namespace FentaLin.Timeline
     /// Implicit values 0 to 8. Unlike USAQuarterFormat, the continuous members here are 3 to 8, so
     /// the two quarter enums do not cast into each other for continuous formats.
     /// </summary>
-    [TypeConverter(typeof(EnumMarkupExtention.EnumDescriptionTypeConverter))]
+    [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum QuarterFormat
     {
         #region Calendar
@@ -55,7 +55,7 @@ namespace FentaLin.Timeline
     /// Values 8 to 10, equal to the GridlineFrequency and MonthlyGridlineFrequency members with the
     /// same name; there is no member at 7.
     /// </summary>
-    [TypeConverter(typeof(EnumMarkupExtention.EnumDescriptionTypeConverter))]
+    [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum QuarterlyGridlineFrequency
     {
         [Description("Every quarter")]

@@ -1,4 +1,4 @@
-using EnumMarkupExtention;
+using CyraVik.Common.TextServices;
 using System.ComponentModel;
 
 namespace FentaLin.Timeline

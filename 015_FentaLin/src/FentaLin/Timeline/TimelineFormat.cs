@@ -7,7 +7,7 @@ namespace FentaLin.Timeline
     /// <summary>
     /// Explicit values 0 to 7, in order from coarsest to finest.
     /// </summary>
-    [TypeConverter(typeof(EnumMarkupExtention.EnumDescriptionTypeConverter))]
+    [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum TimelineFormat
     {
         [Description("Yearly")]

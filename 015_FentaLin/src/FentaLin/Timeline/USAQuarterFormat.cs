@@ -8,7 +8,7 @@ namespace FentaLin.Timeline
     /// Implicit values 0 to 10 for the calendar, USA and fiscal members, equal to their offsets
     /// from Q_Num (9) in TimelineIncrementFormat.
     /// </summary>
-    [TypeConverter(typeof(EnumMarkupExtention.EnumDescriptionTypeConverter))]
+    [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum USAQuarterFormat
     {
         #region Calendar
