@@ -3,12 +3,10 @@ using MSProjectUtilities.Fields;
 using MSProjectUtilities.Models;
 using MSProjectUtilities.MultiProject;
 using MSProjectUtilities.ProjectServer;
-using MSProjectUtilities.ViewModels;
 using System;
 using Excel = Microsoft.Office.Interop.Excel;
 using Projsvr = Microsoft.ProjectServer.Client;
 using Spcsvc = Microsoft.SharePoint.Client;
-using Sspws = MSProjectUtilities.Sspws;
 
 namespace MSProjectUtilities
 {

@@ -1,4 +1,5 @@
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 using MSProjectUtilities.Fields;
 using System;
 using System.Globalization;

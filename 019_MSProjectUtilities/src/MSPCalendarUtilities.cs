@@ -18,13 +18,13 @@ namespace MSProjectUtilities
 
             // Cal.Period[dt] is looked up again for each shift, so every shift reads the same date
             // from the calendar.
-            if (Cal.Period[dt].Working)
+            if (Cal.Period(dt).Working)
             {
-                _hours += GetShiftWorkHours(Cal.Period[dt].Shift1);
-                _hours += GetShiftWorkHours(Cal.Period[dt].Shift2);
-                _hours += GetShiftWorkHours(Cal.Period[dt].Shift3);
-                _hours += GetShiftWorkHours(Cal.Period[dt].Shift4);
-                _hours += GetShiftWorkHours(Cal.Period[dt].Shift5);
+                _hours += GetShiftWorkHours(Cal.Period(dt).Shift1);
+                _hours += GetShiftWorkHours(Cal.Period(dt).Shift2);
+                _hours += GetShiftWorkHours(Cal.Period(dt).Shift3);
+                _hours += GetShiftWorkHours(Cal.Period(dt).Shift4);
+                _hours += GetShiftWorkHours(Cal.Period(dt).Shift5);
             }
 
             return _hours;
@@ -124,7 +124,7 @@ namespace MSProjectUtilities
         /// </summary>
         /// <param name="prjTask"></param>
         /// <returns></returns>
-        public static Calendar GetTaskCalendar(Task prjTask)
+        public static Calendar GetTaskCalendar(this Task prjTask)
         {
             // A null task gives a null calendar rather than an exception.
             if (prjTask == null)
@@ -380,7 +380,7 @@ namespace MSProjectUtilities
                 {
                     // An exception from the Period lookup, such as a date outside the calendar's
                     // range, gives 0 hours rather than an error.
-                    return GetPeriodWorkHours(cal.Period[dt]);
+                    return GetPeriodWorkHours(cal.Period(dt));
                 }
                 catch
                 {

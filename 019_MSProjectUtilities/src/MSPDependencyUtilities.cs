@@ -395,7 +395,7 @@ namespace MSProjectUtilities
 
 		private static void LoadDependencyUIDs(Task t, IMSPIntegratedProjectHelper mph, bool preds, ref List<int> deps)
 		{
-			Tasks depTasks;
+			Microsoft.Office.Interop.MSProject.Tasks depTasks;
 			if (preds)
 			{
 				depTasks = t.PredecessorTasks;
@@ -468,7 +468,7 @@ namespace MSProjectUtilities
 
 		private static void GetDependencyInfo(Task t, MSPDependencyDirection depDir, IMSPIntegratedProjectHelper mph, ref Dictionary<int, Task> depDictionary)
 		{
-			Tasks depTasks = depDir == MSPDependencyDirection.Predecessor ? t.PredecessorTasks : t.SuccessorTasks;
+			Microsoft.Office.Interop.MSProject.Tasks depTasks = depDir == MSPDependencyDirection.Predecessor ? t.PredecessorTasks : t.SuccessorTasks;
 			if (depTasks.Count > 0)
 			{
 				foreach (Task depTask in depTasks)

@@ -419,7 +419,7 @@ namespace MSProjectUtilities
         /// Builds display text such as "2 days", "3 edays?" or "1.5days", using the project's label
         /// and spacing settings. A null project gives an empty string.
         /// </summary>
-        public static string ConvertDurationMinutesToDurationString(int dur, PjFormatUnit durationUnitType, Project prj)
+        public static string ConvertDurationMinutesToDurationString(this int dur, PjFormatUnit durationUnitType, Project prj)
         {
             if (prj == null) return string.Empty;
             string timeDisplayLabel;
@@ -534,7 +534,7 @@ namespace MSProjectUtilities
             // The label is the Description attribute of the member of T whose numeric value equals
             // the project's label setting. T must be the label enum that matches the unit, such as
             // MSPDayLabelDisplay for days.
-            string timeLabel = ExtentionMethods.DescriptionAttr((T)Enum.ToObject(typeof(T), displayFormat));
+            string timeLabel = CyraVik.Common.TextServices.ExtentionMethods.DescriptionAttr((T)Enum.ToObject(typeof(T), displayFormat));
             // A plural "s" is added only for 0 or values above 1. Exactly 1 and fractions such as
             // 0.5 stay singular, and so do negative values.
             if (durNum == 0 || durNum > 1)

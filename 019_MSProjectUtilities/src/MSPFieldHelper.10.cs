@@ -62,7 +62,7 @@ namespace MSProjectUtilities
             foreach (object v in Enum.GetValues(typeof(T2)))
             {
                 T1 valEnum = (T1)v;
-                string desc = v.DescriptionAttr();
+                string desc = ((Enum)v).DescriptionAttr();
                 string name = valEnum.ToString();
                 string constTypeIdVal = ((int)(object)valEnum).ToString();
                 if (val.Equals(desc, StringComparison.InvariantCultureIgnoreCase) || val.Equals(name, StringComparison.InvariantCultureIgnoreCase) || val.Equals(constTypeIdVal, StringComparison.InvariantCultureIgnoreCase))

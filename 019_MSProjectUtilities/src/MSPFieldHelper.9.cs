@@ -5,7 +5,6 @@ namespace MSProjectUtilities
     using System;
     using System.Collections.Generic;
     using System.Globalization;
-    using CyraVik.Common.TextServices.Helper;
     using Microsoft.Office.Interop.MSProject;
     using System.Windows.Forms;
 

@@ -1,5 +1,6 @@
 using Microsoft.Office.Core;
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 using Microsoft.Vbe.Interop;
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;
@@ -720,7 +721,7 @@ namespace MSProjectUtilities
             return list;
         }
 
-        internal static bool IsTaskInProject(Project prj, Task t)
+        internal static bool IsTaskInProject(this Project prj, Task t)
         {
             bool res = false;
 
@@ -745,7 +746,7 @@ namespace MSProjectUtilities
             return res;
         }
 
-        internal static bool IsResourceInProject(Project prj, Resource r)
+        internal static bool IsResourceInProject(this Project prj, Resource r)
         {
             string projectName = prj.NameWithoutExtension(); // name of the project without the mpp extention
             string ExternalTaskProject = MSPResourceExtensions.ProjectWithoutExtension(r);
@@ -773,7 +774,7 @@ namespace MSProjectUtilities
             string name;
             string filePath = prj.FullName;
 
-            if(field.EntityType == MSProjectUtilities.Fields.FieldEntityEnum.Task)
+            if(field.EntityType == MSPEntityType.Task)
             {
                 isTaskField = true;
             }
@@ -1113,7 +1114,7 @@ namespace MSProjectUtilities
             // Check to see if this project has summary tasks
             if (prj == null) { return false; }
 
-            Tasks tasks = prj.TasksInCurrentFilter();
+            Microsoft.Office.Interop.MSProject.Tasks tasks = prj.TasksInCurrentFilter();
             // The null-conditional operator covers a filter that returns no Tasks collection. An
             // empty array also counts as no summary tasks.
             var arr = tasks?.ToArray();

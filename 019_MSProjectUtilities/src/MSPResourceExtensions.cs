@@ -18,9 +18,9 @@ namespace MSProjectUtilities
         /// </summary>
         /// <param name="pjThing">the <see cref="MSPRes"/> object</param>
         /// <returns>the parent Application object for a <see cref="MSPRes"/> object.</returns>
-        public static MSPApp GetApplication(this MSPRes pjThing)
+        public static Microsoft.Office.Interop.MSProject.Application GetApplication(this MSPRes pjThing)
         {
-            MSPApp pjApp;
+            Microsoft.Office.Interop.MSProject.Application pjApp;
 
             try
             {

@@ -1,6 +1,7 @@
 using System;
 
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 
 using MSProjectUtilities.Tasks;
 
@@ -94,7 +95,7 @@ namespace MSProjectUtilities
                     t.Type = state.SavedType;
 
 
-                if(t.ConstraintDate != state.SavedConstraintDate)
+                if(t.ConstraintDate as DateTime? != state.SavedConstraintDate)
                     t.ConstraintType = state.SavedConstraintType;
 
                 // Restores the saved constraint date. When none was saved, it is cleared to "NA".

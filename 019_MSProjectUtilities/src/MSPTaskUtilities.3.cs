@@ -1,4 +1,5 @@
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 using MSProjectUtilities.Extensions;
 using System;
 using System.Collections.Generic;
@@ -122,7 +123,7 @@ namespace MSProjectUtilities
         /// </summary>
         /// <param name="oppOption"></param>
         /// <returns></returns>
-        public static Task[] GetTaskArray(Project prj, OperationOption oppOption)
+        public static Task[] GetTaskArray(this Project prj, OperationOption oppOption)
         {
             if (prj == null)
                 return new Task[0];
@@ -144,7 +145,7 @@ namespace MSProjectUtilities
                     break;
 
                 case OperationOption.AllTasksInCurrentFilter:
-                    Tasks tasks = prj.TasksInCurrentFilter();
+                    Microsoft.Office.Interop.MSProject.Tasks tasks = prj.TasksInCurrentFilter();
 
                     if (tasks != null)
 

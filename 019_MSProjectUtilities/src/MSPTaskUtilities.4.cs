@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 using System.Windows.Forms;
 using System.Collections;
 using MSProjectUtilities.MultiProject;
@@ -94,14 +95,14 @@ namespace MSProjectUtilities
         /// <summary>
         /// Returns an empty array when tsks is null.
         /// </summary>
-        public static TaskDependency[] GetTasksDependencies(Tasks tsks, MSPDependencyDirection depCat, IMSPIntegratedProjectHelper mph)
+        public static TaskDependency[] GetTasksDependencies(Microsoft.Office.Interop.MSProject.Tasks tsks, MSPDependencyDirection depCat, IMSPIntegratedProjectHelper mph)
         {
             List<TaskDependency> deps = new List<TaskDependency>();
             if (tsks != null)
             {
                 foreach (Task t in tsks)
                 {
-                    if (depCat == MSPDependencyDirection.predecessor)
+                    if (depCat == MSPDependencyDirection.Predecessor)
                     {
                         deps.AddRange(t.PredecessorDependencies(mph));
                     }
@@ -116,7 +117,7 @@ namespace MSProjectUtilities
                 deps = RemoveIntraTaskDependencies(tsks, deps.ToArray(), depCat, mph).ToList();
 
 
-                if (depCat == MSPDependencyDirection.predecessor)
+                if (depCat == MSPDependencyDirection.Predecessor)
                 {
                     // Several tasks in the group can share the same outside predecessor; keep the
                     // first link per predecessor task UID.
@@ -139,7 +140,7 @@ namespace MSProjectUtilities
         /// <summary>
         /// Remove WITHIN task deps (i.e. Change Control pointing at a Deliverable, say its collecting Impacts)
         /// </summary>
-        public static TaskDependency[] RemoveIntraTaskDependencies(Tasks tsks, TaskDependency[] deps, MSPDependencyDirection depCat, IMSPIntegratedProjectHelper mph)
+        public static TaskDependency[] RemoveIntraTaskDependencies(Microsoft.Office.Interop.MSProject.Tasks tsks, TaskDependency[] deps, MSPDependencyDirection depCat, IMSPIntegratedProjectHelper mph)
         {
             List<TaskDependency> depsReturn = new List<TaskDependency>();
             if (deps != null)
@@ -159,7 +160,7 @@ namespace MSProjectUtilities
                     try
                     {
                         bool goRemove;
-                        if (depCat == MSPDependencyDirection.predecessor)
+                        if (depCat == MSPDependencyDirection.Predecessor)
                         {
                             goRemove = intraTaskChecker.Contains(mph.GetTaskUID(d.From));
                         }

@@ -1,5 +1,5 @@
-using MSProjectUtilities.PSI;
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 using System;
 
 namespace MSProjectUtilities

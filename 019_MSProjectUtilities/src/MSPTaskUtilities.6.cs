@@ -50,7 +50,7 @@ namespace MSProjectUtilities
             try
             {
                 // Any value other than Predecessors is treated as a successor link.
-                if (depDir == MSPDependencyDirection.Predecessors)
+                if (depDir == MSPDependencyDirection.Predecessor)
                 {
                     t.LinkPredecessors(tsks, linkType, lag);
 

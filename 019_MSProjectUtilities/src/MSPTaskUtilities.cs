@@ -1,6 +1,7 @@
 using System;
 using System.Linq;
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 
 namespace MSProjectUtilities
 {

@@ -86,7 +86,8 @@ namespace Microsoft.Office.Interop.Excel
         WorkbookClass Opened(WorkbookClass book)
         {
             Books.Add(book);
-            book.Activate();
+            // An add-in workbook (.xlam, .xla) opens hidden and does not become the active workbook.
+            if (!book.Name.EndsWith(".xlam", StringComparison.OrdinalIgnoreCase) && !book.Name.EndsWith(".xla", StringComparison.OrdinalIgnoreCase)) book.Activate();
             return book;
         }
 

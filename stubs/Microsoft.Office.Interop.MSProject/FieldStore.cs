@@ -219,7 +219,7 @@ namespace Microsoft.Office.Interop.MSProject
     }
     public class SplitPartsClass : Items<SplitPart>, SplitParts { public SplitPartsClass(IEnumerable<SplitPart> i) : base(i) { } }
     public class SubprojectsClass : Items<Subproject>, Subprojects { public SubprojectsClass(IEnumerable<Subproject> i) : base(i) { } }
-    public class TableClass : NamedItem, Table { }
+    public class TableClass : NamedItem, Table { public void Delete() => ApplicationClass.RemoveTable(this); }
     public class TablesClass : Items<Table>, Tables { public TablesClass(IEnumerable<Table> i) : base(i) { } }
     public class TaskDependenciesClass : Items<TaskDependency>, TaskDependencies { public TaskDependenciesClass(IEnumerable<TaskDependency> i) : base(i) { } }
     public class TimeScaleValueClass : TimeScaleValue
@@ -247,6 +247,7 @@ namespace Microsoft.Office.Interop.MSProject
         public PjViewScreen Screen { get; set; }
         public PjItemType Type { get; set; }
         public void Apply() => ApplicationClass.Current.ViewApply(Name);
+        public void Delete() => ApplicationClass.ViewList.Remove(this);
     }
     public class ViewsClass : Items<View>, Views { public ViewsClass(IEnumerable<View> i) : base(i) { } }
     public class ViewsSingleClass : Items<ViewSingle>, ViewsSingle { public ViewsSingleClass(IEnumerable<ViewSingle> i) : base(i) { } }
@@ -265,6 +266,9 @@ namespace Microsoft.Office.Interop.MSProject
         Tasks Selection.Tasks => Tasks.Count == 0 ? null : new TasksClass(ApplicationClass.Active, Tasks.Cast<Task>());
         internal readonly List<Resource> Resources = new List<Resource>();
         Resources Selection.Resources => Resources.Count == 0 ? null : new ResourcesClass(Resources);
+        /// <summary>The field ids of the selected columns.</summary>
+        internal readonly List<object> FieldIDs = new List<object>();
+        public List FieldIDList => new ListClass(FieldIDs);
     }
     public class EventInfoClass : EventInfo { public bool Cancel { get; set; } }
 }

@@ -487,15 +487,17 @@ namespace Microsoft.Office.Interop.MSProject
     public interface Filter
     {
         string Name { get; }
+        void Delete();
     }
     public interface Group
     {
         string Name { get; }
+        void Delete();
     }
     public interface Group2
     {
         GroupCriteria2 GroupCriteria { get; }
-        bool MaintainHierarchy { get; }
+        bool MaintainHierarchy { get; set; }
         string Name { get; }
         void Delete();
     }
@@ -632,6 +634,7 @@ namespace Microsoft.Office.Interop.MSProject
     public interface Table
     {
         string Name { get; }
+        void Delete();
     }
     public interface Tables : IEnumerable
     {
@@ -1515,6 +1518,7 @@ namespace Microsoft.Office.Interop.MSProject
         PjViewScreen Screen { get; }
         PjItemType Type { get; }
         void Apply();
+        void Delete();
     }
     public interface ViewSingle
     {

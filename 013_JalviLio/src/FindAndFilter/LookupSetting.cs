@@ -1,4 +1,5 @@
 using MSProjectUtilities;
+using MSProjectUtilities.Fields;
 using Prism.Mvvm;
 using System.Collections.Generic;
 

@@ -119,6 +119,7 @@ namespace JalviLio.FindAndFilter
                // First throws when no setting lists this header text; the catch below turns that
                // into null.
                retval = _lookupSettings.Where(ls => ls.HeaderPossibilities.Contains(tempCellVal)).Select(ls => ls.Field.FieldConstant).First();
+               break;
             }
             catch (Exception ex)
             {

@@ -215,6 +215,16 @@ namespace JalviLio.Ribbon
         internal RibbonGroup grpFind;
         internal RibbonGroup grpPerformanceVsBL;
         internal RibbonGroup grpHelpAndSupport;
+        internal RibbonButton btnOpenStatusWorkbook;
+        internal RibbonButton btnOpenResourceLoadingTool;
+        internal RibbonButton btnFindInProject;
+        internal RibbonButton btnFilterProject;
+        internal RibbonButton btnOpenFindFilterSettings;
+        internal RibbonButton btnGetProjectData;
+        internal RibbonButton btnOpenPerformanceReportTools;
+        internal RibbonButton btnHelp;
+        internal RibbonButton btnOpenCheckForUpdatesForm;
+        internal RibbonButton btnEnterLicenseKey;
     }
 
     partial class ThisRibbonCollection

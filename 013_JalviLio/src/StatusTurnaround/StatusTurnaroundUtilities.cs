@@ -170,7 +170,7 @@ namespace JalviLio.StatusTurnaround
             Workbook statusXlam = null;
 
             // The indexer looks up the loaded add-in workbook by this name.
-            statusXlam = Globals.ThisAddIn.Application.Workbooks["BelraRix.xlam"];
+            statusXlam = Globals.ThisAddIn.Application.Workbooks[JalviLio.Utilities.BRASATECExcelVBA.XLAM_FILE_NAME];
             
             if(statusXlam != null)
             {

@@ -61,7 +61,7 @@ namespace JalviLio.Utilities
             {
                 // Optimization wraps only sheet creation; an exception in createFunction skips
                 // OptimizeEnd.
-                OptimizeMSE MSEOptimizer = Globals.ThisAddIn.Boostrapper.Container.Resolve<OptimizeMSE>();
+                IMSEOptimizer MSEOptimizer = Globals.ThisAddIn.Boostrapper.Container.Resolve<IMSEOptimizer>();
                 MSEOptimizer.OptimizeStart(false);
                 createFunction.Invoke().Activate();
                 MSEOptimizer.OptimizeEnd();

@@ -5,10 +5,11 @@ using CyraVik.Common.Files;
 using CyraVik.Common.Registry;
 using System;
 using CyraVik.Common;
+using CyraVik.MSExcel.Utilities;
 
 namespace JalviLio.Utilities
 {
-    public class XlBootstrapper : SSIBoostrapper
+    public class XlBootstrapper : BRASATECBoostrapper
     {
         public XlBootstrapper() : base()
         {
@@ -29,11 +30,18 @@ namespace JalviLio.Utilities
             IAldeTix app = Container.Resolve<IAldeTix>();
             // The callback closes the loaded xlam workbook, letting the shared framework release
             // it before files are replaced.
-            app.Initialize(AldeTixName.ElvaZa, buildTime, buildVersion, () => XlUpdateHelper.CloseXlam());
+            app.Initialize(AldeTixName.SSI_Tools_For_MSExcel, buildTime, buildVersion, () => XlUpdateHelper.CloseXlam());
 
-            SSIApp = app;
+            BRASATECApp = app;
             // Runs after Initialize, so registry values only fill fields that UserInfo left blank.
             GetCyraVikForExcelRegistryInfo(app);
+        }
+
+        protected override void RegisterTypes(IContainerRegistry containerRegistry)
+        {
+            base.RegisterTypes(containerRegistry);
+            containerRegistry.RegisterInstance(Globals.ThisAddIn.Application);
+            containerRegistry.Register<IMSEOptimizer, MSEOptimizer>();
         }
 
         protected override void ConfigureModuleCatalog(IModuleCatalog moduleCatalog)

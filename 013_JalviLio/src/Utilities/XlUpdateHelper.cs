@@ -22,7 +22,7 @@ namespace JalviLio.Utilities
         /// </summary>
         public static bool PlaceJalviLioFiles()
         {
-            string instDir = Globals.ThisAddIn.SSIApp.InstallDirectory;
+            string instDir = Globals.ThisAddIn.BRASATECApp.InstallDirectory;
             var appFilesDir = new DirectoryInfo(Path.Combine(instDir, "Application Files"));
             var updateDir = new DirectoryInfo(instDir);
             // The "*.exe*" pattern also matches names with text after ".exe"; the Setup filter is
@@ -33,7 +33,7 @@ namespace JalviLio.Utilities
             {
                 foreach (var file in updatedFiles)
                 {
-                    if (file.Name == "SSI_ToolsForExcel.xlam")
+                    if (file.Name == BRASATECExcelVBA.XLAM_FILE_NAME)
                         CloseXlam();
 
                     try
@@ -45,7 +45,7 @@ namespace JalviLio.Utilities
                     }
                     catch (Exception)
                     {
-                        Globals.ThisAddIn.SSIApp.Logger.Log($"updated {file.Name} could not be copied to {updateDir.FullName}");
+                        Globals.ThisAddIn.BRASATECApp.Logger.Log($"updated {file.Name} could not be copied to {updateDir.FullName}");
                     }
                 }
                 return true;
@@ -62,7 +62,7 @@ namespace JalviLio.Utilities
             try
             {
                 Application xlApp = Globals.ThisAddIn.Application;
-                ((_Workbook)xlApp.Workbooks["SSI_ToolsForExcel.xlam"]).Close(Type.Missing, Type.Missing, Type.Missing);
+                ((_Workbook)xlApp.Workbooks[BRASATECExcelVBA.XLAM_FILE_NAME]).Close(Type.Missing, Type.Missing, Type.Missing);
             }
             catch (Exception)
             {
@@ -74,14 +74,14 @@ namespace JalviLio.Utilities
         /// </summary>
         public async static void CheckForUpdates(IAldeTix ssiApp)
         {
-            SSIUpdateInfo info = ssiApp.CheckForUpdates();
+            BRASATECUpdateInfo info = ssiApp.CheckForUpdates();
             if (info != null)
             {
                 // Only a strictly newer build date triggers the prompt; an equal date counts as up
                 // to date.
                 if (info.BuildDate > ssiApp.InstalledBuildDate)
                 {
-                    if (SSIUpdateAsker.Show(Globals.ThisAddIn.SSIApp.Name, info, Globals.ThisAddIn.Application.CurrentExcelWindow().Handle) == ButtonResult.Yes)
+                    if (BRASATECUpdateAsker.Show(Globals.ThisAddIn.BRASATECApp.Name, info, Globals.ThisAddIn.Application.CurrentExcelWindow().Handle) == ButtonResult.Yes)
                     {
                         // Item1 reports success and Item2 holds the message shown to the user in
                         // either case.

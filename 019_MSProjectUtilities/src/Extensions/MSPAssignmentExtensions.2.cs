@@ -1,6 +1,7 @@
 using System;
 using MSProjectUtilities.Utilities;
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 
 namespace MSProjectUtilities.Extensions
 {
@@ -334,43 +335,43 @@ namespace MSProjectUtilities.Extensions
                     // Flag10 appears before Flag1. Because the switch matches by value, the
                     // position of a case has no effect.
                     case PjAssignmentField.pjAssignmentFlag10:
-                        a.Flag10 = value;
+                        a.Flag10 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag1:
-                        a.Flag1 = value;
+                        a.Flag1 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag2:
-                        a.Flag2 = value;
+                        a.Flag2 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag3:
-                        a.Flag3 = value;
+                        a.Flag3 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag4:
-                        a.Flag4 = value;
+                        a.Flag4 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag5:
-                        a.Flag5 = value;
+                        a.Flag5 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag6:
-                        a.Flag6 = value;
+                        a.Flag6 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag7:
-                        a.Flag7 = value;
+                        a.Flag7 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag8:
-                        a.Flag8 = value;
+                        a.Flag8 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag9:
-                        a.Flag9 = value;
+                        a.Flag9 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentLevelingDelay:
@@ -518,43 +519,43 @@ namespace MSProjectUtilities.Extensions
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag11:
-                        a.Flag11 = value;
+                        a.Flag11 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag12:
-                        a.Flag12 = value;
+                        a.Flag12 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag13:
-                        a.Flag13 = value;
+                        a.Flag13 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag14:
-                        a.Flag14 = value;
+                        a.Flag14 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag15:
-                        a.Flag15 = value;
+                        a.Flag15 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag16:
-                        a.Flag16 = value;
+                        a.Flag16 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag17:
-                        a.Flag17 = value;
+                        a.Flag17 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag18:
-                        a.Flag18 = value;
+                        a.Flag18 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag19:
-                        a.Flag19 = value;
+                        a.Flag19 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentFlag20:
-                        a.Flag20 = value;
+                        a.Flag20 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentNumber6:
@@ -1082,83 +1083,83 @@ namespace MSProjectUtilities.Extensions
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag1:
-                        a.EnterpriseFlag1 = value;
+                        a.EnterpriseFlag1 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag2:
-                        a.EnterpriseFlag2 = value;
+                        a.EnterpriseFlag2 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag3:
-                        a.EnterpriseFlag3 = value;
+                        a.EnterpriseFlag3 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag4:
-                        a.EnterpriseFlag4 = value;
+                        a.EnterpriseFlag4 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag5:
-                        a.EnterpriseFlag5 = value;
+                        a.EnterpriseFlag5 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag6:
-                        a.EnterpriseFlag6 = value;
+                        a.EnterpriseFlag6 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag7:
-                        a.EnterpriseFlag7 = value;
+                        a.EnterpriseFlag7 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag8:
-                        a.EnterpriseFlag8 = value;
+                        a.EnterpriseFlag8 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag9:
-                        a.EnterpriseFlag9 = value;
+                        a.EnterpriseFlag9 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag10:
-                        a.EnterpriseFlag10 = value;
+                        a.EnterpriseFlag10 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag11:
-                        a.EnterpriseFlag11 = value;
+                        a.EnterpriseFlag11 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag12:
-                        a.EnterpriseFlag12 = value;
+                        a.EnterpriseFlag12 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag13:
-                        a.EnterpriseFlag13 = value;
+                        a.EnterpriseFlag13 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag14:
-                        a.EnterpriseFlag14 = value;
+                        a.EnterpriseFlag14 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag15:
-                        a.EnterpriseFlag15 = value;
+                        a.EnterpriseFlag15 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag16:
-                        a.EnterpriseFlag16 = value;
+                        a.EnterpriseFlag16 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag17:
-                        a.EnterpriseFlag17 = value;
+                        a.EnterpriseFlag17 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag18:
-                        a.EnterpriseFlag18 = value;
+                        a.EnterpriseFlag18 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag19:
-                        a.EnterpriseFlag19 = value;
+                        a.EnterpriseFlag19 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseFlag20:
-                        a.EnterpriseFlag20 = value;
+                        a.EnterpriseFlag20 = MSPFieldHelper.ParseFlagFieldValue(value);
                         break;
 
                     case PjAssignmentField.pjAssignmentEnterpriseNumber1:

@@ -2,6 +2,7 @@ namespace MSProjectUtilities.Fields
 {
     using System;
     using Microsoft.Office.Interop.MSProject;
+    using Exception = System.Exception;
     using Newtonsoft.Json;
     using Prism.Mvvm;
 

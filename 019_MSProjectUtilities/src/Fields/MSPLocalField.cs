@@ -1,5 +1,6 @@
 using System;
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 using Newtonsoft.Json;
 
 namespace MSProjectUtilities.Fields

@@ -23,7 +23,7 @@ namespace MSProjectUtilities.Models
         {
             Microsoft.Office.Interop.MSProject.Task mainTask;
             Microsoft.Office.Interop.MSProject.Task madeTask;
-            if (depCat == MSPDependencyDirection.PredecessorToSuccessor)
+            if (depCat == MSPDependencyDirection.Predecessor)
             {
                 mainTask = dep.From;
                 madeTask = dep.To;

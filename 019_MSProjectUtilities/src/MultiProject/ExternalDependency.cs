@@ -7,7 +7,7 @@ using System.Linq;
 
 namespace MSProjectUtilities.MultiProject
 {
-    public class CannotDeleteExternalDependencyException : Exception
+    public class CannotDeleteExternalDependencyException : System.Exception
     {
         public CannotDeleteExternalDependencyException(string message)
             : base(message)

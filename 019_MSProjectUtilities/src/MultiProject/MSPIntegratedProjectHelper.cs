@@ -1,4 +1,5 @@
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 using CyraVik.Common.FileServices;
 using CyraVik.Common.Logging;
 using System;
@@ -169,7 +170,7 @@ namespace MSProjectUtilities.MultiProject
                 //rRemember Selections
                 if (app.ActiveSelection != null)
                 {
-                    Tasks tasks = app.ActiveSelection.Tasks;
+                    Microsoft.Office.Interop.MSProject.Tasks tasks = app.ActiveSelection.Tasks;
                 }
                 List<int> summaryUIDs = new List<int>();
 

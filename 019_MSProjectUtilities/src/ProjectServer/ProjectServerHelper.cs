@@ -601,7 +601,7 @@ namespace MSProjectUtilities.ProjectServer
         {
             //copy over any editable fields that did not have a baseline saved.
             var editableFields = MSPFieldHelper.GetEditableStaticTaskFields();
-            var baselineFields = MSPFieldHelper.GetBaselineFields();
+            var baselineFields = MSPFieldHelper.GetBaselineFields(PjBaselines.pjBaseline);
             var proj = pastedTask.ProjectObject();
             var defValue = string.Empty;
             foreach (var field in editableFields)
@@ -650,7 +650,7 @@ namespace MSProjectUtilities.ProjectServer
                             // If Assignments.Add throws, for example when the resource is not in
                             // this project, the exception is swallowed and that assignment is
                             // skipped.
-                            pAssign = pastedTask.Assignments.Add(Resource: a.ResourceID);
+                            pAssign = pastedTask.Assignments.Add(ResourceID: a.ResourceID);
                         }
                         catch (Exception ex)
                         {
@@ -716,7 +716,7 @@ namespace MSProjectUtilities.ProjectServer
                     {
                         if (assign.HasBaseline())
                         {
-                            var pstdAssignment = pastedTask.Assignments.Add(Resource: assign.ResourceID);
+                            var pstdAssignment = pastedTask.Assignments.Add(ResourceID: assign.ResourceID);
                             pstdAssignment.Start = assign.BaselineStart;
                             pstdAssignment.Finish = assign.BaselineFinish;
                             pstdAssignment.WorkContour = assign.WorkContour;

@@ -57,7 +57,7 @@ namespace MSProjectUtilities.Utilities
             }
             else
             {
-                return prj.GetCurrencyString();
+                return prj.GetCurrencyString(0);
             }
 
         }

@@ -3,7 +3,7 @@ using System;
 
 namespace MSProjectUtilities.Utilities
 {
-    public static class MSPAssignmentUtilities
+    public static partial class MSPAssignmentUtilities
     {
         /// <summary>
         /// Maps a task-level or resource-level PjField to the PjAssignmentField that holds the same

@@ -7,7 +7,7 @@ namespace MSProjectUtilities.Utilities
     /// passes it through GetCorrectedPjAssignmentField, so a code that arrives under another value
     /// is judged like the standard field it stands for.
     /// </summary>
-    public static class MSPAssignmentUtilities
+    public static partial class MSPAssignmentUtilities
     {
         /// <summary>
         /// Added because some code for assignment fields were re-mapped to different values.

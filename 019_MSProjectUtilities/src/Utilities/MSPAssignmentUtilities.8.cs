@@ -6,7 +6,7 @@ namespace MSProjectUtilities.Utilities
 	/// Static holder for the fixed list of assignment fields treated as writable. It keeps no
 	/// state, so concurrent callers share nothing through it.
 	/// </summary>
-	public static class MSPAssignmentUtilities
+	public static partial class MSPAssignmentUtilities
 	{
 		/// <summary>
 		/// Returns the writable assignment fields. The result is never null or empty, and it has

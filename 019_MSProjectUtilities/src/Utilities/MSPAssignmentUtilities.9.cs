@@ -7,7 +7,7 @@ namespace MSProjectUtilities.Utilities
 	/// can come from any thread without coordination. Any use of the returned values against a live
 	/// project still goes through Project interop.
 	/// </summary>
-	public static class MSPAssignmentUtilities
+	public static partial class MSPAssignmentUtilities
 	{
 		/// <summary>
 		/// Returns the numbered custom fields and the baseline fields in a fixed order. Each group

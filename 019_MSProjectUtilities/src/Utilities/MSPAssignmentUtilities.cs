@@ -9,7 +9,7 @@ namespace MSProjectUtilities.Utilities
     /// <summary>
     /// This static class is used to work with MS Project Assignment objects.
     /// </summary>
-    public static class MSPAssignmentUtilities
+    public static partial class MSPAssignmentUtilities
     {
         /// <summary>
         /// Returns the latest Actual work date for an assignment.

@@ -180,7 +180,7 @@ namespace JalviLio.WPF.ViewModels
         /// </summary>
         private string GetParenthesesCustomName(string fieldBaseName)
         {
-            string FieldCustomName = PrjApp.GetFieldCustomName(fieldBaseName);
+            string FieldCustomName = Extentions.GetFieldCustomName(PrjApp, fieldBaseName);
             if (FieldCustomName != string.Empty) //name only exists if it is different than the base field name
             {
                 return "(" + FieldCustomName + ")";

@@ -6,7 +6,7 @@ namespace JalviLio.WPF.Views
     /// <summary>
     /// Interaction logic for StatusTurnaroundTool.xaml
     /// </summary>
-    public partial class StatusTurnaroundTool : BRASATECUserControl
+    public partial class StatusTurnaroundTool : SSIUserControl
     {
         /// <summary>
         /// The shown layout is empty; only InitializeComponent runs.
