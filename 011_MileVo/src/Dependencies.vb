@@ -643,7 +643,7 @@ Public Class Dependencies
             ' One Delete on the range removes every link without deleting inside a loop over
             ' Shapes.
             LinkRange.Delete()
-            Runtime.InteropServices.Marshal.ReleaseComObject(LinkRange)
+            ReleaseComObject(LinkRange)
         End If
     End Sub
 
@@ -706,7 +706,7 @@ Public Class Dependencies
             'in an unmanageable state, so the dependency link shape is deleted
             dependencyShp.Delete()
             ' Releasing the COM reference also leaves the caller's object for this shape unusable.
-            Runtime.InteropServices.Marshal.ReleaseComObject(dependencyShp)
+            ReleaseComObject(dependencyShp)
         End Try
 
     End Sub

@@ -705,7 +705,7 @@ Public Class ShapeStyles : Implements IDisposable
             ' The list is zero-based, so index 0, which is group item 1, is the one kept.
             For i As Integer = 1 To shapes.Count - 1
                 shapes(i).Delete()
-                Marshal.ReleaseComObject(shapes(i))
+                ReleaseComObject(shapes(i))
             Next
             s.Width = s.Height
         End If
@@ -790,7 +790,7 @@ Public Class ShapeStyles : Implements IDisposable
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         If _legendShape IsNot Nothing Then
-            Marshal.ReleaseComObject(_legendShape)
+            ReleaseComObject(_legendShape)
         End If
     End Sub
 End Class

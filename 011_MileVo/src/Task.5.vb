@@ -107,7 +107,7 @@ Partial Public Class Task
 
             ' Releases the COM references held in this list. tempShp values taken from it must not
             ' be used after this point.
-            CurrentShapeList.ForEach(Sub(s) Runtime.InteropServices.Marshal.ReleaseComObject(s))
+            CurrentShapeList.ForEach(Sub(s) ReleaseComObject(s))
             CurrentShapeList = Nothing
             CurrentTaskTypes = Nothing
 
@@ -117,7 +117,7 @@ Partial Public Class Task
                 Dim ll As List(Of Shape) = Extentions.ToList(Pres.Slides.FindBySlideID(SlideID).Shapes.Range(sameStyleTasks))
                 For Each tempShp In ll
                     tempShp.Delete()
-                    Runtime.InteropServices.Marshal.ReleaseComObject(tempShp)
+                    ReleaseComObject(tempShp)
                 Next
                 ll = Nothing
             End If

@@ -131,7 +131,7 @@ Partial Public Class Task
                     End If
                 Catch ex As Exception
                     shp.Delete()
-                    Runtime.InteropServices.Marshal.ReleaseComObject(shp)
+                    ReleaseComObject(shp)
                 End Try
             Next
         End If
@@ -158,7 +158,7 @@ Partial Public Class Task
                         ' Deleting inside the loop is allowed because TaskShapeArray is an array
                         ' fetched before the loop.
                         shp.Delete()
-                        Runtime.InteropServices.Marshal.ReleaseComObject(shp)
+                        ReleaseComObject(shp)
                     End If
                 End If
             Next

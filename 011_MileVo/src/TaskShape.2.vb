@@ -63,7 +63,7 @@ Partial Public Class Task
             If ShapeArr IsNot Nothing Then
                 Dim ShapeRng As PowerPoint.ShapeRange = ShapeUtilities.GetShapePresentation(GroupedTaskShp).Slides.FindBySlideID(ShapeUtilities.GetShapeSlideID(GroupedTaskShp)).Shapes.Range(ShapeArr)
                 ShapeRng.Delete()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(ShapeRng)
+                ReleaseComObject(ShapeRng)
             End If
 
         Catch ex As Exception

@@ -159,7 +159,7 @@ Partial Public Class Task
                         For intshp As Integer = 1 To taskMainShape.GroupItems.Count
                             If taskMainShape.GroupItems(intshp).Name.ToLower.Contains("chevron clip") Then
                                 taskMainShape.GroupItems(intshp).Delete()
-                                System.Runtime.InteropServices.Marshal.ReleaseComObject(taskMainShape.GroupItems(intshp))
+                                ReleaseComObject(taskMainShape.GroupItems(intshp))
                             End If
                         Next
                     Catch ex As Exception
@@ -179,7 +179,7 @@ Partial Public Class Task
                 For intshp As Integer = 1 To GroupedTask.GroupItems.Count
                     If GroupedTask.GroupItems(intshp).Name.ToLower.Contains("chevron clip") Then
                         GroupedTask.GroupItems(intshp).Delete()
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(GroupedTask.GroupItems(intshp))
+                        ReleaseComObject(GroupedTask.GroupItems(intshp))
                     End If
                 Next
             End If
@@ -224,7 +224,7 @@ Partial Public Class Task
                 Catch ex1 As Exception
                     ' A failing shape is released and skipped. The progress bar still advances, so
                     ' the count stays in step.
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(shape)
+                    ReleaseComObject(shape)
                 End Try
                 ProgressBarIncrementer.IncrementProgressBar()
             Next

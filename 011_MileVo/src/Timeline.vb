@@ -1223,7 +1223,7 @@ Public Class Timeline
                         matchShape.Delete()
                         ' The line is removed from gridlines before Delete so later searches never
                         ' reach the deleted shape. Its COM reference is then released.
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(matchShape)
+                        ReleaseComObject(matchShape)
                     End If
                 End If
             End If
@@ -1249,7 +1249,7 @@ Public Class Timeline
             If counter <> increment Then
                 If Not gl Is firstGridLine And Not gl Is lastGridLine Then
                     gl.Delete()
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(gl)
+                    ReleaseComObject(gl)
                 End If
             Else
                 counter = 0
