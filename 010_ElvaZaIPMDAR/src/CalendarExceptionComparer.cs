@@ -1,4 +1,3 @@
-using ElvaZa.IPMDAR.Schema;
 using System.Collections.Generic;
 
 namespace ElvaZa.IPMDAR

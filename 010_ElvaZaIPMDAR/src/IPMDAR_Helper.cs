@@ -1,4 +1,5 @@
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 using MSProjectUtilities;
 using System;
 using System.Collections.Generic;

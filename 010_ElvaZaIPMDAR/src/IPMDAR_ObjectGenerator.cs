@@ -21,6 +21,7 @@ namespace ElvaZa.IPMDAR
         private readonly I_IPMDAR_Settings _ipmdarSettings;
         private readonly CyraVik.Common.IAldeTix _ssiApp;
         private readonly I_IPMDAR_CalendarExceptionObjectGenerator _calExceptionObjectGenerator;
+        private readonly IMSPIntegratedProjectHelper _multiProjectHelper;
         private readonly Microsoft.Office.Interop.MSProject.Application _prjApp;
 
         public IPMDAR_ObjectGenerator(IMSPApp mspApp, I_IPMDAR_Settings ipmdarSettings, IMSPIntegratedProjectHelper multiProjectHelper,
@@ -412,10 +413,10 @@ namespace ElvaZa.IPMDAR
         /// </summary>
         private MSPDurationType GetMSDurTypeFromIPMDARDurUnit()
         {
-            MSPDurationType toReturn = MSPDurationType.DURATION;
+            MSPDurationType toReturn = MSPDurationType.Hours;
 
-            if (_ipmdarSettings.TaskFieldData.DurationUnit == DurationUnitID.WORKING_DAYS)
-                toReturn = MSPDurationType.WORKING_DURATION;
+            if (_ipmdarSettings.TaskFieldData.DurationUnit == IPMDARDurationUnit.DAYS)
+                toReturn = MSPDurationType.Days;
 
             return toReturn;
         }

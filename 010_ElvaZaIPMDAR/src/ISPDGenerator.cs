@@ -1,5 +1,4 @@
 using Microsoft.Office.Interop.MSProject;
-using CyraVik.Common.Framework;
 using ElvaZa.IPMDAR.Enums;
 using ElvaZa.IPMDAR.Models;
 

@@ -1,5 +1,6 @@
 using CyraVik.Common.ProgressIndication;
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 using MSProjectUtilities;
 using MSProjectUtilities.MultiProject;
 using MSProjectUtilities.Extensions;
@@ -9,6 +10,7 @@ using System.Collections.Generic;
 using System.Linq;
 using ElvaZa.IPMDAR.Settings;
 using System.Reflection;
+using CyraVik.Common.TextServices;
 
 namespace ElvaZa.IPMDAR
 {
@@ -16,6 +18,7 @@ namespace ElvaZa.IPMDAR
 	{
 		private readonly I_IPMDAR_ObjectGenerator _objGenerator;
 		private readonly IProgressKeeper _pk;
+		private readonly IMSPIntegratedProjectHelper _mph;
 		private readonly I_IPMDAR_Settings _settings;
 
 		public SPDGenerator(I_IPMDAR_Settings settings, I_IPMDAR_ObjectGenerator objGenerator, IMSPIntegratedProjectHelper mph, IProgressKeeper pk)
@@ -415,6 +418,21 @@ namespace ElvaZa.IPMDAR
 			{
 				throw new SPDCalendarDataException(c.Name);
 			}
+		}
+
+		/// <summary>
+		/// One definition per slot that has a field: a Project field under its name in the project, a document property under its description.
+		/// </summary>
+		private List<IPMDAR_CustomFieldDefinition> GetCustomFieldDefinitions<T>(IPMDAR_CustomFieldDefinitionsSettings<T> customFieldDefSettings, Application app) where T : struct, IConvertible
+		{
+			return customFieldDefSettings.GetType().GetProperties()
+				.Select(p => p.GetValue(customFieldDefSettings) as IPMDAR_CustomFieldDefinitionSettings<T>)
+				.Where(f => f?.FieldConstant != null)
+				.Select(f => new IPMDAR_CustomFieldDefinition(f.CustomFieldID)
+				{
+					Name = f.FieldConstant.Value is PjField pjField ? app.FixedFieldConstantToFieldName(pjField) : ((Enum)(object)f.FieldConstant.Value).DescriptionAttr(),
+					Comments = f.Comments
+				}).ToList();
 		}
 
 		/// <summary>

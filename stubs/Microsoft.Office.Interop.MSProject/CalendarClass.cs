@@ -114,6 +114,7 @@ namespace Microsoft.Office.Interop.MSProject
         /// <summary>The date that lies the given working minutes after (or before) a date.</summary>
         internal DateTime AddWork(DateTime a, double minutes)
         {
+            if (minutes == 0) return a;
             var back = minutes < 0;
             minutes = Math.Abs(minutes);
             for (var d = a.Date; Math.Abs((d - a.Date).TotalDays) < 36600; d = d.AddDays(back ? -1 : 1))

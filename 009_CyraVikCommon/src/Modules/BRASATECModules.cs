@@ -25,6 +25,7 @@ namespace CyraVik.Common.Modules
             containerRegistry.Register<ISSIFileDownloader, SSIFileDownloader>();
             containerRegistry.Register<IFileUnblocker, FileUnblocker>();
             containerRegistry.Register<IZipFileExtractor, ZipFileExtractor>();
+            containerRegistry.RegisterSingleton<ProgressIndication.IProgressKeeper, ProgressIndication.ProgressKeeper>();
         }
     }
 

@@ -312,7 +312,7 @@ namespace CyraVik.Common.Registry
         /// Determines whether the given type requires JSON serialization for registry storage.
         /// Primitives, enums, strings, decimals, and date/time types are stored as-is.
         /// </summary>
-        private static bool IsComplexObject(Type type)
+        public static bool IsComplexObject(this Type type)
         {
             // IsPrimitive already covers the integer types, bool, char, float, double and IntPtr,
             // so only the listed structs need an explicit check.

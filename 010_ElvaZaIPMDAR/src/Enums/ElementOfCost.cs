@@ -1,4 +1,3 @@
-using CyraVik.Common.Framework;
 using System.ComponentModel;
 
 namespace ElvaZa.IPMDAR.Enums

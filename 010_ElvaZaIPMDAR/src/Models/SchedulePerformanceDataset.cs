@@ -3,7 +3,6 @@ using Newtonsoft.Json.Converters;
 using OfficeOpenXml;
 using Prism.Ioc;
 using CyraVik.Common.EPPlusExcelUtilities;
-using CyraVik.Common.FileServices.Framework;
 using ElvaZa.IPMDAR.Settings;
 using System;
 using System.Collections;

@@ -1,6 +1,9 @@
 using Prism.Ioc;
 using Prism.Modularity;
 using Prism.Regions;
+using ElvaZa.IPMDAR.Settings;
+using ElvaZa.IPMDAR.ViewModels;
+using ElvaZa.IPMDAR.Views;
 
 // ReSharper disable once CheckNamespace
 namespace ElvaZa.IPMDAR.Modules
@@ -34,6 +37,30 @@ namespace ElvaZa.IPMDAR.Modules
         /// <param name="containerProvider">The container provider.</param>
         public void OnInitialized(IContainerProvider containerProvider)
         {
+        }
+
+        /// <summary>
+        /// Registers the SPD export dialog the ribbon opens by its view name, its pages and the generator behind it; one settings profile is shared by all.
+        /// </summary>
+        public void RegisterTypes(IContainerRegistry containerRegistry)
+        {
+            RegisterExportServices(containerRegistry);
+            containerRegistry.RegisterDialog<IPMDARExportView, IPMDARExportViewModel>();
+            containerRegistry.RegisterDialog<IPMDARCrossReferencesView, IPMDARCrossReferencesViewModel>();
+            containerRegistry.RegisterForNavigation<TasksView>();
+            containerRegistry.RegisterForNavigation<ResourceAssignmentView>();
+            containerRegistry.RegisterForNavigation<IPMDARCrossReferenceValuesView>();
+        }
+
+        /// <summary>
+        /// The settings and the generator the export runs on, apart from the WPF views.
+        /// </summary>
+        public static void RegisterExportServices(IContainerRegistry containerRegistry)
+        {
+            containerRegistry.RegisterSingleton<I_IPMDAR_Settings, IPMDAR_Settings>();
+            containerRegistry.Register<I_IPMDAR_CalendarExceptionObjectGenerator, IPMDAR_CalendarExceptionObjectGenerator>();
+            containerRegistry.Register<I_IPMDAR_ObjectGenerator, IPMDAR_ObjectGenerator>();
+            containerRegistry.Register<ISPDGenerator, SPDGenerator>();
         }
     }
 }

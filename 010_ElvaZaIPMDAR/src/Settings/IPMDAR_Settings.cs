@@ -104,7 +104,7 @@ namespace ElvaZa.IPMDAR.Settings
             // "None" is the profile name both here and after ResetToDefault. Save writes under
             // whatever Name holds, so saving an unnamed profile writes a file called "None".
             name = "None";
-            ExportOption = OperationOption.OnlySelectedOptions;
+            ExportOption = OperationOption.SelectedTasks;
             // InitializeComponents has to run after brasatecApp is set and replaces every child
             // object, so any child reference taken before construction ends is not the one kept.
             InitializeComponents();
@@ -178,7 +178,7 @@ namespace ElvaZa.IPMDAR.Settings
         public void ResetToDefault()
         {
             Name = "None";
-            ExportOption = OperationOption.OnlySelectedOptions;
+            ExportOption = OperationOption.SelectedTasks;
 
             ToggleCreateAllFiles(true);
             DatasetMetadata.ResetToDefault();

@@ -1,14 +1,8 @@
-using IPMDAR.CSDR;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;
 using ElvaZa.IPMDAR.Settings;
-using ElvaZa.IPMDAR.Utilities;
 using CyraVik.Common.TextServices;
-using CyraVik.StandardItems;
-using CyraVik.WPF.Extended.BaseClasses.ViewModels;
-using CyraVik.WPF.Extended.Interfaces;
-using CyraVik.WPF.Extended.Utilities.Logging;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -20,6 +14,9 @@ namespace ElvaZa.IPMDAR.ViewModels
 {
     public partial class CustomFieldDefinitionsViewModel<ENUM, OBJ> : IPMDARViewModelBase where ENUM : struct, IConvertible
     {
+        private ObservableCollection<FieldSelectionModel<OBJ>> _customFieldDefinitions;
+        private MSPEntityType _entityType;
+
         public ObservableCollection<FieldSelectionModel<OBJ>> CustomFieldDefinitions
         {
             get => _customFieldDefinitions;
@@ -50,15 +47,15 @@ namespace ElvaZa.IPMDAR.ViewModels
         /// </summary>
         private void Settings_PropertyChanged(object sender, PropertyChangedEventArgs e)
         {
-            if (e.PropertyName == nameof(I_IPMDAR_Settings.ProjectCustomFieldDefinitions) && EntityType == MSPEntityType.MSP_ENTITY_PROJECT)
+            if (e.PropertyName == nameof(I_IPMDAR_Settings.ProjectCustomFieldDefinitions) && EntityType == MSPEntityType.Project)
             {
                 InitializeComponents();
             }
-            if (e.PropertyName == nameof(I_IPMDAR_Settings.TaskCustomFieldDefinitions) && EntityType == MSPEntityType.MSP_ENTITY_TASK)
+            if (e.PropertyName == nameof(I_IPMDAR_Settings.TaskCustomFieldDefinitions) && EntityType == MSPEntityType.Task)
             {
                 InitializeComponents();
             }
-            if (e.PropertyName == nameof(I_IPMDAR_Settings.ResourceCustomFieldDefinitions) && EntityType == MSPEntityType.MSP_ENTITY_RESOURCE)
+            if (e.PropertyName == nameof(I_IPMDAR_Settings.ResourceCustomFieldDefinitions) && EntityType == MSPEntityType.Resource)
             {
                 InitializeComponents();
             }
@@ -75,19 +72,19 @@ namespace ElvaZa.IPMDAR.ViewModels
             IPMDAR_CustomFieldDefinitionsSettings<ENUM> currentData = null;
             switch (EntityType)
             {
-                case MSPEntityType.MSP_ENTITY_TASK:
+                case MSPEntityType.Task:
                     currentData = Settings.TaskCustomFieldDefinitions as IPMDAR_CustomFieldDefinitionsSettings<ENUM>;
                     fieldOptions = GetFieldOptions();
 
                     break;
-                case MSPEntityType.MSP_ENTITY_RESOURCE:
+                case MSPEntityType.Resource:
                     currentData = Settings.ResourceCustomFieldDefinitions as IPMDAR_CustomFieldDefinitionsSettings<ENUM>;
                     fieldOptions = GetFieldOptions();
                     // Resources can also pick the initials and group fields, which tasks cannot.
                     fieldOptions.Add((OBJ)(object)(_mspHelper.Fields.GetMSPField(PjField.pjResourceInitials)));
                     fieldOptions.Add((OBJ)(object)(_mspHelper.Fields.GetMSPField(PjField.pjResourceGroup)));
                     break;
-                case MSPEntityType.MSP_ENTITY_PROJECT:
+                case MSPEntityType.Project:
                     currentData = Settings.ProjectCustomFieldDefinitions as IPMDAR_CustomFieldDefinitionsSettings<ENUM>;
                     foreach (MSPBuiltInDocProp item in Enum.GetValues(typeof(MSPBuiltInDocProp)))
                     {
@@ -121,7 +118,7 @@ namespace ElvaZa.IPMDAR.ViewModels
                     .GetProperties().ToList()
                     .Where(prop => prop.Name == fieldNum)
                     .Select(prop => prop.GetValue(((object)currentData)) as IPMDAR_CustomFieldDefinitionSettings<ENUM>).FirstOrDefault();
-                if (EntityType != MSPEntityType.MSP_ENTITY_PROJECT)
+                if (EntityType != MSPEntityType.Project)
                 {
                     var fieldOptionsMSPField = fieldOptions.Select(f=>f as IMSPField).ToList();
                     IMSPField selectedField = null;
@@ -161,7 +158,7 @@ namespace ElvaZa.IPMDAR.ViewModels
                 {
                     if (e.PropertyName == nameof(fieldModel.SelectedField))
                     {
-                        if (EntityType != MSPEntityType.MSP_ENTITY_PROJECT)
+                        if (EntityType != MSPEntityType.Project)
                         {
                             var fieldModelField = fieldModel.SelectedField as IMSPField;
                             if (fieldModelField.IsNull)

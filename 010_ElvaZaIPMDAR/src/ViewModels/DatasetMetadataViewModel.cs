@@ -1,7 +1,6 @@
 using ElvaZa.IPMDAR.Enums;
 using ElvaZa.IPMDAR.Settings;
 using CyraVik.Common.TextServices;
-using CyraVik.WPF.Infrastructure;
 using System;
 using System.ComponentModel;
 using Prism.Commands;

@@ -1,9 +1,5 @@
 using MSProjectUtilities;
 using ElvaZa.IPMDAR.Settings;
-using ElvaZa.IPMDAR.Utilities;
-using CyraVik.WPF.Extended.BaseClasses.ViewModels;
-using CyraVik.WPF.Extended.Interfaces;
-using CyraVik.WPF.Extended.Utilities.Logging;
 
 namespace ElvaZa.IPMDAR.ViewModels
 {

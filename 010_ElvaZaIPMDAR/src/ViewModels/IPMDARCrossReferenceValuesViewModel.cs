@@ -91,7 +91,7 @@ namespace ElvaZa.IPMDAR.ViewModels
             foreach(T value in Enum.GetValues(typeof(T)))
             {
                 var crossReferenceValue = new CrossReferenceValuesModel();
-                crossReferenceValue.Name = value.DescriptionAttr();
+                crossReferenceValue.Name = ((Enum)(object)value).DescriptionAttr();
 				// Matches a settings property by its EnumCrossReferenceAttribute number equal to
 				// the enum's integer value; a property without the attribute makes this lookup
 				// throw, and no match yields a null list.

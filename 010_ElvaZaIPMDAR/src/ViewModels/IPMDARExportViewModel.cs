@@ -1,5 +1,6 @@
 using MSProjectUtilities.Fields;
 using Microsoft.Office.Interop.MSProject;
+using Exception = System.Exception;
 using MSProjectUtilities;
 using Newtonsoft.Json;
 using Prism.Commands;
@@ -14,7 +15,6 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Diagnostics;
 using System.IO;
-using CyraVik.Common.Forms.Enums;
 using CyraVik.Common.Settings;
 using System;
 using CyraVik.Common.Forms.ViewModels;
@@ -34,6 +34,9 @@ namespace ElvaZa.IPMDAR.ViewModels
     {
         #region events
         public event Action<IDialogResult> RequestClose;
+        private readonly ISPDGenerator _spdGenerator;
+        private readonly IProgressKeeper _pk;
+        private readonly CyraVik.Common.Logging.ISSILogger _logger;
         #endregion
 
         #region dependency properties

@@ -1,4 +1,5 @@
 using ElvaZa.IPMDAR.Settings;
+using MSProjectUtilities;
 using CyraVik.Common.Forms.ViewModels;
 
 namespace ElvaZa.IPMDAR.ViewModels
@@ -8,6 +9,7 @@ namespace ElvaZa.IPMDAR.ViewModels
     /// </summary>
     public class IPMDARViewModelBase : CommonViewModelBase
     {
+        protected IMSPHelper _mspHelper;
         private I_IPMDAR_Settings _settings;
         public I_IPMDAR_Settings Settings
         {

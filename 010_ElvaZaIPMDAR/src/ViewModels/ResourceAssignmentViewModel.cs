@@ -1,15 +1,7 @@
-using IPMDAR.CSDR;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;
 using ElvaZa.IPMDAR.Settings;
-using ElvaZa.IPMDAR.Utilities;
-using ElvaZa.IPMDAR.Utilities.Exceptions;
-using CyraVik.Common.FileServices.Framework.Interfaces;
-using CyraVik.StandardItems;
-using CyraVik.WPF.Extended.BaseClasses.ViewModels;
-using CyraVik.WPF.Extended.Interfaces;
-using CyraVik.WPF.Extended.Utilities.Logging;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
@@ -18,6 +10,9 @@ namespace ElvaZa.IPMDAR.ViewModels
 {
     public partial class ResourceAssignmentViewModel : CrossReferencerBase
     {
+        private IMSPField _selectedResourceNameField, _selectedElementOfCostField;
+        private ObservableCollection<IMSPField> _resourceNameFieldOptions, _elementOfCostFieldOptions;
+
         /// <inheritdoc cref="IMSPField"/>
         public IMSPField SelectedResourceNameField
         {
@@ -93,7 +88,7 @@ namespace ElvaZa.IPMDAR.ViewModels
             // Name can come from the resource name, the code or any resource text field.
             ResourceNameFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjResourceName));
             ResourceNameFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjResourceCode));
-            ResourceNameFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.MSP_FIELD_TYPE_TEXT, PjFieldType.pjResource));
+            ResourceNameFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjResource));
 
             // The element of cost can come from type, code, group, initials or any resource text,
             // number or yes/no field.
@@ -101,9 +96,9 @@ namespace ElvaZa.IPMDAR.ViewModels
             ElementOfCostFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjResourceCode));
             ElementOfCostFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjResourceGroup));
             ElementOfCostFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjResourceInitials));
-            ElementOfCostFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.MSP_FIELD_TYPE_TEXT, PjFieldType.pjResource));
-            ElementOfCostFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.MSP_FIELD_TYPE_NUMBER, PjFieldType.pjResource));
-            ElementOfCostFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.MSP_FIELD_TYPE_BOOLEAN, PjFieldType.pjResource));
+            ElementOfCostFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjResource));
+            ElementOfCostFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Number, PjFieldType.pjResource));
+            ElementOfCostFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Flag, PjFieldType.pjResource));
         }
 
         private void SetDefaultValues()

@@ -1,8 +1,6 @@
 using Microsoft.Office.Interop.MSProject;
 using Prism.Mvvm;
-using ElvaZa.Data;
 using ElvaZa.IPMDAR.Settings;
-using ElvaZa.Shared.ViewModels;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
@@ -13,6 +11,10 @@ using MSProjectUtilities.Fields;
 namespace ElvaZa.IPMDAR.ViewModels {
     public partial class TasksViewModel : CrossReferencerBase
     {
+        private IMSPField _selectedAssessedPercentCompleteField, _selectedCalculatedPercentCompleteField, _selectedCommentsField, _selectedControlAccountField, _selectedCriticalPathField, _selectedDrivingPathField, _selectedEVTField, _selectedIMPIdField, _selectedNameField, _selectedOBSField, _selectedOtherEVTField, _selectedPlanningLevelIDField, _selectedSOWRefField, _selectedSourceSubprojectField, _selectedSourceTaskRefField, _selectedSubcontractorRefField, _selectedTaskSubtypeField, _selectedUniqueIDField, _selectedWBSField, _selectedWorkPackageField;
+        private ObservableCollection<IMSPField> _assessedPercentCompleteFieldOptions, _calculatedPercentCompleteFieldOptions, _commentsFieldOptions, _controlAccountFieldOptions, _criticalPathFieldOptions, _drivingPathFieldOptions, _evtFieldOptions, _impIdFieldOptions, _nameFieldOptions, _obsFieldOptions, _planningLevelIDFieldOptions, _sourceSubprojectFieldOptions, _sourceTaskRefFieldOptions, _sowRefFieldOptions, _subcontractorRefFieldOptions, _taskSubtypeFieldOptions, _uniqueIdFieldOptions, _wbsFieldOptions, _workPackageFieldOptions;
+        private bool _addCAField2;
+
         /// <summary>
         /// Each task data item has a Selected*Field property bound to the user's pick and a
         /// matching *FieldOptions list of the choices offered. Every setter goes through
@@ -688,10 +690,10 @@ namespace ElvaZa.IPMDAR.ViewModels {
             // Unique ID, then ID, are offered ahead of the task text fields.
             UniqueIDFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjTaskUniqueID));
             UniqueIDFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjTaskID));
-            UniqueIDFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjString, PjFieldType.pjTask));
+            UniqueIDFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjTask));
 
             NameFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjTaskName));
-            NameFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjString, PjFieldType.pjTask));
+            NameFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjTask));
 
             // The None entry is added first to every optional item's list. The required items
             // (unique ID, name, critical path, calculated percent complete) get no None entry.
@@ -701,8 +703,8 @@ namespace ElvaZa.IPMDAR.ViewModels {
             TaskSubtypeFieldOptions.AddRange(NameFieldOptions);
             // On top of the name and text fields, task number and duration fields are also
             // accepted for the subtype.
-            TaskSubtypeFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjNumber, PjFieldType.pjTask));
-            TaskSubtypeFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjDuration, PjFieldType.pjTask));
+            TaskSubtypeFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Number, PjFieldType.pjTask));
+            TaskSubtypeFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Duration, PjFieldType.pjTask));
 
             // The planning level list takes the subtype list as it is now, None entry included. It
             // must stay after the three subtype lines above.
@@ -713,14 +715,14 @@ namespace ElvaZa.IPMDAR.ViewModels {
             WBSFieldOptions.Add(MSPField.NoneField());
             WBSFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjTaskWBS));
             WBSFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjTaskOutlineNumber));
-            WBSFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjString, PjFieldType.pjTask));
-            WBSFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjDuration, PjFieldType.pjTask));
+            WBSFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjTask));
+            WBSFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Duration, PjFieldType.pjTask));
 
             // OBSFieldOptions (None, task text fields, task duration fields) is the template for
             // the six lists copied from it below. Changing it changes all of them.
             OBSFieldOptions.Add(MSPField.NoneField());
-            OBSFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjString, PjFieldType.pjTask));
-            OBSFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjDuration, PjFieldType.pjTask));
+            OBSFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjTask));
+            OBSFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Duration, PjFieldType.pjTask));
 
             // Each of these copies includes OBS's None entry, so none of them adds its own.
             ControlAccountFieldOptions.AddRange(OBSFieldOptions);
@@ -752,14 +754,14 @@ namespace ElvaZa.IPMDAR.ViewModels {
             // Comments can come from the task notes or any task text field.
             CommentsFieldOptions.Add(MSPField.NoneField());
             CommentsFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjTaskNotes));
-            CommentsFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjString, PjFieldType.pjTask));
+            CommentsFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjTask));
 
             // The critical path choices are the built-in Critical flag, then task text, flag and
             // duration fields. There is no None entry, because this item is required.
             CriticalPathFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjTaskCritical));
-            CriticalPathFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjString, PjFieldType.pjTask));
-            CriticalPathFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjFlag, PjFieldType.pjTask));
-            CriticalPathFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjDuration, PjFieldType.pjTask));
+            CriticalPathFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjTask));
+            CriticalPathFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Flag, PjFieldType.pjTask));
+            CriticalPathFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Duration, PjFieldType.pjTask));
 
             // Driving path is optional. It gets its own None entry first and then every critical
             // path choice, so it must come after the critical path list is filled.
@@ -775,7 +777,7 @@ namespace ElvaZa.IPMDAR.ViewModels {
             // task number field.
             AssessedPercentCompleteFieldOptions.Add(MSPField.NoneField());
             AssessedPercentCompleteFieldOptions.Add(_mspHelper.Fields.GetMSPField(PjField.pjTaskPhysicalPercentComplete));
-            AssessedPercentCompleteFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.pjNumber, PjFieldType.pjTask));
+            AssessedPercentCompleteFieldOptions.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Number, PjFieldType.pjTask));
         }
 
         /// <summary>

@@ -1,0 +1,100 @@
+using CyraVik.Common;
+using CyraVik.Common.Modules;
+using CyraVik.Common.TextServices;
+using ElvaZa.IPMDAR.Modules;
+using ElvaZa.IPMDAR.Settings;
+using Microsoft.Office.Interop.MSProject;
+using MSProjectUtilities;
+using MSProjectUtilities.Modules;
+using Newtonsoft.Json.Linq;
+using Prism.Events;
+using Prism.Ioc;
+using Prism.Unity;
+using System;
+using System.IO;
+using System.Linq;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace ElvaZa.IPMDAR.Tests
+{
+    public class SPDExportTests
+    {
+        string dir;
+
+        /// <summary>
+        /// Wires the add-in's modules the way its bootstrapper does around the MS Project stand-in holding examples/Sample.xml,
+        /// lets the test set the profile (and the selection), then generates the dataset and writes its files as the export dialog does.
+        /// </summary>
+        JArray Export(Action<I_IPMDAR_Settings, Application> setUp, string file)
+        {
+            var container = new UnityContainerExtension();
+            ContainerLocator.SetContainerExtension(() => container);
+            container.RegisterInstance<IEventAggregator>(new EventAggregator());
+            new BRASATECHelperModule().RegisterTypes(container);
+            new BRASATECLicensingModule().RegisterTypes(container);
+            new BRASATECUpdatingModule().RegisterTypes(container);
+            container.RegisterSingleton<IAldeTix, AldeTix>();
+            container.Resolve<IAldeTix>().Initialize(AldeTixName.SSI_Tools_For_MSProject, new DateTime(2024, 7, 3), "4.1.0.0", null);
+            Application app = new ApplicationClass();
+            app.FileOpen(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Sample.xml"));
+            container.RegisterInstance<IMSPApp>(new MSPApp(app));
+            new MSPUtilitiesModule().RegisterTypes(container);
+            BRASATEC_IPMDAR_Module.RegisterExportServices(container);
+            var settings = container.Resolve<I_IPMDAR_Settings>();
+            setUp(settings, app);
+            dir = Path.Combine(Path.GetTempPath(), "ipmdar-tests", Guid.NewGuid().ToString("N"));
+            container.Resolve<ISPDGenerator>().CreateSchedulePerformanceDataSet(app.ActiveProject).ExportToJson(new DirectoryInfo(dir), settings);
+            return Read(file);
+        }
+
+        JArray Read(string name) => JArray.Parse(File.ReadAllText(Path.Combine(dir, name + ".json")));
+
+        [Fact]
+        public void SampleSchedule_ExportsItsDatasetFiles()
+        {
+            var tasks = Export((s, app) => s.ExportOption = OperationOption.AllTasks, "Tasks");
+
+            Assert.Equal(12, tasks.Count);
+            Assert.Equal("SUMMARY", (string)tasks.Single(t => (string)t["Name"] == "Design")["TaskTypeID"]);
+            Assert.Equal("MILESTONE", (string)tasks.Single(t => (string)t["Name"] == "Release")["TaskTypeID"]);
+            var links = Read("TaskRelationships");
+            Assert.Equal(9, links.Count);
+            var frontend = links.Single(l => (string)l["SuccessorTaskID"] == "8");
+            Assert.Equal("7", (string)frontend["PredecessorTaskID"]);
+            Assert.Equal("START_TO_START", (string)frontend["RelationshipTypeID"]);
+            Assert.Equal(16.0, (double)frontend["LagDuration"]);
+            Assert.Equal(32.0, (double)Read("TaskScheduleData").Single(r => (string)r["TaskID"] == "8")["TotalFloatDuration"]);
+            Assert.Equal("2", (string)Read("TaskOutlineStructure").Single(n => (string)n["TaskID"] == "3")["ParentTaskID"]);
+            Assert.Equal(6, Read("ResourceAssignments").Count);
+            Assert.Equal("IPMDAR_SCHEDULE_PERFORMANCE_DATASET/1.0", File.ReadAllText(Path.Combine(dir, "FileType.txt")));
+        }
+
+        // Exporting the selected tasks keeps only the links whose predecessor was exported too.
+        [Fact]
+        public void SelectedTasks_KeepOnlyLinksAmongThem()
+        {
+            var links = Export((s, app) => app.SelectRow(7, false, 3, null, null), "TaskRelationships");
+
+            Assert.Equal(3, Read("Tasks").Count);
+            Assert.Equal(new[] { "7>8", "7>9", "8>9" }, links.Select(l => $"{l["PredecessorTaskID"]}>{l["SuccessorTaskID"]}").OrderBy(x => x));
+        }
+
+        // The subtype comes from the chosen field through the cross reference and its evaluation condition.
+        [Fact]
+        public void TaskSubtype_IsCrossReferencedFromTheChosenField()
+        {
+            var tasks = Export((s, app) =>
+            {
+                s.ExportOption = OperationOption.AllTasks;
+                s.TaskFieldData.TaskSubtypeField = PjField.pjTaskText1;
+                s.TaskFieldData.TaskSubTypeEvaluationCondition = PositiveStringEvaluationCondition.StartsWith;
+                s.TaskSubTypeCrossReferences.ContractualMilestone.Add("Mile");
+            }, "Tasks");
+
+            Assert.Equal(new[] { "1", "5", "12" }, tasks.Where(t => (string)t["TaskSubtypeID"] == "CONTRACTUAL_MILESTONE").Select(t => (string)t["ID"]));
+            Assert.Equal(3, tasks.Count(t => t["TaskSubtypeID"] != null));
+        }
+    }
+}
