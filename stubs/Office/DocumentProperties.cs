@@ -26,7 +26,7 @@ namespace Microsoft.Office.Core
     {
         readonly List<Property> items = new List<Property>();
 
-        class Property : DocumentProperty
+        public class Property : DocumentProperty
         {
             public DocumentPropertyCollection Owner;
             public string Name { get; set; }
