@@ -47,20 +47,6 @@ namespace MSProjectUtilities
         Currecny
     }
 
-    public enum MSPFieldType
-    {
-        Text,
-        Number,
-        Start,
-        Finish,
-        Cost,
-        Date,
-        Duration,
-        Flag,
-        OutlineCode,
-        BaselineStart,
-        BaselineFinish
-    }
 
     /// <summary>
     /// Values are out of order but fixed; they must keep matching the integers the scheduling

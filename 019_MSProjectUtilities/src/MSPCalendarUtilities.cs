@@ -16,7 +16,7 @@ namespace MSProjectUtilities
             // A day that is not working returns 0 without reading any shift.
             double _hours = 0;
 
-            // Cal.Period[dt] is looked up again for each shift, so every shift reads the same date
+            // Cal.Period(dt) is looked up again for each shift, so every shift reads the same date
             // from the calendar.
             if (Cal.Period(dt).Working)
             {

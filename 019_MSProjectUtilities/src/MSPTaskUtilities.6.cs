@@ -49,7 +49,7 @@ namespace MSProjectUtilities
             bool success = false;
             try
             {
-                // Any value other than Predecessors is treated as a successor link.
+                // Any value other than Predecessor is treated as a successor link.
                 if (depDir == MSPDependencyDirection.Predecessor)
                 {
                     t.LinkPredecessors(tsks, linkType, lag);

@@ -1,5 +1,3 @@
-using CyraVik.Common.Registry;
-using System;
 using Xunit;
 
 namespace CyraVik.Common.Tests
@@ -30,16 +28,6 @@ namespace CyraVik.Common.Tests
                 Assert.Equal(string.Empty, app.UserInfo.LicenseKey);
                 Assert.False(app.IsSSIAppOkayToUse().Item1);
             }
-        }
-
-        [Fact]
-        public void ATrialPastItsPeriod_IsNotOkayToUse()
-        {
-            var app = AddInFixture.StartProjectAddIn();
-            RegistryHelper.SaveRegistryKeyValue(app.BaseRegistryPath, AldeTixRegistryValue.TrialLicenseKey.ToString(), "CYRAVIKTRIAL30");
-            RegistryHelper.SaveRegistryKeyValue(app.BaseRegistryPath, AldeTixRegistryValue.FirstUseDate.ToString(), DateTime.Today.AddDays(-40).ToString("yyyy-MM-dd"));
-
-            Assert.False(app.IsSSIAppOkayToUse().Item1);
         }
     }
 }

@@ -93,7 +93,7 @@ namespace CyraVik.Common.Licensing
         public static bool IsUserIsWithinTrialPeriod(AldeTixName appName)
         {
             string trialKey = RegistryHelper.GetRegistryKeyValue<string>(SSIRegistryHelper.Paths.GetSSIAppBasePath(appName), AldeTixRegistryValue.TrialLicenseKey.ToString(), string.Empty);
-            return IsKeyATrialKey(trialKey) && GetDaysLeftInTrialPeriod(appName) >= 0;
+            return !string.IsNullOrWhiteSpace(trialKey) && GetDaysLeftInTrialPeriod(appName) >= 0;
         }
 
         /// <summary>

@@ -108,9 +108,8 @@ namespace JalviLio.FindAndFilter
          private Microsoft.Office.Interop.MSProject.PjField? GetLookupField()
       {
          Microsoft.Office.Interop.MSProject.PjField? retval = null;
-         // Every row above the active cell is checked in turn and each pass overwrites retval, so
-         // the result comes only from the row directly above it. On row 1 the loop never runs and
-         // null is returned.
+         // The rows above the active cell are checked from the top; the first row holding a known
+         // header gives the field. On row 1 the loop never runs and null is returned.
          for (int i = 1; i < _xlApp.ActiveCell.Row; i++)
          {
             string tempCellVal = _xlApp.ActiveSheet.Cells[i, _xlApp.ActiveCell.Column].Text;

@@ -1,3 +1,4 @@
+// Stands in for the Project Online sign-in window: a sign-in service is not rebuilt here.
 using System;
 
 namespace MSProjectUtilities.ProjectServer

@@ -126,9 +126,9 @@ namespace JalviLio.WPF.ViewModels
             MSPFields.Add(CreateMSPField("WBS"));
 
             //POPULATE DATA FIELDS
-            PopulateMSPDataFields(MSPFieldType.TEXT);
-            PopulateMSPDataFields(MSPFieldType.NUMBER);
-            PopulateMSPDataFields(MSPFieldType.DATE);
+            PopulateMSPDataFields(MSPFieldType.Text);
+            PopulateMSPDataFields(MSPFieldType.Number);
+            PopulateMSPDataFields(MSPFieldType.Date);
         }
 
         private MSPField CreateMSPField(string fieldName)
@@ -156,13 +156,13 @@ namespace JalviLio.WPF.ViewModels
             int FieldCount = 0;
             switch (fieldType)
             {
-                case MSPFieldType.TEXT:
+                case MSPFieldType.Text:
                     FieldCount = 30;
                     break;
-                case MSPFieldType.NUMBER:
+                case MSPFieldType.Number:
                     FieldCount = 20;
                     break;
-                case MSPFieldType.DATE:
+                case MSPFieldType.Date:
                     FieldCount = 10;
                     break;
             } //FieldType Switch
@@ -170,7 +170,7 @@ namespace JalviLio.WPF.ViewModels
             //Create the specified number of new MSPFields
             for (int x = 1; x <= FieldCount; x++)
             {
-                // Field names come from the enum text plus a number, e.g. TEXT and 3 give "TEXT3".
+                // Field names come from the enum text plus a number, e.g. Text and 3 give "Text3".
                 MSPFields.Add(CreateMSPField(fieldType.ToString() + x.ToString()));
             }
         }

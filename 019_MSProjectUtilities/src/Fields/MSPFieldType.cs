@@ -1,0 +1,17 @@
+namespace MSProjectUtilities
+{
+    public enum MSPFieldType
+    {
+        Text,
+        Number,
+        Start,
+        Finish,
+        Cost,
+        Date,
+        Duration,
+        Flag,
+        OutlineCode,
+        BaselineStart,
+        BaselineFinish
+    }
+}
