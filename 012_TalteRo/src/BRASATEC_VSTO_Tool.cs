@@ -34,5 +34,6 @@ namespace TalteRo
         AddCommonDependency,
         ScheduleRiskAnalysis,
         SaveEnterpriseProjectsLocally,
+        UnKnown,
     }
 }

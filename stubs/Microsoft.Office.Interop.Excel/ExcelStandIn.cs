@@ -554,7 +554,9 @@ namespace Microsoft.Office.Interop.Excel
 
         public int SplitRow { get; set; }
         public int SplitColumn { get; set; }
-        public int Hwnd => 0;
+        // Excel's main window: a hidden form, so the dialogs an add-in shows over it have an owner.
+        static System.Windows.Forms.Form hostWindow;
+        public int Hwnd => (hostWindow ?? (hostWindow = new System.Windows.Forms.Form())).Handle.ToInt32();
 
         /// <summary>Freezes at the split if one is set, else above and left of the active cell.</summary>
         public bool FreezePanes

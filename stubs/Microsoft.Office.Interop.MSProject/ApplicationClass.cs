@@ -186,7 +186,7 @@ namespace Microsoft.Office.Interop.MSProject
             return true;
         }
         int Row => selection.Tasks.Count == 0 ? 0 : active.TaskList.IndexOf(selection.Tasks[0]) + 1;
-        public bool SelectAll() => Select(active?.TaskList ?? new List<TaskClass>());
+        public bool SelectAll() => Select(VisibleTasks());
         public bool SelectSheet() => SelectAll();
         public bool SelectBeginning(object Extend) => Select(active.TaskList.Take(1), Extend is true);
         public bool SelectEnd(object Extend) => Select(active.TaskList.Skip(active.TaskList.Count - 1), Extend is true);

@@ -7,7 +7,7 @@ namespace Microsoft.Office.Interop.MSProject
         public object ACWP { get => O(); set => S(value); }
         public object Active { get => O(); set => S(value); }
         public object ActualCost { get => O(); set => S(value); }
-        public object ActualDuration { get => O(); set => S(value); }
+        public object ActualDuration { get => Values.ContainsKey(nameof(ActualDuration)) ? O() : (object)System.Convert.ToInt32(System.Convert.ToDouble(Duration ?? 0) * System.Convert.ToDouble(PercentComplete ?? 0) / 100); set => S(value); }
         public object ActualFinish { get => O(); set => S(value); }
         public object ActualOvertimeCost { get => O(); set => S(value); }
         public object ActualOvertimeWork { get => O(); set => S(value); }
@@ -728,7 +728,7 @@ namespace Microsoft.Office.Interop.MSProject
         public object Recurring { get => O(); set => S(value); }
         public object RegularWork { get => O(); set => S(value); }
         public object RemainingCost { get => O(); set => S(value); }
-        public object RemainingDuration { get => O(); set => S(value); }
+        public object RemainingDuration { get => Values.ContainsKey(nameof(RemainingDuration)) ? O() : (object)System.Convert.ToInt32(System.Convert.ToDouble(Duration ?? 0) * (100 - System.Convert.ToDouble(PercentComplete ?? 0)) / 100); set => S(value); }
         public object RemainingOvertimeCost { get => O(); set => S(value); }
         public object RemainingOvertimeWork { get => O(); set => S(value); }
         public object RemainingWork { get => O(); set => S(value); }

@@ -201,6 +201,7 @@ namespace Microsoft.Office.Interop.MSProject
     {
         public PjConnectionState ConnectionState { get; set; }
         public PjProfileType Type { get; set; }
+        public string Server { get; set; }
     }
     public class ProfilesClass : Items<Profile>, Profiles
     {

@@ -549,6 +549,7 @@ namespace Microsoft.Office.Interop.MSProject
         PjConnectionState ConnectionState { get; set; }
         string Name { get; set; }
         PjProfileType Type { get; set; }
+        string Server { get; set; }
     }
     public interface Profiles : IEnumerable
     {

@@ -45,6 +45,7 @@ namespace Microsoft.Office.Interop.MSProject
         string CustomFieldGetFormula(PjCustomField FieldID);
         bool SetResourceFieldByID(object Field, object Value, object AllSelectedResources = null, object Create = null, object ResourceID = null, object ProjectName = null);
         bool FindEx(object Field, object Test, object Value, object Next, object MatchCase, object FieldID, object TestID, object FindInSummaries);
+        bool SelectTaskField(object Row, object Column, object RowRelative = null, object Width = null, object Height = null, object Extend = null);
     }
 
     /// <summary>A named table, filter or group of a project; Delete removes it from its project's list.</summary>
@@ -116,6 +117,25 @@ namespace Microsoft.Office.Interop.MSProject
 
         internal static void RemoveTable(TableClass t) => tables.Remove(t);
 
+        /// <summary>The tasks the view shows: summaries unless hidden, passing every auto filter set.</summary>
+        internal IEnumerable<TaskClass> VisibleTasks() => (active?.TaskList ?? new List<TaskClass>()).Where(t =>
+            !(t.Summary is true && State.TryGetValue("SummaryTasksShow", out var s) && s is false) &&
+            State.Where(kv => kv.Key.StartsWith("AutoFilter:")).All(kv => PassesAutoFilter(t, kv.Key.Substring(11), (object[])kv.Value)));
+
+        bool PassesAutoFilter(TaskClass t, string field, object[] filter)
+        {
+            var text = t.GetField(FieldNameToFieldConstant(field, PjFieldType.pjTask));
+            if ((PjAutoFilterType)filter[0] == PjAutoFilterType.pjAutoFilterFlagYes) return text == "Yes";
+            if ((PjAutoFilterType)filter[0] != PjAutoFilterType.pjAutoFilterCustom) return true;
+            var test = Convert.ToString(filter[1]).ToLowerInvariant();
+            var criteria = Convert.ToString(filter[2]);
+            var cmp = double.TryParse(text.TrimEnd('%'), out var a) && double.TryParse(criteria.TrimEnd('%'), out var b) ? a.CompareTo(b) : string.Compare(text, criteria, StringComparison.OrdinalIgnoreCase);
+            if (test.Contains("contain")) return text.IndexOf(criteria, StringComparison.OrdinalIgnoreCase) >= 0 != test.Contains("not");
+            if (test.Contains("less")) return test.Contains("equal") ? cmp <= 0 : cmp < 0;
+            if (test.Contains("greater")) return test.Contains("equal") ? cmp >= 0 : cmp > 0;
+            return (cmp == 0) != test.Contains("not");
+        }
+
         /// <summary>The first selected task (the stand-in has no cell cursor).</summary>
         public Cell ActiveCell => new CellClass { Task = selection.Tasks.FirstOrDefault(), Text = selection.Tasks.FirstOrDefault()?.Name };
 
@@ -175,6 +195,15 @@ namespace Microsoft.Office.Interop.MSProject
         }
 
         public bool FindEx(object Field, object Test, object Value, object Next, object MatchCase, object FieldID, object TestID, object FindInSummaries) => FindEx(Field, Test, Value, Next, MatchCase, FieldID, TestID);
+
+        /// <summary>Selects Height task rows from Row and the cells of the field named Column (added to the selected fields with Extend).</summary>
+        public bool SelectTaskField(object Row, object Column, object RowRelative = null, object Width = null, object Height = null, object Extend = null)
+        {
+            SelectRow(Row, RowRelative ?? true, Height, Extend, null);
+            if (!(Extend is true)) selection.FieldIDs.Clear();
+            selection.FieldIDs.Add(((int)FieldNameToFieldConstant(Convert.ToString(Column), PjFieldType.pjTask)).ToString());
+            return true;
+        }
     }
 }
 

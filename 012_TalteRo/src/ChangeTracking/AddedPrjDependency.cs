@@ -48,7 +48,7 @@ namespace TalteRo.ChangeTracking
 		/// </summary>
 		internal static AddedPrjDependency FromDependencyInfo(DependencyInfo depInfo, PJ.Project prj, PJ.PjField trackingUIDField, Tasks.IEditablePrjTask parent, MSPDependencyDirection depDir)
 		{
-			string depTrackingUID = SSIChangeRecorder.GetTrackingUniqueID(prj.Tasks[depInfo.UID], trackingUIDField);
+			string depTrackingUID = Recording.BRASATECChangeRecorder2.GetTrackingUniqueID(prj.Tasks[depInfo.UID], trackingUIDField);
 
 			return FromDependencyInfo(depInfo, depTrackingUID, parent, depDir);
 		}

@@ -43,13 +43,13 @@ namespace TalteRo.ChangeTracking
 		/// <summary>
 		/// The storage attribute marks this setting as kept in a project custom property.
 		/// </summary>
-		[CyraVik.Common.Settings.SettingStorage(CyraVik.Common.Settings.SettingStorageLocation.Project_CustomProperty)]
+		[CyraVik.Common.Settings.SettingStorage(CyraVik.Common.Settings.SettingStorageLocation.FileProperties)]
 		public bool RecordAddedTasks
 		{
 			get { return _recordAddedTasks; }
 			set { SetProperty(ref _recordAddedTasks, value); }
 		}
-		[CyraVik.Common.Settings.SettingStorage(CyraVik.Common.Settings.SettingStorageLocation.Project_CustomProperty)]
+		[CyraVik.Common.Settings.SettingStorage(CyraVik.Common.Settings.SettingStorageLocation.FileProperties)]
 		public bool RecordDeletedTasks
 		{
 			get { return _recordDeletedTasks; }

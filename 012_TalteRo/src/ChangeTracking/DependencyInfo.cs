@@ -54,16 +54,16 @@ namespace TalteRo.ChangeTracking
                 // When the text holds row IDs instead of unique IDs, the ID is looked up in
                 // prj.Tasks to get the task's UniqueID, so a missing row fails here.
                 if (dependencyIDsAreUnique)
-                    uid = dependencyString.GetDependencyIDInt();
+                    uid = MSPDependencyUtilities.GetDependencyIDInt(dependencyString);
                 else
                 {
-                    var id = dependencyString.GetDependencyIDInt();
+                    var id = MSPDependencyUtilities.GetDependencyIDInt(dependencyString);
                     uid = prj.Tasks[id].UniqueID;
                 }
 
                 info.UID = uid;
-                info.Type = dependencyString.GetDependencyType();
-                info.LagString = dependencyString.GetDependencyLagString();
+                info.Type = MSPDependencyUtilities.GetDependencyType(dependencyString);
+                info.LagString = MSPDependencyUtilities.GetDependencyLagString(dependencyString);
 
                 return info;
             }

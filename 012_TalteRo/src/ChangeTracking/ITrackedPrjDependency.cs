@@ -11,7 +11,7 @@ namespace TalteRo.ChangeTracking
     /// A dependency owned by a task; Direction tells whether the owner is the predecessor or the
     /// successor.
     /// </summary>
-    public interface ITrackedPrjDependency : IAcceptableChildTrackedChange<IEditablePrjTask>
+    public interface ITrackedPrjDependency : IAcceptableChildTrackedChange<IEditablePrjTask>, IHasTrackingUID
     {
         MSPDependencyDirection Direction { get; }
 

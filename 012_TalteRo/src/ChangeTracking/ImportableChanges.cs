@@ -557,19 +557,19 @@ namespace TalteRo.ChangeTracking
 				switch (trackedDependency.ChangeType)
 				{
 					case TrackedChangeType.Changed:
-						if (trackedDependency.Direction == MSPDependencyDirection.MSPDependencyPredecessors)
+						if (trackedDependency.Direction == MSPDependencyDirection.Predecessor)
 							editableTask.ChangedPredecessors.Remove(trackedDependency.TrackingUniqueID);
 						else
 							editableTask.ChangedSuccessors.Remove(trackedDependency.TrackingUniqueID);
 						break;
 					case TrackedChangeType.Added:
-						if (trackedDependency.Direction == MSPDependencyDirection.MSPDependencyPredecessors)
+						if (trackedDependency.Direction == MSPDependencyDirection.Predecessor)
 							editableTask.AddedPredecessors.Remove(trackedDependency.TrackingUniqueID);
 						else
 							editableTask.AddedSuccessors.Remove(trackedDependency.TrackingUniqueID);
 						break;
 					case TrackedChangeType.Deleted:
-						if (trackedDependency.Direction == MSPDependencyDirection.MSPDependencyPredecessors)
+						if (trackedDependency.Direction == MSPDependencyDirection.Predecessor)
 							editableTask.DeletedPredecessors.Remove(trackedDependency.TrackingUniqueID);
 						else
 							editableTask.DeletedSuccessors.Remove(trackedDependency.TrackingUniqueID);

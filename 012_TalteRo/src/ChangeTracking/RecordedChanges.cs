@@ -9,13 +9,10 @@ using CyraVik.Common.ProgressIndication;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 using CyraVik.Common.Globalization;
-using CyraVik.Common.StringTools.SearchReplace;
-using CyraVik.Common.StringTools.Sorting;
 using MSProjectUtilities;
 using MSProjectUtilities.Extensions;
 using System.ComponentModel;
 using CyraVik.WaitIndicator;
-using CyraVik.Common.TextServices.Framework.CommON;
 using TalteRo.ChangeTracking.Tasks;
 using TalteRo.ChangeTracking.Dependnecies;
 using TalteRo.ChangeTracking.Snapshots;
@@ -45,6 +42,7 @@ namespace TalteRo.ChangeTracking
         #region Fields & Props
 
         private readonly IProgressKeeper _pk;
+        private readonly IMSPFieldHelper _fieldHelper;
         private MSProject.Application _prjApp;
         private ChangeRecorderSettings _recorderSettings;
 
@@ -216,7 +214,7 @@ namespace TalteRo.ChangeTracking
         private void RemoveEmptySnapshots<T1>(List<T1> snapshots) where T1 : ITrackedSnapshot
         {
             var snapShotCollectionsToRemove = snapshots
-                .Where(x => x.ForType == MSProjectUtilities.MSPSelectionOption.Field && x.TrackingUniqueIDsSnapshotted.Count == 0)
+                .Where(x => x.ForType == MSProjectUtilities.MSPSelectionOption.SelectedTasks && x.TrackingUniqueIDsSnapshotted.Count == 0)
                 .ToList();
 
             foreach (var coll in snapShotCollectionsToRemove)
@@ -247,7 +245,7 @@ namespace TalteRo.ChangeTracking
 
             // Remove field or all snapshot lists that occur before a full select all snapshot with a higher change number
             var maxSelectAllChangeNumber = fieldSnapshots
-                .Where(x => x.ForType == MSProjectUtilities.MSPSelectionOption.All)
+                .Where(x => x.ForType == MSProjectUtilities.MSPSelectionOption.AllTasks)
                 .Select(x => x.ChangeNumber)
                 .DefaultIfEmpty(0)
                 .Max();
@@ -315,7 +313,7 @@ namespace TalteRo.ChangeTracking
 
                 // If there are opposite field snapshot operations after the "Select All" case, then the baselines are not shown
                 // in the change file -- the opposite snapshot operation (cleared or set) will override the current top level set snapshot.  
-                if (oppositeSnapshotsGreaterThanSnapshotChangeNumber.Any(x => x.ForType == MSProjectUtilities.MSPSelectionOption.All))
+                if (oppositeSnapshotsGreaterThanSnapshotChangeNumber.Any(x => x.ForType == MSProjectUtilities.MSPSelectionOption.AllTasks))
                 {
                     // Removal happens on the top-level list, not on primaryFieldSnapshots, which
                     // is the list being iterated. That avoids changing the collection during the
@@ -332,7 +330,7 @@ namespace TalteRo.ChangeTracking
 
                 // Get the opposite snapshots with a higher change number that are to individual fields
                 var oppositeFieldsSnapshots = oppositeSnapshotsGreaterThanSnapshotChangeNumber
-                   .Where(x => x.ForType == MSProjectUtilities.MSPSelectionOption.Field)
+                   .Where(x => x.ForType == MSProjectUtilities.MSPSelectionOption.SelectedTasks)
                    .ToList();
 
                 // Get all tracking unique IDs snapshotted in the cleared snapshots to remove from set baseline snapshots -- cleared snapshots can only
@@ -394,19 +392,19 @@ namespace TalteRo.ChangeTracking
                 if (addedTask.AddedFromPaste)
                 {
                     // Predecessors changed
-                    CleanTrackedDependencies(addedTask, addedTask.ChangedPredecessors, MSPDependencyDirection.Predecessors);
+                    CleanTrackedDependencies(addedTask, addedTask.ChangedPredecessors, MSPDependencyDirection.Predecessor);
                     // The same neighbour appearing as both added and deleted cancels out. This
                     // runs before CleanTrackedDependencies so that a cancelled pair is never
                     // compared with the project.
                     RemoveRedundantDependencies(addedTask.AddedPredecessors, addedTask.DeletedPredecessors);
-                    CleanTrackedDependencies(addedTask, addedTask.AddedPredecessors, MSPDependencyDirection.Predecessors);
-                    CleanTrackedDependencies(addedTask, addedTask.DeletedPredecessors, MSPDependencyDirection.Predecessors);
+                    CleanTrackedDependencies(addedTask, addedTask.AddedPredecessors, MSPDependencyDirection.Predecessor);
+                    CleanTrackedDependencies(addedTask, addedTask.DeletedPredecessors, MSPDependencyDirection.Predecessor);
 
                     // Successors changed
-                    CleanTrackedDependencies(addedTask, addedTask.ChangedSuccessors, MSPDependencyDirection.Successors);
+                    CleanTrackedDependencies(addedTask, addedTask.ChangedSuccessors, MSPDependencyDirection.Successor);
                     RemoveRedundantDependencies(addedTask.AddedSuccessors, addedTask.DeletedSuccessors);
-                    CleanTrackedDependencies(addedTask, addedTask.AddedSuccessors, MSPDependencyDirection.Successors);
-                    CleanTrackedDependencies(addedTask, addedTask.DeletedSuccessors, MSPDependencyDirection.Successors);
+                    CleanTrackedDependencies(addedTask, addedTask.AddedSuccessors, MSPDependencyDirection.Successor);
+                    CleanTrackedDependencies(addedTask, addedTask.DeletedSuccessors, MSPDependencyDirection.Successor);
 
                     CheckChangedDependenciesForDifferences(addedTask.ChangedPredecessors);
                     CheckChangedDependenciesForDifferences(addedTask.ChangedSuccessors);
@@ -423,8 +421,8 @@ namespace TalteRo.ChangeTracking
                     addedTask.ChangedPredecessors.Clear();
                     addedTask.ChangedSuccessors.Clear();
                     addedTask.ChangedAssignments.Clear();
-                    CleanTrackedDependencies(addedTask, addedTask.AddedPredecessors, MSPDependencyDirection.Predecessors);
-                    CleanTrackedDependencies(addedTask, addedTask.AddedSuccessors, MSPDependencyDirection.Successors);
+                    CleanTrackedDependencies(addedTask, addedTask.AddedPredecessors, MSPDependencyDirection.Predecessor);
+                    CleanTrackedDependencies(addedTask, addedTask.AddedSuccessors, MSPDependencyDirection.Successor);
                 }
 
                 CleanTrackedAssignments(addedTask);
@@ -491,16 +489,16 @@ namespace TalteRo.ChangeTracking
                 //  succ deletedCollection
                 //  pred addedCollection
                 //  succ addedCollection
-                CleanTrackedDependencies(task, task.ChangedPredecessors, MSPDependencyDirection.Predecessors);
+                CleanTrackedDependencies(task, task.ChangedPredecessors, MSPDependencyDirection.Predecessor);
                 // Add/delete pairs for the same neighbour are cancelled before either list is
                 // checked against the project, in the same order as for pasted added tasks.
                 RemoveRedundantDependencies(task.AddedPredecessors, task.DeletedPredecessors);
-                CleanTrackedDependencies(task, task.AddedPredecessors, MSPDependencyDirection.Predecessors);
-                CleanTrackedDependencies(task, task.DeletedPredecessors, MSPDependencyDirection.Predecessors);
-                CleanTrackedDependencies(task, task.ChangedSuccessors, MSPDependencyDirection.Successors);
+                CleanTrackedDependencies(task, task.AddedPredecessors, MSPDependencyDirection.Predecessor);
+                CleanTrackedDependencies(task, task.DeletedPredecessors, MSPDependencyDirection.Predecessor);
+                CleanTrackedDependencies(task, task.ChangedSuccessors, MSPDependencyDirection.Successor);
                 RemoveRedundantDependencies(task.AddedSuccessors, task.DeletedSuccessors);
-                CleanTrackedDependencies(task, task.AddedSuccessors, MSPDependencyDirection.Successors);
-                CleanTrackedDependencies(task, task.DeletedSuccessors, MSPDependencyDirection.Successors);
+                CleanTrackedDependencies(task, task.AddedSuccessors, MSPDependencyDirection.Successor);
+                CleanTrackedDependencies(task, task.DeletedSuccessors, MSPDependencyDirection.Successor);
 
                 CheckChangedDependenciesForDifferences(task.ChangedPredecessors);
                 CheckChangedDependenciesForDifferences(task.ChangedSuccessors);
@@ -691,7 +689,7 @@ namespace TalteRo.ChangeTracking
             var addedUIDsForTask = new HashSet<string>();
 
             MSProject.TaskDependency[] depsForTask;
-            if (depDir == MSPDependencyDirection.Predecessors)
+            if (depDir == MSPDependencyDirection.Predecessor)
             {
                 depsForTask = t.PredecessorDependencies();
                 addedUIDsForTask = new HashSet<string>(addedTask.AddedPredecessors.Keys);
@@ -715,7 +713,7 @@ namespace TalteRo.ChangeTracking
                 var depIsNew = true;
                 var uid = 0;
 
-                if (depDir == MSPDependencyDirection.Predecessors)
+                if (depDir == MSPDependencyDirection.Predecessor)
                 {
                     // The dictionary key is the neighbour's unique ID as a string. That neighbour
                     // is the From task for a predecessor and the To task for a successor.
@@ -734,7 +732,7 @@ namespace TalteRo.ChangeTracking
                     var collToCheck = new Dictionary<string, AddedPrjDependency>();
                     // A predecessor link of this task is stored as a successor on the other task,
                     // and the reverse, so the opposite collection is searched.
-                    if (depDir == MSPDependencyDirection.Predecessors) { collToCheck = taskToCheck.AddedSuccessors; }
+                    if (depDir == MSPDependencyDirection.Predecessor) { collToCheck = taskToCheck.AddedSuccessors; }
                     else { collToCheck = taskToCheck.AddedPredecessors; }
 
                     // A match on this task's own unique ID in any other task's opposite collection
@@ -770,7 +768,7 @@ namespace TalteRo.ChangeTracking
                     // reported as a separate later change.
                     addedDep.ChangeNumber = addedTask.ChangeNumber;
 
-                    if (depDir == MSPDependencyDirection.Predecessors)
+                    if (depDir == MSPDependencyDirection.Predecessor)
                     {
                         addedTask.AddedPredecessors.Add(addedUID, addedDep);
                     }
@@ -797,7 +795,7 @@ namespace TalteRo.ChangeTracking
 
             try
             {
-                prevTask = Project.Tasks.get_Item(previousTaskID);
+                prevTask = Project.Tasks[previousTaskID];
                 var previousUID = prevTask.UniqueID.ToString();
 
                 if (AddedTasks.ContainsKey(previousUID))
@@ -1193,10 +1191,10 @@ namespace TalteRo.ChangeTracking
             var dependencies = t.TaskDependencies.ToArray();
             foreach (var dependency in dependencies)
             {
-                var checkUid = depDir == MSPDependencyDirection.Predecessors ? dependency.To.UniqueID : dependency.From.UniqueID;
+                var checkUid = depDir == MSPDependencyDirection.Predecessor ? dependency.To.UniqueID : dependency.From.UniqueID;
                 if (t.UniqueID == checkUid)
                 {
-                    var otherDepUid = depDir == MSPDependencyDirection.Predecessors ? dependency.From.UniqueID : dependency.To.UniqueID;
+                    var otherDepUid = depDir == MSPDependencyDirection.Predecessor ? dependency.From.UniqueID : dependency.To.UniqueID;
                         // Two links between the same pair of tasks in one direction would throw on
                         // the duplicate key.
                         existingDependencies.Add(otherDepUid.ToString(), dependency);
@@ -1368,22 +1366,22 @@ namespace TalteRo.ChangeTracking
                 // changed tasks. For added tasks they were cleared or folded in during cleanup.
                 foreach (var changedPred in changedTask.ChangedPredecessors.Values)
                 {
-                    changedDependenciesExcelModels.Add(ChangedDependencyExcelModel.FromChangedDependency(changedPred, MSPDependencyDirection.Predecessors, changedTask));
+                    changedDependenciesExcelModels.Add(ChangedDependencyExcelModel.FromChangedDependency(changedPred, MSPDependencyDirection.Predecessor, changedTask));
                 }
 
                 foreach (var changedSucc in changedTask.ChangedSuccessors.Values)
                 {
-                    changedDependenciesExcelModels.Add(ChangedDependencyExcelModel.FromChangedDependency(changedSucc, MSPDependencyDirection.Successors, changedTask));
+                    changedDependenciesExcelModels.Add(ChangedDependencyExcelModel.FromChangedDependency(changedSucc, MSPDependencyDirection.Successor, changedTask));
                 }
 
                 foreach (var deletedPred in changedTask.DeletedPredecessors.Values)
                 {
-                    deletedDependencyExcelModels.Add(TrackedDependencyExcelModel.FromTrackedDependency(deletedPred, MSPDependencyDirection.Predecessors, changedTask));
+                    deletedDependencyExcelModels.Add(TrackedDependencyExcelModel.FromTrackedDependency(deletedPred, MSPDependencyDirection.Predecessor, changedTask));
                 }
 
                 foreach (var deletedSucc in changedTask.DeletedSuccessors.Values)
                 {
-                    deletedDependencyExcelModels.Add(TrackedDependencyExcelModel.FromTrackedDependency(deletedSucc, MSPDependencyDirection.Successors, changedTask));
+                    deletedDependencyExcelModels.Add(TrackedDependencyExcelModel.FromTrackedDependency(deletedSucc, MSPDependencyDirection.Successor, changedTask));
                 }
 
                 foreach (var deletedAssignment in changedTask.DeletedAssignments.Values)
@@ -1487,12 +1485,12 @@ namespace TalteRo.ChangeTracking
             // Load added dependencies
             foreach (var addedPred in changedTask.AddedPredecessors.Values)
             {
-                addedDependencies.Add(AddedDependencyExcelModel.FromAddedDependency(addedPred, MSPDependencyDirection.Predecessors, changedTask));
+                addedDependencies.Add(AddedDependencyExcelModel.FromAddedDependency(addedPred, MSPDependencyDirection.Predecessor, changedTask));
             }
 
             foreach (var addedPred in changedTask.AddedSuccessors.Values)
             {
-                addedDependencies.Add(AddedDependencyExcelModel.FromAddedDependency(addedPred, MSPDependencyDirection.Successors, changedTask));
+                addedDependencies.Add(AddedDependencyExcelModel.FromAddedDependency(addedPred, MSPDependencyDirection.Successor, changedTask));
             }
 
             foreach (var addedAssignment in changedTask.AddedAssignments.Values)

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -132,7 +133,7 @@ namespace TalteRo.ChangeTracking
 				{
 					// Only snapshots taken for selected tasks store task keys. Snapshots taken for
 					// all tasks need no rewrite.
-					if (trackedSnapshot.ForType == MSPSelectionOption.Selected)
+					if (trackedSnapshot.ForType == MSPSelectionOption.SelectedTasks)
 					{
 						// update TrackingUniqueIDsSnapshotted
 						UpdateSnapshotTrackingUid(trackedSnapshot.TrackingUniqueIDsSnapshotted, oldTrackingUID, addedTask.TrackingUniqueID);
@@ -763,7 +764,7 @@ namespace TalteRo.ChangeTracking
 					ImportingProject.ApplyFirstNormalTaskView();
 				}
 
-				if (trackedSnapshot.ForType == MSPSelectionOption.Selected)
+				if (trackedSnapshot.ForType == MSPSelectionOption.SelectedTasks)
 				{
 					// we've got to set the filter and select appropriately
 					var uniqueIds = GetSnapshottedTrackingUniqueIdsInProject(trackedSnapshot);
@@ -773,7 +774,7 @@ namespace TalteRo.ChangeTracking
 					{
 						// The view is filtered to the snapshotted keys and all visible rows are
 						// selected, so a selection-based snapshot covers exactly those tasks.
-						application.FilterTaskViewForUniqueValues(Settings.TrackingUniqueIDField, uniqueIds.ToList(), true);
+						MSPViewUtilities.FilterTaskViewForUniqueValues(application, Settings.TrackingUniqueIDField, uniqueIds.ToList(), true);
 						application.SelectAll();
 					}
 					else
@@ -787,13 +788,13 @@ namespace TalteRo.ChangeTracking
 
 			// The snapshot applies to the whole project only when ForType is All. Otherwise it
 			// applies to the current selection.
-			var forAllValue = trackedSnapshot.ForType == MSPSelectionOption.All;
+			var forAllValue = trackedSnapshot.ForType == MSPSelectionOption.AllTasks;
 			var snapshotPrefix = string.Empty;
 			try
 			{
 				// The project is recalculated before setting a plan so the saved values are
 				// current. Clearing needs no recalculation.
-				if (trackedSnapshot.SnapshotAction == SnapshotAction.SetSnapshot)
+				if (trackedSnapshot.SnapshotAction == SnapshotAction.SET)
 				{
 					application.CalculateProject();
 				}
@@ -881,7 +882,7 @@ namespace TalteRo.ChangeTracking
 			var application = ImportingProject.GetApplication();
 			// For a selection snapshot, only the stored keys still present in the map are
 			// returned. Otherwise every known key is returned.
-			if (trackedSnapshot.ForType == MSPSelectionOption.Selected)
+			if (trackedSnapshot.ForType == MSPSelectionOption.SelectedTasks)
 			{
 				trackedSnapshot.TrackingUniqueIDsToSnapshot.ForEach(x =>
 				{

@@ -431,11 +431,11 @@ namespace TalteRo.ChangeTracking
             string trackingPropName;
             if (GetType() == typeof(RecordedChanges))
             {
-                trackingPropName = nameof(PrjTask.NativeUniqueID);
+                trackingPropName = nameof(TrackedPrjTask.NativeUniqueID);
             }
             else
             {
-                trackingPropName = nameof(PrjTask.TrackingUniqueID);
+                trackingPropName = nameof(TrackedPrjTask.TrackingUniqueID);
             }
 
             if (change is DeletedPrjTask deleted)

@@ -24,7 +24,7 @@ namespace TalteRo.DependencyAnalysis
         public string RegistryPath { get; set; }
 
         TracePathDisplayOption _displayOption;
-        [SettingStorage(SettingStorageLocation.ProjectLevel)]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public TracePathDisplayOption DisplayOption
         {
             get { return _displayOption; }
@@ -32,7 +32,7 @@ namespace TalteRo.DependencyAnalysis
         }
 
         bool _changeOutputView;
-        [SettingStorage(SettingStorageLocation.ProjectLevel)]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public bool ChangeOutputView
         {
             get { return _changeOutputView; }
@@ -40,7 +40,7 @@ namespace TalteRo.DependencyAnalysis
         }
 
         string _outputView;
-        [SettingStorage(SettingStorageLocation.ProjectLevel)]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public string OutputView
         {
             get { return _outputView; }
@@ -48,7 +48,7 @@ namespace TalteRo.DependencyAnalysis
         }
 
         bool _changeOutputTable;
-        [SettingStorage(SettingStorageLocation.ProjectLevel)]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public bool ChangeOutputTable
         {
             get { return _changeOutputTable; }
@@ -56,7 +56,7 @@ namespace TalteRo.DependencyAnalysis
         }
 
         string _outputTable;
-        [SettingStorage(SettingStorageLocation.ProjectLevel)]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public string OutputTable
         {
             get { return _outputTable; }
@@ -64,7 +64,7 @@ namespace TalteRo.DependencyAnalysis
         }
 
         bool _separateParallelPaths;
-        [SettingStorage(SettingStorageLocation.ProjectLevel)]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public bool SeparateParallelPaths
         {
             get { return _separateParallelPaths; }
@@ -72,7 +72,7 @@ namespace TalteRo.DependencyAnalysis
         }
 
         bool _filterOutInactiveTasks;
-        [SettingStorage(SettingStorageLocation.ProjectLevel)]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public bool FilterOutInactiveTasks
         {
             get { return _filterOutInactiveTasks; }
@@ -80,7 +80,7 @@ namespace TalteRo.DependencyAnalysis
         }
 
         bool _clearPriorLogs;
-        [SettingStorage(SettingStorageLocation.ProjectLevel)]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public bool ClearPriorLogs
         {
             get { return _clearPriorLogs; }
@@ -96,7 +96,7 @@ namespace TalteRo.DependencyAnalysis
         }
 
         PjField _traceLogField;
-        [SettingStorage(SettingStorageLocation.ProjectLevel)]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public PjField TraceLogField
         {
             get { return _traceLogField; }
@@ -145,7 +145,7 @@ namespace TalteRo.DependencyAnalysis
 
             object value = pi.GetValue(this);
 
-            if (attrbute.Location == SettingStorageLocation.ProjectLevel)
+            if (attrbute.Location == SettingStorageLocation.FileProperties)
             {
                 if (Project == null)
                     return;

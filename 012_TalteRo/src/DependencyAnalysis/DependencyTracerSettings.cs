@@ -1,10 +1,10 @@
+using Exception = System.Exception;
 using System;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using Prism.Commands;
 using Prism.Mvvm;
 using TalteRo.Settings;
-using TalteRo.Visualization;
 using CyraVik.Common;
 using CyraVik.Common.Events;
 using CyraVik.Common.Registry;

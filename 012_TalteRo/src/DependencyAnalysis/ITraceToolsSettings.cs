@@ -48,6 +48,10 @@ namespace TalteRo.DependencyAnalysis
 
         bool ClearPriorLogs { get; set; }
 
+        MSProjectUtilities.Fields.IMSPField TraceLogField { get; set; }
+
+        MSProjectUtilities.Fields.IMSPField DrivingSlackLogField { get; set; }
+
         /// <summary>
         /// Rereads the log fields, for example after the active project changes.
         /// </summary>

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
-using TalteRo.Common;
 using MSProjectUtilities;
 using MSProjectUtilities.MultiProject;
 using MSProj = Microsoft.Office.Interop.MSProject;
@@ -77,7 +76,7 @@ namespace TalteRo.DependencyAnalysis
             // In Driving mode only the tasks tied at the lowest slack are kept, unless constraints
             // are ignored, in which case the earlier constraint-aware filtering already decided
             // the set.
-            if(PathOption == NearDrivingPathOption.Driving)
+            if(PathOption == NearDrivingPathOption.NextClosestPath)
             {
                 if (!_settings.IgnoreConstraints)
                 {
@@ -130,7 +129,7 @@ namespace TalteRo.DependencyAnalysis
             List<TracePathTask> tptList = GetClosestTracePathTasks();
             if (tptList.Any())
             {
-                if (PathOption == NearDrivingPathOption.Driving)
+                if (PathOption == NearDrivingPathOption.NextClosestPath)
                 {
                     // The comparison is on the value converted to days, so minute differences that
                     // round to the same day count as ties.
@@ -197,7 +196,7 @@ namespace TalteRo.DependencyAnalysis
                         driversList = driversList.Where(tpd => tpd.DrivingSlackMinutes > 0).ToList();
                         if (driversList.Any())
                         {
-                            if (PathOption == NearDrivingPathOption.Driving)
+                            if (PathOption == NearDrivingPathOption.NextClosestPath)
                             {
                                 double minDrivingSlack = 0;
                                 minDrivingSlack = driversList.Min(tpd => ConvertDrivingSlackMinutesToDays(tpd));
@@ -398,7 +397,7 @@ namespace TalteRo.DependencyAnalysis
                         if ((MSProj.PjConstraint)closestTask.ConstraintType != MSProj.PjConstraint.pjASAP)
                         {
                             int minDrivingSlack = lm.Min(tpd => tpd.DrivingSlackMinutes);
-                            if (PathOption == NearDrivingPathOption.Driving)
+                            if (PathOption == NearDrivingPathOption.NextClosestPath)
                             {
                                 lm = lm.Where(tpd => tpd.DrivingSlackMinutes == minDrivingSlack
                                     || tpd.DrivingSlackMinutes <= ConvertSlackTolerance(tpd.TaskDependency, _settings.PathSlackToleranceValue)
@@ -416,7 +415,7 @@ namespace TalteRo.DependencyAnalysis
                             return lm;
                         }
                     }
-                    if (PathOption == NearDrivingPathOption.Driving)
+                    if (PathOption == NearDrivingPathOption.NextClosestPath)
                     {
                         // Driving mode measures each link against the single-path tolerance from
                         // settings, not against the cumulative near tolerance.

@@ -1,17 +1,11 @@
-using TalteRo.DependencyAnalysis.Framework;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;
 using System.Collections.Generic;
-using TalteRo.DependencyAnalysis.Utils;
 using CyraVik.Common.Globalization;
-using CyraVik.Common.WaitIndicator;
-using CyraVik.Common.WPF;
 using CyraVik.Common.TextServices;
 using Prism.Mvvm;
-using EPPE = OfficeOpenXml.Packaging.ExtendedProperties;
 using CyraVik.Common.FileServices;
-using CyraVik.Common.TextServices.EPPlus;
 
 namespace TalteRo.DependencyAnalysis
 {

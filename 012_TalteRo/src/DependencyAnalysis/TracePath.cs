@@ -131,7 +131,7 @@ namespace TalteRo.DependencyAnalysis
         {
             // Drag is only measured when tracing to a task and the primary path has tasks;
             // otherwise DragHasBeenAnalyzed stays unchanged.
-            if (_settings.TracePathOption == TracePathTypeOption.Task
+            if (_settings.TracePathOption == PathDirection.Predecessors
                 && TracePrimaryPath.TracePathTasks.Any())
             {
                 var progressManager = ContainerLocator.Container.Resolve<CyraVik.Common.ProgressIndication.IProgressKeeper>();

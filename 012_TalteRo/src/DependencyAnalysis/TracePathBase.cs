@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.MultiProject;
@@ -90,7 +91,7 @@ namespace TalteRo.DependencyAnalysis
 
                     if (_settings.DisplayOption == TracePathDisplayOption.Summaries || _settings.SeparateParallelPaths || _settings.SecondaryPathSettings.GetPath || _settings.TertiaryPathSettings.GetPath)
                     {
-                        app.OptionsViewEx(GanttRowHeight: _settings.SeparateParallelPaths);
+                        app.OptionsViewEx(DisplaySummaryTasks: _settings.SeparateParallelPaths);
                         // Sorting by finish, then start, then ID puts the path in schedule order.
                         // Ties on finish with the focus task are ordered by the direction from
                         // GetIDAscending.
@@ -100,7 +101,7 @@ namespace TalteRo.DependencyAnalysis
                     {
                         // The expanded single-path view keeps plain ID order.
                         app.Sort("ID", true);
-                        app.OptionsViewEx(GanttRowHeight: true);
+                        app.OptionsViewEx(DisplaySummaryTasks: true);
                     }
 
                     // The focus task is selected last, after filtering, grouping and sorting, so
@@ -383,7 +384,7 @@ namespace TalteRo.DependencyAnalysis
             var app = tpt.Task.GetApplication();
 
             //if constrained on start date, test by either increasing or decreasing remaining duration
-            if (tpt.PathDependency.TaskDependency.DateDriver() == StartOrFinish.SuccessorStart)
+            if (tpt.PathDependency.TaskDependency.DateDriver() == StartOrFinish.Start)
             {
                 if (add)
                 {
@@ -412,7 +413,7 @@ namespace TalteRo.DependencyAnalysis
             }
 
             //if constrained on finish date, test by either increasing or decreasing the constraint date
-            if (tpt.PathDependency.TaskDependency.DateDriver() == StartOrFinish.PredecessorFinish)
+            if (tpt.PathDependency.TaskDependency.DateDriver() == StartOrFinish.Finish)
             {
                 tpt.Task.ConstraintDate = tpt.Task.ConstraintDate; //needed to activate Finish No Later Than constraint date
 
@@ -467,7 +468,7 @@ namespace TalteRo.DependencyAnalysis
             Task t;
 
             //if path option is driving predecessors (true)
-            if (_settings.TracePathOption == TracePathOption.DrivingPredecessor)
+            if (_settings.TracePathOption == PathDirection.Predecessors)
             {
                 //if it's an external dependency
                 if (tDep.From.ExternalTask == true)
@@ -1033,7 +1034,7 @@ namespace TalteRo.DependencyAnalysis
 
                         var remainingDrivenDur = 0;
 
-                        if (tpt.PathDependency.TaskDependency.DateDriver() == StartOrFinish.PredecessorFinish)
+                        if (tpt.PathDependency.TaskDependency.DateDriver() == StartOrFinish.Finish)
                         {
                             remainingDrivenDur = app.DateDifference(originalDateValue, backOutEarlyStart, cal);
                         }
@@ -1085,7 +1086,7 @@ namespace TalteRo.DependencyAnalysis
 
             // A start-driven successor is measured from the predecessor's finish; any other link
             // is measured from its start.
-            if (tpd.TaskDependency.DateDriver() == StartOrFinish.SuccessorStart)
+            if (tpd.TaskDependency.DateDriver() == StartOrFinish.Start)
             {
                 wouldBeDate = t.Finish;
             }
@@ -1167,7 +1168,7 @@ namespace TalteRo.DependencyAnalysis
             TracePathTask nextTpt;
 
             //get the correct next trace path task in the downstream path
-            if (_settings.TracePathOption == TracePathOption.DrivingPredecessor)
+            if (_settings.TracePathOption == PathDirection.Predecessors)
             {
                 //get the path that comes after the current task from a path that goes backwards toward its driving dependencies
                 nextTpt = TracePathTasks.Where(tempTpt => GetUID(tpd.TaskDependency.To) == GetUID(tempTpt.Task)).FirstOrDefault();
@@ -1185,7 +1186,7 @@ namespace TalteRo.DependencyAnalysis
 
             while (nextTpt != null)
             {
-                if (tpd.TaskDependency.DateDriver() == StartOrFinish.SuccessorStart)
+                if (tpd.TaskDependency.DateDriver() == StartOrFinish.Start)
                 {
                     DateTime drivingDate = currentTpt.Task.Finish;
 

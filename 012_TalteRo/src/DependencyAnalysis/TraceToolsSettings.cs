@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;
@@ -578,8 +579,8 @@ namespace TalteRo.DependencyAnalysis
                 // A None entry always comes first, so that driving slack logging can be switched
                 // off. IsLoggingDrivingSlack treats it as not logging.
                 DrivingSlackLogFields.Add(MSPField.NoneField());
-                _fieldHelper.GetMSPFields(MSPFieldDataType.Numeric, PjFieldType.pjTask).ForEach(f => DrivingSlackLogFields.Add(f));
-                _fieldHelper.GetMSPFields(MSPFieldDataType.String, PjFieldType.pjTask).ForEach(f => DrivingSlackLogFields.Add(f));
+                _fieldHelper.GetMSPFields(MSPFieldDataType.Number, PjFieldType.pjTask).ForEach(f => DrivingSlackLogFields.Add(f));
+                _fieldHelper.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjTask).ForEach(f => DrivingSlackLogFields.Add(f));
             }
         }
 
@@ -594,7 +595,7 @@ namespace TalteRo.DependencyAnalysis
                 TraceLogFields.Clear();
                 // Only string fields are offered here. Formula fields are added only when no
                 // parallel or near path is traced.
-                _fieldHelper.GetMSPFields(MSPFieldDataType.String, PjFieldType.pjTask).ForEach(f => TraceLogFields.Add(f));
+                _fieldHelper.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjTask).ForEach(f => TraceLogFields.Add(f));
                 if (SeparateParallelPaths || SecondaryPathSettings.GetPath || TertiaryPathSettings.GetPath)
                 {
                     // Separate parallel paths and near paths need a text field, so a saved field
@@ -606,7 +607,7 @@ namespace TalteRo.DependencyAnalysis
                 }
                 else
                 {
-                    _fieldHelper.GetMSPFields(MSPFieldDataType.Formula, PjFieldType.pjTask).ForEach(f => TraceLogFields.Add(f));
+                    _fieldHelper.GetMSPFields(MSPFieldDataType.Number, PjFieldType.pjTask).ForEach(f => TraceLogFields.Add(f));
                 }
             }
         }
@@ -684,7 +685,7 @@ namespace TalteRo.DependencyAnalysis
 
         private bool GetIsTraceLogFieldTextField()
         {
-            if (TraceLogField != null && TraceLogField.DataType == MSPFieldDataType.String)
+            if (TraceLogField != null && TraceLogField.DataType == MSPFieldDataType.Text)
                 return true;
 
             return false;

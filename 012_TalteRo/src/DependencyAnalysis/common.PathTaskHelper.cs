@@ -13,7 +13,7 @@ namespace TalteRo.DependencyAnalysis
         /// </summary>
         internal static void GetDependencyTasks(MSP.TaskDependency dep, SSTTools.MSPDependencyDirection depDir, SSTTools.MultiProject.IMSPIntegratedProjectHelper mph, out MSP.Task pathTask, out MSP.Task depdendencyTask)
         {
-            if (depDir == SSTTools.MSPDependencyDirection.Driving)
+            if (depDir == SSTTools.MSPDependencyDirection.Predecessor)
             {
                 pathTask = dep.To;
                 depdendencyTask = dep.From;
@@ -31,7 +31,7 @@ namespace TalteRo.DependencyAnalysis
             {
                 // The bool tells the helper which end of the link to resolve, and it is true only
                 // for Driving.
-                var externalDep = mph.GetExternalDependencySourceTask(dep, (depDir == SSTTools.MSPDependencyDirection.Driving));
+                var externalDep = mph.GetExternalDependencySourceTask(dep, (depDir == SSTTools.MSPDependencyDirection.Predecessor));
                 if (externalDep != null) depdendencyTask = externalDep;
             }
         }

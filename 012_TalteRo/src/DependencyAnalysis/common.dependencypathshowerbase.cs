@@ -25,7 +25,7 @@ namespace TalteRo.DependencyAnalysis
             {
                 // The given fields are cleared on every task in the project, not only the tasks on
                 // the path.
-                MSTools.MSPFieldHelper.ClearTaskFields(prj, MSTools.MSPTaskExtensions.ToArray(prj.Tasks), fields);
+                MSTools.MSPFieldHelper.ClearTaskFields2(prj, MSTools.MSPTaskExtensions.ToArray(prj.Tasks), fields);
             }
         }
         #endregion

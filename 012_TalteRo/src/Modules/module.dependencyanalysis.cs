@@ -1,11 +1,9 @@
 using TalteRo.DependencyAnalysis.ConnectingPath;
 using TalteRo.DependencyAnalysis.DirectionalPath;
 using TalteRo.DependencyAnalysis;
-using Microsoft.Practices.Unity;
 using Prism.Ioc;
 using Prism.Mvvm;
 using Prism.Modularity;
-using TalteRo.DependencyAnalysis.UI.ViewModels;
 
 namespace TalteRo.Modules
 {

@@ -1,4 +1,3 @@
-using Microsoft.Practices.Unity;
 using Prism.Ioc;
 using Prism.Mvvm;
 using Prism.Modularity;
@@ -6,7 +5,6 @@ using TalteRo.MultiProject.Tools;
 using TalteRo.MultiProject;
 using TalteRo.ChangeTracking;
 using TalteRo.ChangeTracking.Recording;
-using TalteRo.Common.ViewModels;
 
 namespace TalteRo.Modules
 {
@@ -33,7 +31,7 @@ namespace TalteRo.Modules
 
 
             containerRegistry.RegisterSingleton<ISSIChangeRecorder, BRASATECChangeRecorder2>();
-            containerRegistry.RegisterSingleton<ISSIChangeImporter, BRASATECChangeImporter>();
+            containerRegistry.RegisterSingleton<ISSIChangeImporter, SSIChangeImporter>();
 
             containerRegistry.RegisterSingleton<ISubprojectIntegrator, SubprojectIntegrator>();
             containerRegistry.RegisterSingleton<ISubprojectDistributor, SubprojectDistributor>();

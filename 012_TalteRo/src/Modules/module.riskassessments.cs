@@ -1,6 +1,5 @@
 using Prism.Ioc;
 using Prism.Modularity;
-using TalteRo.Common.ViewModels;
 using TalteRo.RiskAssessments;
 
 namespace TalteRo.Modules

@@ -1,8 +1,6 @@
 using Prism.Ioc;
 using Prism.Modularity;
-using TalteRo.Common.ViewModels;
 using TalteRo.Sanitization;
-using TalteRo.Sanitization.UI.ViewModels;
 
 namespace TalteRo.Modules
 {

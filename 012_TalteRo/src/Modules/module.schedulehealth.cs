@@ -1,8 +1,6 @@
 using Prism.Ioc;
 using Prism.Modularity;
-using TalteRo.Common.ViewModels;
 using TalteRo.ScheduleHealth.DCMA;
-using TalteRo.ScheduleHealth.Errors;
 using TalteRo.ScheduleHealth.Integrity;
 
 namespace TalteRo.Modules

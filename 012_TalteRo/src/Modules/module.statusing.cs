@@ -3,7 +3,6 @@ using Prism.Mvvm;
 using Prism.Modularity;
 using TalteRo.Statusing;
 using TalteRo.Statusing.Watchlist;
-using TalteRo.Common.ViewModels;
 
 namespace TalteRo.Modules
 {

@@ -18,7 +18,7 @@ namespace TalteRo.Modules
             containerRegistry.RegisterSingleton<IToolboxSettings, ToolboxSettings>();
 
             containerRegistry.Register<RedundantLogicRemover>();
-            containerRegistry.Register<ISSIToolbox, BRASATECToolbox>();
+            containerRegistry.Register<ISSIToolbox, SSIToolbox>();
 
             containerRegistry.RegisterSingleton<ISubtasksToolSettings, SubtasksToolSettings>();
         }

@@ -3,7 +3,6 @@ using Microsoft.Office.Interop.MSProject;
 using CyraVik.Common.Registry;
 using CyraVik.Common.Settings;
 using CyraVik.Common;
-using MSProjectUtilities.Command;
 
 namespace TalteRo.MultiProject
 {   
@@ -114,13 +113,13 @@ namespace TalteRo.MultiProject
 
         protected override void InitializeSettingsValuesDictionary()
         {
-            _settingsValuesDictionary.Add(NewLinkSettingName.SSIMultiProjectLink_MarkReceiversComplete, OldLinkSettingName.ckPassPct);
-            _settingsValuesDictionary.Add(NewLinkSettingName.SSIMultiProjectLink_LinkLogTextField, OldLinkSettingName.LinkNotes);
+            _settingsValuesDictionary.Add(NewLinkSettingName.BRASATECMultiProjectLink_MarkReceiversComplete, OldLinkSettingName.ckPassPct);
+            _settingsValuesDictionary.Add(NewLinkSettingName.BRASATECMultiProjectLink_LinkLogTextField, OldLinkSettingName.LinkNotes);
         }
 
         private void SetupRegistryLevelSettings()
         {
-            RegistryHelper.CreateRegistryKey(_regPath, nameof(this.MarkReceiverMilestonesComplete), GetOldRegistrySetting<bool>(NewLinkSettingName.SSIMultiProjectLink_MarkReceiversComplete, true));
+            RegistryHelper.CreateRegistryKey(_regPath, nameof(this.MarkReceiverMilestonesComplete), GetOldRegistrySetting<bool>(NewLinkSettingName.BRASATECMultiProjectLink_MarkReceiversComplete, true));
         }
 
         private void GetRegistryLevelSettings()
@@ -130,23 +129,23 @@ namespace TalteRo.MultiProject
 
         public override void InitializeProperties(Project prj)
         {
-            AddCustomFieldPropToProject(prj, NewLinkSettingName.SSIMultiProjectLink_LinkLogTextField, PjField.pjTaskText10, SettingStorageLocation.Registry);
+            AddCustomFieldPropToProject(prj, NewLinkSettingName.BRASATECMultiProjectLink_LinkLogTextField, PjField.pjTaskText10, SettingStorageLocation.Registry);
 
-            LinkLogField = (PjField)prj.GetCustomProperty(NewLinkSettingName.SSIMultiProjectLink_LinkLogTextField.ToString(), (int)PjField.pjTaskText10);
+            LinkLogField = (PjField)prj.GetCustomProperty(NewLinkSettingName.BRASATECMultiProjectLink_LinkLogTextField.ToString(), (int)PjField.pjTaskText10);
 
             // Seeds the date-copy field with Flag11; it has no old-name mapping, so nothing is
             // migrated for it.
-            prj.AddCustomProperty(NewLinkSettingName.SSIMultiProjectLink_DateCopyField.ToString(), (int)PjField.pjTaskFlag11);
-            DateCopyField = (PjField)prj.GetCustomProperty(NewLinkSettingName.SSIMultiProjectLink_DateCopyField.ToString(), (int)PjField.pjTaskFlag11);
+            prj.AddCustomProperty(NewLinkSettingName.BRASATECMultiProjectLink_DateCopyField.ToString(), (int)PjField.pjTaskFlag11);
+            DateCopyField = (PjField)prj.GetCustomProperty(NewLinkSettingName.BRASATECMultiProjectLink_DateCopyField.ToString(), (int)PjField.pjTaskFlag11);
         }
 
         public override void SaveProperties(Project prj)
         {
             // Also stored in the project, although it is read back from the registry.
-            prj.SetCustomProperty(NewLinkSettingName.SSIMultiProjectLink_MarkReceiversComplete.ToString(), MarkReceiverMilestonesComplete);
+            prj.SetCustomProperty(NewLinkSettingName.BRASATECMultiProjectLink_MarkReceiversComplete.ToString(), MarkReceiverMilestonesComplete);
 
-            prj.SetCustomProperty(NewLinkSettingName.SSIMultiProjectLink_LinkLogTextField.ToString(), (int)LinkLogField);
-            prj.SetCustomProperty(NewLinkSettingName.SSIMultiProjectLink_DateCopyField.ToString(), (int)DateCopyField);
+            prj.SetCustomProperty(NewLinkSettingName.BRASATECMultiProjectLink_LinkLogTextField.ToString(), (int)LinkLogField);
+            prj.SetCustomProperty(NewLinkSettingName.BRASATECMultiProjectLink_DateCopyField.ToString(), (int)DateCopyField);
         }
 
 

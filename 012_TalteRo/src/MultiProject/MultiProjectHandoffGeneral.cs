@@ -31,7 +31,7 @@ namespace TalteRo.MultiProject
 
             var handoffs = new List<Handoff>();
 
-            var prjTasks = MSPTaskUtilities.GetTaskArray(prj); //Send over the project
+            var prjTasks = MSPTaskUtilities.GetTaskArray(prj, OperationOption.AllTasks); //Send over the project
             if (trackProgress == true) {
                 _progressKeeper.Value = 0;
                 _progressKeeper.Max = prjTasks.Length;

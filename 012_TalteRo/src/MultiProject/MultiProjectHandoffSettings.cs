@@ -3,22 +3,9 @@ using Microsoft.Office.Interop.MSProject;
 using CyraVik.Common.Registry;
 using CyraVik.Common.Settings;
 using CyraVik.Common;
-using MSProjectUtilities.Command;
 
 namespace TalteRo.MultiProject
 {
-    /// <summary>
-    /// Fields and display names that identify handoff tasks and whether they give or receive.
-    /// </summary>
-    public interface IMultiProjectHandoffSettings
-    {
-        PjField HandoffCodeField { get; set; }
-        PjField GiverFlagField { get; set; }
-        PjField ReceiverFlagField { get; set; }
-        GiverAlias GiverName { get; set; }
-        ReceiverAlias ReceiverName { get; set; }
-    }
-
     /// <summary>
     /// Handoff field choices are stored per project; giver and receiver names are stored per user
     /// in the registry.
@@ -72,9 +59,9 @@ namespace TalteRo.MultiProject
 
         protected override void InitializeSettingsValuesDictionary()
         {
-            _settingsValuesDictionary.Add(NewHandoffSettingsName.SSIMultiProject_HandoffCodeField, OldHanoffSettingsName.SpIoTextField);
-            _settingsValuesDictionary.Add(NewHandoffSettingsName.SSIMultiProject_GiverFlag, OldHanoffSettingsName.OutputFlag);
-            _settingsValuesDictionary.Add(NewHandoffSettingsName.SSIMultiProject_ReceiverFlag, OldHanoffSettingsName.InputFlag);
+            _settingsValuesDictionary.Add(NewHandoffSettingsName.BRASATECMultiProject_HandoffCodeField, OldHanoffSettingsName.SpIoTextField);
+            _settingsValuesDictionary.Add(NewHandoffSettingsName.BRASATECMultiProject_GiverFlag, OldHanoffSettingsName.OutputFlag);
+            _settingsValuesDictionary.Add(NewHandoffSettingsName.BRASATECMultiProject_ReceiverFlag, OldHanoffSettingsName.InputFlag);
         }
 
         public override void InitializeProperties(Project prj)
@@ -87,9 +74,9 @@ namespace TalteRo.MultiProject
         private void SetupProjectLevelSettings(Project prj)
         {
             // Defaults: Text9 for the code, Flag9 for givers, Flag8 for receivers.
-            AddCustomFieldPropToProject(prj, NewHandoffSettingsName.SSIMultiProject_HandoffCodeField, PjField.pjTaskText9, SettingStorageLocation.Registry);
-            AddCustomFieldPropToProject(prj, NewHandoffSettingsName.SSIMultiProject_GiverFlag, PjField.pjTaskFlag9, SettingStorageLocation.Registry);
-            AddCustomFieldPropToProject(prj, NewHandoffSettingsName.SSIMultiProject_ReceiverFlag, PjField.pjTaskFlag8, SettingStorageLocation.Registry);
+            AddCustomFieldPropToProject(prj, NewHandoffSettingsName.BRASATECMultiProject_HandoffCodeField, PjField.pjTaskText9, SettingStorageLocation.Registry);
+            AddCustomFieldPropToProject(prj, NewHandoffSettingsName.BRASATECMultiProject_GiverFlag, PjField.pjTaskFlag9, SettingStorageLocation.Registry);
+            AddCustomFieldPropToProject(prj, NewHandoffSettingsName.BRASATECMultiProject_ReceiverFlag, PjField.pjTaskFlag8, SettingStorageLocation.Registry);
         }
 
         private void SetupRegistryLevelSettings()
@@ -101,9 +88,9 @@ namespace TalteRo.MultiProject
 
         private void GetProjectLevelSettings(Project prj)
         {
-            HandoffCodeField = (PjField)prj.GetCustomProperty(NewHandoffSettingsName.SSIMultiProject_HandoffCodeField.ToString(), (int)PjField.pjTaskText9);
-            GiverFlagField = (PjField)prj.GetCustomProperty(NewHandoffSettingsName.SSIMultiProject_GiverFlag.ToString(),(int)PjField.pjTaskFlag9);
-            ReceiverFlagField = (PjField)prj.GetCustomProperty(NewHandoffSettingsName.SSIMultiProject_ReceiverFlag.ToString(), (int)PjField.pjTaskFlag8);
+            HandoffCodeField = (PjField)prj.GetCustomProperty(NewHandoffSettingsName.BRASATECMultiProject_HandoffCodeField.ToString(), (int)PjField.pjTaskText9);
+            GiverFlagField = (PjField)prj.GetCustomProperty(NewHandoffSettingsName.BRASATECMultiProject_GiverFlag.ToString(),(int)PjField.pjTaskFlag9);
+            ReceiverFlagField = (PjField)prj.GetCustomProperty(NewHandoffSettingsName.BRASATECMultiProject_ReceiverFlag.ToString(), (int)PjField.pjTaskFlag8);
         }
 
         private void GetRegistryLevelSettings()
@@ -126,9 +113,9 @@ namespace TalteRo.MultiProject
         // Save Active Project Properties  /////////////
         protected void SaveProjectLevelSettings(Project prj)
         {
-            prj.SetCustomProperty(NewHandoffSettingsName.SSIMultiProject_HandoffCodeField.ToString(), (int)HandoffCodeField);
-            prj.SetCustomProperty(NewHandoffSettingsName.SSIMultiProject_GiverFlag.ToString(), (int)GiverFlagField);
-            prj.SetCustomProperty(NewHandoffSettingsName.SSIMultiProject_ReceiverFlag.ToString(), (int)ReceiverFlagField);
+            prj.SetCustomProperty(NewHandoffSettingsName.BRASATECMultiProject_HandoffCodeField.ToString(), (int)HandoffCodeField);
+            prj.SetCustomProperty(NewHandoffSettingsName.BRASATECMultiProject_GiverFlag.ToString(), (int)GiverFlagField);
+            prj.SetCustomProperty(NewHandoffSettingsName.BRASATECMultiProject_ReceiverFlag.ToString(), (int)ReceiverFlagField);
         }
 
         // /////////////////////////////////////////////

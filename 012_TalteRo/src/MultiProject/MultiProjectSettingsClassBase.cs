@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using Newtonsoft.Json;
@@ -38,7 +39,7 @@ namespace TalteRo.MultiProject
         {
             var regPath = @"HKEY_CURRENT_USER\SOFTWARE\VB and VBA Program Settings\BRASATECMultiProjectTools\Settings";
             T2 oldRegistryPropertyName = _settingsValuesDictionary.Where(v => v.Key.ToString() == propName.ToString()).First().Value;
-            return regPath.GetRegistryKeyValue(oldRegistryPropertyName.ToString(), defaultValue);
+            return RegistryHelper.GetRegistryKeyValue(regPath, oldRegistryPropertyName.ToString(), defaultValue);
         }
 
         protected E GetOldProjectSetting<E>(Project prj, T1 propName, E defaultValue )
@@ -63,7 +64,7 @@ namespace TalteRo.MultiProject
             {
                 outputFieldString = GetOldRegistrySetting<string>(propName, defaultPjFieldCode);
             }
-            if (oldSettingLocation == SettingStorageLocation.Project)
+            if (oldSettingLocation == SettingStorageLocation.FileProperties)
             {
                 outputFieldString = GetOldProjectSetting<string>(prj, propName, defaultPjFieldCode);
             }

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using MSPA = Microsoft.Office.Interop.MSProject.Application;
 using PUU = MSProjectUtilities.MSPProjectUtilities;
 using MSPC = Microsoft.Office.Interop.MSProject.PjConstraint;
@@ -8,14 +9,12 @@ using System.Linq;
 using System.Windows.Forms;
 using Microsoft.Office.Interop.MSProject;
 using CyraVik.Common;
-using CyraVik.Common.Constants;
 using CyraVik.Common.ProgressIndication;
 using TalteRo.MultiProject;
 using CyraVik.Common.Logging;
 using MSProjectUtilities;
 using Prism.Mvvm;
 using CyraVik.Common.FileServices;
-using HammockUIExtraction;
 using CyraVik.Common.TextServices;
 
 namespace TalteRo.MultiProject
@@ -132,7 +131,7 @@ namespace TalteRo.MultiProject
 
                 // Records whether the file was already open, so that only files opened by this
                 // method get closed, and saved, afterwards.
-                bool remoteOpenAlready = prjApp.ProjectFileIsOpen(remote);
+                bool remoteOpenAlready = MSPProjectUtilities.ProjectFileIsOpen(prjApp, remote);
                 // Opened writable because dates are posted into it. It is saved on close when it
                 // was opened here.
                 Microsoft.Office.Interop.MSProject.Project remotePrj = prjApp.OpenProjectFile(remote, false);
@@ -616,7 +615,7 @@ namespace TalteRo.MultiProject
             {
                 _progressKeeper.Message = "Getting data from " + remoteFile.GetFileNameWithoutFilePath();
 
-                bool remoteOpenAlready = prjApp.ProjectFileIsOpen(remoteFile);
+                bool remoteOpenAlready = MSPProjectUtilities.ProjectFileIsOpen(prjApp, remoteFile);
                 // The remote file is opened read-only here, and it is closed without saving below.
                 Microsoft.Office.Interop.MSProject.Project remotePrj = prjApp.OpenProjectFile(remoteFile, true);
 
@@ -667,10 +666,10 @@ namespace TalteRo.MultiProject
                                 // A code and category already seen in an earlier remote file is
                                 // widened, not duplicated. Its min dates only move earlier and its
                                 // max dates only move later. AllComplete can only turn false.
-                                if (remoteHandoffDates.Where(rh => rh.HandoffCategory == type)
+                                if (remoteHandOffDates.Where(rh => rh.HandoffCategory == type)
                                     .Select(rh => rh.HandoffCode).Contains(cpdCode))
                                 {
-                                    var remoteData = remoteHandoffDates.Where(rh => rh.HandoffCode == cpdCode && rh.HandoffCategory == type).FirstOrDefault();
+                                    var remoteData = remoteHandOffDates.Where(rh => rh.HandoffCode == cpdCode && rh.HandoffCategory == type).FirstOrDefault();
 
                                     if (remoteData != null)
                                     {
@@ -756,7 +755,7 @@ namespace TalteRo.MultiProject
 
             foreach (string remoteAddress in remoteProjectAddresses)
             {
-                bool remoteOpenAlready = prjApp.ProjectFileIsOpen(remoteAddress);
+                bool remoteOpenAlready = MSPProjectUtilities.ProjectFileIsOpen(prjApp, remoteAddress);
                 Microsoft.Office.Interop.MSProject.Project remoteProject = prjApp.OpenProjectFile(remoteAddress, true);
 
                 foreach (var sd in GetSummaryDatesDictionary(remoteProject))
@@ -813,7 +812,7 @@ namespace TalteRo.MultiProject
 
             foreach (string remoteAddress in remoteProjectAddresses)
             {
-                bool remoteOpenAlready = prjApp.ProjectFileIsOpen(remoteAddress);
+                bool remoteOpenAlready = MSPProjectUtilities.ProjectFileIsOpen(prjApp, remoteAddress);
                 Microsoft.Office.Interop.MSProject.Project remoteProject = prjApp.OpenProjectFile(remoteAddress, false);
 
                 if (remoteProject != null)
@@ -841,7 +840,7 @@ namespace TalteRo.MultiProject
 
             foreach (Task t in prj.Tasks)
             {
-                if (t.IsTaskNormal())
+                if (MSPTaskUtilities.IsTaskNormal(t))
                 {
                     string sumCode = string.Empty;
 
@@ -870,8 +869,8 @@ namespace TalteRo.MultiProject
         private Dictionary<string, SummarizationDates> GetSummaryDatesDictionary(Microsoft.Office.Interop.MSProject.Project prj)
         {
             var returnDict = new Dictionary<string, SummarizationDates>();
-            var summaryCustomStart = this.SummarizationOptions.GetSummaryCustomDatesFrom.GetStartField();
-            var summaryCustomFinish = this.SummarizationOptions.GetSummaryCustomDatesFrom.GetFinishField();
+            var summaryCustomStart = MSPFieldHelper.GetStartField(this.SummarizationOptions.GetSummaryCustomDatesFrom);
+            var summaryCustomFinish = MSPFieldHelper.GetFinishField(this.SummarizationOptions.GetSummaryCustomDatesFrom);
 
             var summarizedTasks = GetSummarizationTasks(prj);
             var codes = summarizedTasks.Select(rst => rst.Code).Distinct().ToList();
@@ -983,8 +982,8 @@ namespace TalteRo.MultiProject
             // skipped and logged with DatesSet false.
             if (startDate.HasValue && startDate != DateTime.MaxValue && finishDate.HasValue && finishDate != DateTime.MinValue)
             {
-                PjField startField = fields.GetStartField();
-                PjField finishField = fields.GetFinishField();
+                PjField startField = MSPFieldHelper.GetStartField(fields);
+                PjField finishField = MSPFieldHelper.GetFinishField(fields);
 
                 if (fields != default(StartFinishFields))
                 {
@@ -1107,7 +1106,7 @@ namespace TalteRo.MultiProject
 
             foreach (string remoteAddress in remoteProjectAddresses)
             {
-                bool remoteOpenAlready = prjApp.ProjectFileIsOpen(remoteAddress);
+                bool remoteOpenAlready = MSPProjectUtilities.ProjectFileIsOpen(prjApp, remoteAddress);
                 Microsoft.Office.Interop.MSProject.Project remoteProject = prjApp.OpenProjectFile(remoteAddress, false);
 
                 if (remoteProject != null)
@@ -1137,7 +1136,7 @@ namespace TalteRo.MultiProject
 
             foreach (string remoteAddress in remoteProjectAddresses)
             {
-                bool remoteOpenAlready = prjApp.ProjectFileIsOpen(remoteAddress);
+                bool remoteOpenAlready = MSPProjectUtilities.ProjectFileIsOpen(prjApp, remoteAddress);
                 Microsoft.Office.Interop.MSProject.Project remoteProject = prjApp.OpenProjectFile(remoteAddress, true);
 
                 foreach (var dict in GetOneToOneTaskDictionary(remoteProject))
@@ -1175,7 +1174,7 @@ namespace TalteRo.MultiProject
 
             foreach (Task t in prj.Tasks)
             {
-                if (t.IsTaskNormalNonSummary())
+                if (MSPTaskUtilities.IsTaskNormalNonSummary(t))
                 {
                     var pUID = string.Empty;
 
@@ -1206,7 +1205,7 @@ namespace TalteRo.MultiProject
 
             foreach (Task t in prj.Tasks)
             {
-                if (t.IsTaskNormalNonSummary())
+                if (MSPTaskUtilities.IsTaskNormalNonSummary(t))
                 {
                     var pUID = string.Empty;
 

@@ -1,6 +1,5 @@
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
-using MSProjectUtilities.Settings;
 using CyraVik.Common;
 using CyraVik.Common.Registry;
 using Prism.Mvvm;

@@ -2,7 +2,6 @@ using MSProjectUtilities;
 using Microsoft.Office.Interop.MSProject;
 using CyraVik.Common;
 using CyraVik.Common.Settings;
-using MSProjectUtilities.Command;
 
 namespace TalteRo.MultiProject
 {
@@ -114,14 +113,14 @@ namespace TalteRo.MultiProject
         /// </summary>
         protected override void InitializeSettingsValuesDictionary()
         {
-            _settingsValuesDictionary.Add(NewSummarizationSettings.SSIMultiProjectSync_SummarizationCodeField, OldSummarizationSettings.cboHammockID);
-            _settingsValuesDictionary.Add(NewSummarizationSettings.SSIMultiProjectSync_SummarizeCustomDates, OldSummarizationSettings.ckHammockOption);
-            _settingsValuesDictionary.Add(NewSummarizationSettings.SSIMultiProjectSync_GetSummaryCustomDatesFrom, OldSummarizationSettings.cboHammockDatesInSP);
-            _settingsValuesDictionary.Add(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryCustomDatesTo, OldSummarizationSettings.cboHammockDatesInActiveProject);
-            _settingsValuesDictionary.Add(NewSummarizationSettings.SSIMultiProjectSync_SummarizeActualDates, OldSummarizationSettings.ckHammockOptionActualDates);
-            _settingsValuesDictionary.Add(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryActualDatesTo, OldSummarizationSettings.cboActualDatesInSP);
-            _settingsValuesDictionary.Add(NewSummarizationSettings.SSIMultiProjectSync_SummarizeBaselineDates, OldSummarizationSettings.ckHammockOptionBaselineDates);
-            _settingsValuesDictionary.Add(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryBaselineDatesTo, OldSummarizationSettings.cboBaselineDatesInSP);
+            _settingsValuesDictionary.Add(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizationCodeField, OldSummarizationSettings.cboHammockID);
+            _settingsValuesDictionary.Add(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeCustomDates, OldSummarizationSettings.ckHammockOption);
+            _settingsValuesDictionary.Add(NewSummarizationSettings.BRASATECMultiProjectSync_GetSummaryCustomDatesFrom, OldSummarizationSettings.cboHammockDatesInSP);
+            _settingsValuesDictionary.Add(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryCustomDatesTo, OldSummarizationSettings.cboHammockDatesInActiveProject);
+            _settingsValuesDictionary.Add(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeActualDates, OldSummarizationSettings.ckHammockOptionActualDates);
+            _settingsValuesDictionary.Add(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryActualDatesTo, OldSummarizationSettings.cboActualDatesInSP);
+            _settingsValuesDictionary.Add(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeBaselineDates, OldSummarizationSettings.ckHammockOptionBaselineDates);
+            _settingsValuesDictionary.Add(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryBaselineDatesTo, OldSummarizationSettings.cboBaselineDatesInSP);
         }
 
         /// <summary>
@@ -132,32 +131,32 @@ namespace TalteRo.MultiProject
         {
             // This field setting is kept in the project; the handoff and link-log field settings
             // use the registry location.
-            this.AddCustomFieldPropToProject(prj, NewSummarizationSettings.SSIMultiProjectSync_SummarizationCodeField, PjField.pjTaskText11, SettingStorageLocation.Project);
+            this.AddCustomFieldPropToProject(prj, NewSummarizationSettings.BRASATECMultiProjectSync_SummarizationCodeField, PjField.pjTaskText11, SettingStorageLocation.FileProperties);
 
             // Older boolean options seed the property, defaulting to false when no old value
             // exists.
-            prj.AddCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_SummarizeCustomDates.ToString(), GetOldRegistrySetting<bool>(NewSummarizationSettings.SSIMultiProjectSync_SummarizeCustomDates, false));
+            prj.AddCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeCustomDates.ToString(), GetOldRegistrySetting<bool>(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeCustomDates, false));
             // Date fields are stored as the integer value of StartFinishFields, so reordering that
             // enum would change saved choices.
-            prj.AddCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_GetSummaryCustomDatesFrom.ToString(), (int)ConvertOldStartFinishFields(prj, NewSummarizationSettings.SSIMultiProjectSync_GetSummaryCustomDatesFrom, StartFinishFields.Start));
-            prj.AddCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryCustomDatesTo.ToString(), (int)ConvertOldStartFinishFields(prj, NewSummarizationSettings.SSIMultiProjectSync_PostSummaryCustomDatesTo, StartFinishFields.Start1));
+            prj.AddCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_GetSummaryCustomDatesFrom.ToString(), (int)ConvertOldStartFinishFields(prj, NewSummarizationSettings.BRASATECMultiProjectSync_GetSummaryCustomDatesFrom, StartFinishFields.Start_Finish));
+            prj.AddCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryCustomDatesTo.ToString(), (int)ConvertOldStartFinishFields(prj, NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryCustomDatesTo, StartFinishFields.Start1_Finish1));
 
-            prj.AddCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_SummarizeActualDates.ToString(), GetOldRegistrySetting<bool>(NewSummarizationSettings.SSIMultiProjectSync_SummarizeActualDates, false));
-            prj.AddCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryActualDatesTo.ToString(), (int)ConvertOldStartFinishFields(prj, NewSummarizationSettings.SSIMultiProjectSync_PostSummaryActualDatesTo, StartFinishFields.ActualStart));
+            prj.AddCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeActualDates.ToString(), GetOldRegistrySetting<bool>(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeActualDates, false));
+            prj.AddCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryActualDatesTo.ToString(), (int)ConvertOldStartFinishFields(prj, NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryActualDatesTo, StartFinishFields.ActualStart_ActualFinish));
 
-            prj.AddCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_SummarizeBaselineDates.ToString(), GetOldRegistrySetting<bool>(NewSummarizationSettings.SSIMultiProjectSync_SummarizeBaselineDates, false));
-            prj.AddCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryBaselineDatesTo.ToString(), (int)ConvertOldStartFinishFields(prj, NewSummarizationSettings.SSIMultiProjectSync_PostSummaryBaselineDatesTo, StartFinishFields.BaselineStart));
+            prj.AddCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeBaselineDates.ToString(), GetOldRegistrySetting<bool>(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeBaselineDates, false));
+            prj.AddCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryBaselineDatesTo.ToString(), (int)ConvertOldStartFinishFields(prj, NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryBaselineDatesTo, StartFinishFields.BaselineStart_BaselineFinish));
 
-            CodeField = (PjField)prj.GetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_SummarizationCodeField.ToString(), (int)PjField.pjTaskText11);
-            SummarizeCustomDates = prj.GetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_SummarizeCustomDates.ToString(), false);
-            GetSummaryCustomDatesFrom = (StartFinishFields)prj.GetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_GetSummaryCustomDatesFrom.ToString(), (int)StartFinishFields.Start);
-            PostSummaryCustomDatesTo = (StartFinishFields)prj.GetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryCustomDatesTo.ToString(), (int)StartFinishFields.Start1);
-            SummarizeActualDates = prj.GetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_SummarizeActualDates.ToString(), false);
-            PostSummaryActualDatesTo = (StartFinishFields)prj.GetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryActualDatesTo.ToString(), (int)StartFinishFields.ActualStart);
-            SummarizeBaselineDates = prj.GetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_SummarizeBaselineDates.ToString(), false);
+            CodeField = (PjField)prj.GetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizationCodeField.ToString(), (int)PjField.pjTaskText11);
+            SummarizeCustomDates = prj.GetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeCustomDates.ToString(), false);
+            GetSummaryCustomDatesFrom = (StartFinishFields)prj.GetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_GetSummaryCustomDatesFrom.ToString(), (int)StartFinishFields.Start_Finish);
+            PostSummaryCustomDatesTo = (StartFinishFields)prj.GetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryCustomDatesTo.ToString(), (int)StartFinishFields.Start1_Finish1);
+            SummarizeActualDates = prj.GetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeActualDates.ToString(), false);
+            PostSummaryActualDatesTo = (StartFinishFields)prj.GetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryActualDatesTo.ToString(), (int)StartFinishFields.ActualStart_ActualFinish);
+            SummarizeBaselineDates = prj.GetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeBaselineDates.ToString(), false);
             // The default here is ActualStart, while the seed a few lines above uses
             // BaselineStart; the read default matters only when the property is absent.
-            PostSummaryBaselineDatesTo = (StartFinishFields)prj.GetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryBaselineDatesTo.ToString(), (int)StartFinishFields.ActualStart);
+            PostSummaryBaselineDatesTo = (StartFinishFields)prj.GetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryBaselineDatesTo.ToString(), (int)StartFinishFields.ActualStart_ActualFinish);
         }
 
         /// <summary>
@@ -166,17 +165,17 @@ namespace TalteRo.MultiProject
         /// </summary>
         public override void SaveProperties(Project prj)
         {
-            prj.SetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_SummarizationCodeField.ToString(), (int)CodeField);
+            prj.SetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizationCodeField.ToString(), (int)CodeField);
 
-            prj.SetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_SummarizeCustomDates.ToString(), SummarizeCustomDates);
-            prj.SetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_GetSummaryCustomDatesFrom.ToString(), (int)GetSummaryCustomDatesFrom);
-            prj.SetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryCustomDatesTo.ToString(), (int)PostSummaryCustomDatesTo);
+            prj.SetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeCustomDates.ToString(), SummarizeCustomDates);
+            prj.SetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_GetSummaryCustomDatesFrom.ToString(), (int)GetSummaryCustomDatesFrom);
+            prj.SetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryCustomDatesTo.ToString(), (int)PostSummaryCustomDatesTo);
             
-            prj.SetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_SummarizeActualDates.ToString(), SummarizeActualDates);
-            prj.SetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryActualDatesTo.ToString(), (int)PostSummaryActualDatesTo);
+            prj.SetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeActualDates.ToString(), SummarizeActualDates);
+            prj.SetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryActualDatesTo.ToString(), (int)PostSummaryActualDatesTo);
             
-            prj.SetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_SummarizeBaselineDates.ToString(), SummarizeBaselineDates);
-            prj.SetCustomProperty(NewSummarizationSettings.SSIMultiProjectSync_PostSummaryBaselineDatesTo.ToString(), (int)PostSummaryBaselineDatesTo);
+            prj.SetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_SummarizeBaselineDates.ToString(), SummarizeBaselineDates);
+            prj.SetCustomProperty(NewSummarizationSettings.BRASATECMultiProjectSync_PostSummaryBaselineDatesTo.ToString(), (int)PostSummaryBaselineDatesTo);
         }
 
         /// <summary>
@@ -186,7 +185,7 @@ namespace TalteRo.MultiProject
         private StartFinishFields ConvertOldStartFinishFields(Project prj, NewSummarizationSettings newSettingName, StartFinishFields defaultValue)
         {
             // Stays Start when a field name resolves but matches none of the fields listed below.
-            StartFinishFields retval = StartFinishFields.Start;
+            StartFinishFields retval = StartFinishFields.Start_Finish;
             // The default goes in as its integer text, so a missing old setting takes the numeric
             // branch and yields defaultValue.
             string oldSetting = GetOldRegistrySetting<string>(newSettingName, ((int)defaultValue).ToString());
@@ -220,29 +219,29 @@ namespace TalteRo.MultiProject
                 {
                     // Only start-type fields are matched; a finish field or another field type
                     // leaves the result as Start.
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart) { retval = StartFinishFields.Start; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart1) { retval = StartFinishFields.Start1; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart2) { retval = StartFinishFields.Start2; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart3) { retval = StartFinishFields.Start3; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart4) { retval = StartFinishFields.Start4; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart5) { retval = StartFinishFields.Start5; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart6) { retval = StartFinishFields.Start6; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart7) { retval = StartFinishFields.Start7; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart8) { retval = StartFinishFields.Start8; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart9) { retval = StartFinishFields.Start9; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart10) { retval = StartFinishFields.Start10; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskActualStart) { retval = StartFinishFields.ActualStart; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaselineStart) { retval = StartFinishFields.BaselineStart; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline1Start) { retval = StartFinishFields.BaselineStart1; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline2Start) { retval = StartFinishFields.BaselineStart2; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline3Start) { retval = StartFinishFields.BaselineStart3; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline4Start) { retval = StartFinishFields.BaselineStart4; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline5Start) { retval = StartFinishFields.BaselineStart5; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline6Start) { retval = StartFinishFields.BaselineStart6; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline7Start) { retval = StartFinishFields.BaselineStart7; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline8Start) { retval = StartFinishFields.BaselineStart8; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline9Start) { retval = StartFinishFields.BaselineStart9; }
-                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline10Start) { retval = StartFinishFields.BaselineStart10; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart) { retval = StartFinishFields.Start_Finish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart1) { retval = StartFinishFields.Start1_Finish1; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart2) { retval = StartFinishFields.Start2_Finish2; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart3) { retval = StartFinishFields.Start3_Finish3; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart4) { retval = StartFinishFields.Start4_Finish4; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart5) { retval = StartFinishFields.Start5_Finish5; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart6) { retval = StartFinishFields.Start6_Finish6; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart7) { retval = StartFinishFields.Start7_Finish7; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart8) { retval = StartFinishFields.Start8_Finish8; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart9) { retval = StartFinishFields.Start9_Finish9; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskStart10) { retval = StartFinishFields.Start10_Finish10; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskActualStart) { retval = StartFinishFields.ActualStart_ActualFinish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaselineStart) { retval = StartFinishFields.BaselineStart_BaselineFinish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline1Start) { retval = StartFinishFields.Baseline1Start_Baseline1Finish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline2Start) { retval = StartFinishFields.Baseline2Start_Baseline2Finish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline3Start) { retval = StartFinishFields.Baseline3Start_Baseline3Finish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline4Start) { retval = StartFinishFields.Baseline4Start_Baseline4Finish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline5Start) { retval = StartFinishFields.Baseline5Start_Baseline5Finish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline6Start) { retval = StartFinishFields.Baseline6Start_Baseline6Finish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline7Start) { retval = StartFinishFields.Baseline7Start_Baseline7Finish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline8Start) { retval = StartFinishFields.Baseline8Start_Baseline8Finish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline9Start) { retval = StartFinishFields.Baseline9Start_Baseline9Finish; }
+                    if (getSummaryCustomDatesFieldChars == PjField.pjTaskBaseline10Start) { retval = StartFinishFields.Baseline10Start_Baseline10Finish; }
                 }
             }
             return retval;

@@ -459,7 +459,7 @@ namespace TalteRo.RiskAssessments
                 // occurrence check below.
                 if (risksTurnedOn.Contains(networkTask.RiskOrOpportunityDetails.RO_ID))
                 {
-                    if (Settings.CommonRO_Behavior == CommonRiskOrOpportunityBehavior.DoNothing)
+                    if (Settings.CommonRO_Behavior == CommonRiskOrOpportunityBehavior.MutuallyExclusive)
                     {
                         return;
                     }
@@ -472,7 +472,7 @@ namespace TalteRo.RiskAssessments
 
                 var turnedOn = false;
 
-                if (Settings.RO_OccuranceMode == RiskOrOpportunityOccuranceMode.IndependentProbability)
+                if (Settings.RO_OccuranceMode == RiskOrOpportunityOccuranceMode.RandomEachIteration)
                 {
                     // A probability of 1 always fires, and 0 or a value that failed to parse never
                     // fires, because NextDouble is in [0,1).
@@ -725,7 +725,7 @@ namespace TalteRo.RiskAssessments
                 return 0;
             }
 
-            int durationMinutes = strField.ConvertDurationStringToDurationMinutes(_prj);
+            int durationMinutes = MSPDurationUtilities.ConvertDurationStringToDurationMinutes(strField, _prj);
             return durationMinutes;
         }
 

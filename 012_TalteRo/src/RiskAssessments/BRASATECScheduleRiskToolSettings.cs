@@ -10,16 +10,13 @@ using Prism.Mvvm;
 using CyraVik.Common.Registry;
 using CyraVik.Common.Settings;
 using Newtonsoft.Json;
-using CyraVik.Common.Framework.Extensions;
-using CyraVik.Common.Framework.Logging;
-using CyraVik.Common.Reflection;
 
 namespace TalteRo.RiskAssessments
 {
     public class BRASATECScheduleRiskToolSettings : BindableBase, IDisposable
     {
         private MSP.PjField _bestCaseDurationField;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_BCDurationField), MSP.PjField.pjTaskDuration2, typeof(MSP.PjField))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_BCDurationField), MSP.PjField.pjTaskDuration2, typeof(MSP.PjField))]
         public MSP.PjField BestCaseDurationField
         {
             get => _bestCaseDurationField;
@@ -27,7 +24,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private MSP.PjField _worstCaseDurationField;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_WCDurationField), MSP.PjField.pjTaskDuration3, typeof(MSP.PjField))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_WCDurationField), MSP.PjField.pjTaskDuration3, typeof(MSP.PjField))]
         public MSP.PjField WorstCaseDurationField
         {
             get => _worstCaseDurationField;
@@ -35,7 +32,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private MSP.PjField _keyEventFlagField;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_KeyEventFlagField), MSP.PjField.pjTaskFlag10, typeof(MSP.PjField))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_KeyEventFlagField), MSP.PjField.pjTaskFlag10, typeof(MSP.PjField))]
         public MSP.PjField KeyEventFlagField
         {
             get => _keyEventFlagField;
@@ -43,7 +40,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private MSP.PjField _ro_IDField;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_ROIDField), MSP.PjField.pjTaskText1, typeof(MSP.PjField))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_ROIDField), MSP.PjField.pjTaskText1, typeof(MSP.PjField))]
         public MSP.PjField RO_IDField
         {
             get => _ro_IDField;
@@ -51,7 +48,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private MSP.PjField _ro_ImpactDurationField;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_ROImpactDurationField), MSP.PjField.pjTaskDuration4, typeof(MSP.PjField))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_ROImpactDurationField), MSP.PjField.pjTaskDuration4, typeof(MSP.PjField))]
         public MSP.PjField RO_ImpactDurationField
         {
             get => _ro_ImpactDurationField;
@@ -59,7 +56,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private MSP.PjField _riskFactorField;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_RiskFactorField), MSP.PjField.pjTaskNumber10, typeof(MSP.PjField))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_RiskFactorField), MSP.PjField.pjTaskNumber10, typeof(MSP.PjField))]
         public MSP.PjField RiskFactorField
         {
             get => _riskFactorField;
@@ -68,7 +65,7 @@ namespace TalteRo.RiskAssessments
 
 
         private MSP.PjField _mostLikelyDurationField;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_MLDurationField), MSP.PjField.pjTaskRemainingDuration, typeof(MSP.PjField))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_MLDurationField), MSP.PjField.pjTaskRemainingDuration, typeof(MSP.PjField))]
         public MSP.PjField MostLikelyDurationField
         {
             get => _mostLikelyDurationField;
@@ -76,7 +73,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private MSP.PjField _ro_ProbabilityField;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_ROProbabilityField), MSP.PjField.pjTaskNumber2, typeof(MSP.PjField))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_ROProbabilityField), MSP.PjField.pjTaskNumber2, typeof(MSP.PjField))]
         public MSP.PjField RO_ProbabilityField
         {
             get => _ro_ProbabilityField;
@@ -84,7 +81,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private RiskOrOpportunityOccuranceMode _roOccuranceMode;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_ROOccuranceMode), RiskOrOpportunityOccuranceMode.RandomEachIteration, typeof(RiskOrOpportunityOccuranceMode))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_ROOccuranceMode), RiskOrOpportunityOccuranceMode.RandomEachIteration, typeof(RiskOrOpportunityOccuranceMode))]
         public RiskOrOpportunityOccuranceMode RO_OccuranceMode
         {
             get => _roOccuranceMode;
@@ -102,7 +99,7 @@ namespace TalteRo.RiskAssessments
         /// <summary>
         /// The default is field 0, not a named task field.
         /// </summary>
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_DistributionModeField), 0, typeof(MSP.PjField))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_DistributionModeField), 0, typeof(MSP.PjField))]
         public MSP.PjField DistributionModeField
         {
             get => _distributionModeField;
@@ -110,7 +107,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private DistributionModeType _defaultDurationDistributionMode;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_DefaultDistributionMode), DistributionModeType.Triangular, typeof(DistributionModeType))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_DefaultDistributionMode), DistributionModeType.Triangular, typeof(DistributionModeType))]
         public DistributionModeType DefaultDurationDistributionMode
         {
             get => _defaultDurationDistributionMode;
@@ -118,7 +115,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private bool _includeRisksAndOpportuntitiesInAnalyses;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_IncludeROsInAnalyses), false, typeof(bool))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_IncludeROsInAnalyses), false, typeof(bool))]
         public bool IncludeRisksAndOpportunitiesInAnalyses
         {
             get => _includeRisksAndOpportuntitiesInAnalyses;
@@ -131,7 +128,7 @@ namespace TalteRo.RiskAssessments
         /// This JSON matches DefaultRiskFactors. Change both together, or a new project and a reset
         /// will disagree.
         /// </summary>
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_RiskFactorMultipliers), 
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_RiskFactorMultipliers), 
             "[{\"RiskFactorID\":\"1\",\"BestCaseMultiplier\":\"0.5\",\"WorstCaseMultiplier\":\"1.1\"},{\"RiskFactorID\":\"2\",\"BestCaseMultiplier\":\"0.6\",\"WorstCaseMultiplier\":\"1.2\"},{\"RiskFactorID\":\"3\",\"BestCaseMultiplier\":\"0.7\",\"WorstCaseMultiplier\":\"1.3\"},{\"RiskFactorID\":\"4\",\"BestCaseMultiplier\":\"0.8\",\"WorstCaseMultiplier\":\"1.4\"},{\"RiskFactorID\":\"5\",\"BestCaseMultiplier\":\"0.9\",\"WorstCaseMultiplier\":\"1.5\"}]",
             typeof(ObservableCollection<RiskFactorMultiplier>))]
         public ObservableCollection<RiskFactorMultiplier> RiskFactorMultipliers
@@ -141,7 +138,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private MSPSelectionOption _riskFactorCalculationOption;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_RiskFactorCalulationOption), MSPSelectionOption.CheckedTasks, typeof(MSPSelectionOption))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_RiskFactorCalulationOption), MSPSelectionOption.SelectedTasks, typeof(MSPSelectionOption))]
         public MSPSelectionOption RiskFactorCalulationOption
         {
             get => _riskFactorCalculationOption;
@@ -153,7 +150,7 @@ namespace TalteRo.RiskAssessments
         /// Keys are the numeric DistributionModeType values as strings, so the enum order has to
         /// stay fixed for stored maps to map to the same mode.
         /// </summary>
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_TaskDistributionModeMap),
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_TaskDistributionModeMap),
             "{\"0\":\"Triangular\",\"1\":\"BetaPERT\",\"2\":\"Normal\",\"3\":\"Uniform\"}",
             typeof(Dictionary<DistributionModeType, string>))]
         public Dictionary<DistributionModeType, string> TaskDistributionModeMap
@@ -166,7 +163,7 @@ namespace TalteRo.RiskAssessments
         /// <summary>
         /// Number of simulation iterations per analysis when the project holds no setting.
         /// </summary>
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_SRAIterations), 5000, typeof(int))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_SRAIterations), 5000, typeof(int))]
         public int SRAIterations
         {
             get => _sraIterations;
@@ -185,7 +182,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private bool _includeCorrelationInSRA;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_IncludeCorrelationsInSRA), false, typeof(bool))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_IncludeCorrelationsInSRA), false, typeof(bool))]
         public bool IncludeCorrelationInSRA
         {
             get => _includeCorrelationInSRA;
@@ -193,7 +190,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private MSP.PjField _correlationCodeField;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_CorrelationCodeField), MSP.PjField.pjTaskText11, typeof(MSP.PjField))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_CorrelationCodeField), MSP.PjField.pjTaskText11, typeof(MSP.PjField))]
         public MSP.PjField CorrelationCodeField
         {
             get => _correlationCodeField;
@@ -201,7 +198,7 @@ namespace TalteRo.RiskAssessments
         }
 
         private MSP.PjField _correlationCoefficientField;
-        [SettingStorage(SettingStorageLocation.MSProject, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_CorrelationCoefficientField), MSP.PjField.pjTaskNumber6, typeof(MSP.PjField))]
+        [SettingStorage(SettingStorageLocation.FileProperties, nameof(ScheduleRiskToolSettingName.BRASATEC_SR_CorrelationCoefficientField), MSP.PjField.pjTaskNumber6, typeof(MSP.PjField))]
         public MSP.PjField CorrelationCoefficientField
         {
             get => _correlationCoefficientField;
@@ -209,7 +206,7 @@ namespace TalteRo.RiskAssessments
         }
 
 
-        private string _regPath = BRASATECRegistryHelper.Paths.SSIMSProjectBasePath + "\\Default Settings\\Default Schedule Risk Tool Settings";
+        private string _regPath = SSIRegistryHelper.Paths.SSIMSProjectBasePath + "\\Default Settings\\Default Schedule Risk Tool Settings";
 
         private MSP.Project _prj = null;
 
@@ -232,7 +229,7 @@ namespace TalteRo.RiskAssessments
             {
                 return;
             }
-            if (attrib.Location == SettingStorageLocation.MSProject)
+            if (attrib.Location == SettingStorageLocation.FileProperties)
             {
                 // This uses _prj without a null check, so a change to a project-stored property
                 // before ChangeProject, or after Dispose, throws.
@@ -276,7 +273,7 @@ namespace TalteRo.RiskAssessments
                 var attrib = prop.GetCustomAttribute<SettingStorageAttribute>();
                 if (attrib != null)
                 {
-                    if (attrib.Location == SettingStorageLocation.MSProject)
+                    if (attrib.Location == SettingStorageLocation.FileProperties)
                     {
                         _prj.AddCustomProperty(attrib.Name, attrib.DefaultValue);
                     }
@@ -297,7 +294,7 @@ namespace TalteRo.RiskAssessments
                 if (attrib != null)
                 {
                     object res;
-                    if (attrib.Location == SettingStorageLocation.MSProject)
+                    if (attrib.Location == SettingStorageLocation.FileProperties)
                     {
                         // Each stored value is read back as the attribute ValueType. Collection
                         // and dictionary types come from their JSON default strings.
@@ -475,7 +472,7 @@ namespace TalteRo.RiskAssessments
         {
             // The legacy flag true, or missing with default true, means a fresh draw each
             // iteration. False means one shared draw.
-            var newValue = _prj.GetCustomProperty<bool>(LegacyScheduleRiskToolSettingName.RiskOccuranceEachIter.ToString(), true) ? RiskOrOpportunityOccuranceMode.RandomEachIteration : RiskOrOpportunityOccuranceMode.RandomInCommon;
+            var newValue = _prj.GetCustomProperty<bool>(LegacyScheduleRiskToolSettingName.RiskOccuranceEachIter.ToString(), true) ? RiskOrOpportunityOccuranceMode.RandomEachIteration : RiskOrOpportunityOccuranceMode.ExactPercentageOverall;
             _prj.AddCustomProperty(ScheduleRiskToolSettingName.BRASATEC_SR_ROOccuranceMode.ToString(), newValue);
             // The legacy property is deleted after the new mode is written.
             _prj.DeleteCustomProperty(LegacyScheduleRiskToolSettingName.RiskOccuranceEachIter.ToString());

@@ -120,7 +120,7 @@ namespace TalteRo.RiskAssessments
             }
 
             // Only sensitivity analysis needs a most likely value inside the range.
-            if (analysisType == RiskAssessmentType.SensitivityAnalysis)
+            if (analysisType == RiskAssessmentType.SRA)
             {
                 if (MostLikelyDuration == 0)
                 {

@@ -162,7 +162,7 @@ namespace TalteRo.RiskAssessments
                 return false;
             }
 
-            if (analysisType == RiskAssessmentType.Probabilistic)
+            if (analysisType == RiskAssessmentType.SRA)
             {
                 if (ProbabilityOfOccurance == 0)
                 {

@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
-using TalteRo.RiskAssessments.OutputStructures;
 using System;
 using Prism.Mvvm;
 

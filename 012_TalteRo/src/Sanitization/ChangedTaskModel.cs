@@ -97,8 +97,8 @@ namespace TalteRo.Sanitization
             // days gives strings like "3 days" for both values.
             var durationUnit = MSPDurationUtilities.GetDurationUnitType(rt.MSPTask.GetField(PjField.pjTaskDuration));
 
-            editedModel.Original_Duration = MSPDurationUtilities.ConvertDurationMinutesToDurationString(rt.SavedDuration, durationUnit, rt.MSPTask.ProjectObject());
-            editedModel.Current_Duration = MSPDurationUtilities.ConvertDurationMinutesToDurationString(rt.MSPTask.Duration, durationUnit, rt.MSPTask.ProjectObject());
+            editedModel.Original_Duration = MSPDurationUtilities.ConvertDurationMinutesToDurationString(System.Convert.ToInt32(rt.SavedDuration), durationUnit, rt.MSPTask.ProjectObject());
+            editedModel.Current_Duration = MSPDurationUtilities.ConvertDurationMinutesToDurationString(System.Convert.ToInt32(rt.MSPTask.Duration), durationUnit, rt.MSPTask.ProjectObject());
 
             // Durations are compared as formatted strings, so two minute counts that round to the
             // same text in the chosen unit count as the same.

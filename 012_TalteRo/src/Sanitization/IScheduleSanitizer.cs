@@ -1,4 +1,3 @@
-using TalteRo.MSPProxy;
 using System;
 
 namespace TalteRo.Sanitization

@@ -1,4 +1,3 @@
-using EPPlusExcelUtilities;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.Extensions;
@@ -7,17 +6,12 @@ using Newtonsoft.Json;
 using OfficeOpenXml;
 using OfficeOpenXml.Table;
 using Prism.Ioc;
-using TalteRo.Logging;
 using CyraVik.Common;
 using CyraVik.Common.FileServices;
+using CyraVik.Common.Forms;
 using CyraVik.WaitIndicator;
-using TalteRo.Extensions;
-using TalteRo.Utilities;
 using System.Collections.Generic;
 using ProjWait = CyraVik.WaitIndicator.WaitIndicator;
-using CyraVik.Common.Forms;
-using TalteRo.Views;
-using TalteRo._06___Menu_Items._05___Options;
 
 namespace TalteRo.Sanitization
 {

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -6,6 +7,7 @@ using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.Extensions;
 using MSProjectUtilities.Fields;
+using IMSPField = MSProjectUtilities.Fields.IMSPField;
 using MSProjectUtilities.Tasks;
 using Prism.Mvvm;
 using CyraVik.Common.Globalization;
@@ -375,7 +377,7 @@ namespace TalteRo.Sanitization
                         // Fields whose constant name contains "baseline", and fields with an
                         // undefined data type, are left in place rather than deleted. Progress
                         // still advances for every field.
-                        if (!mspField.FieldConstant.ToString().Contains("baseline") && mspField.DataType != MSPFieldDataType.Undefined)
+                        if (!mspField.FieldConstant.ToString().Contains("baseline") && mspField.DataType != MSPFieldDataType.Misc)
                         {
                             MSPProjectExtensions.DeleteField(_mspHelper.Application.ActiveProject, mspField);
                         }
@@ -535,7 +537,7 @@ namespace TalteRo.Sanitization
 
             foreach (var f in SanitizerSettings.FieldsToSanitize)
             {
-                if (f.GetFieldEntity() == MSPEntityType.Task)
+                if (MSPFieldHelper.GetFieldEntity(f) == MSPEntityType.Task)
                 {
                     if (_mspHelper.Application.ActiveProject.IsFieldWritable(f, true))
                     {
@@ -754,7 +756,7 @@ namespace TalteRo.Sanitization
 
         private void SanitizeResourceFields()
         {
-            var resourceFields = SanitizerSettings.FieldsToSanitize.Where(f => f.GetFieldEntity() == MSPEntityType.Resource).ToList();
+            var resourceFields = SanitizerSettings.FieldsToSanitize.Where(f => MSPFieldHelper.GetFieldEntity(f) == MSPEntityType.Resource).ToList();
 
             if (resourceFields.Any())
             {
@@ -1269,7 +1271,7 @@ namespace TalteRo.Sanitization
 
                 if (s == ProjectSummaryProperty.Subject.ToString())
                 {
-                    _mspHelper.Application.ActiveProject.SetBuiltInDocProperty(MSPBuiltInDocProp.WindowTitle, string.Empty);
+                    _mspHelper.Application.ActiveProject.SetBuiltInDocProperty(MSPBuiltInDocProp.Title, string.Empty);
                 }
             }
         }

@@ -1,7 +1,6 @@
 using MSProj = Microsoft.Office.Interop.MSProject;
 using System.Collections.ObjectModel;
 using MSProjectUtilities;
-using TalteRo.MSPProxy;
 using CyraVik.Common.TextServices;
 using Newtonsoft.Json;
 using TalteRo.ScheduleHealth.General;

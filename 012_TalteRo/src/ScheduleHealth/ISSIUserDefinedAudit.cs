@@ -7,7 +7,7 @@ namespace TalteRo.ScheduleHealth
     /// </summary>
     public interface ISSIUserDefinedAudit : IScheduleAudit
     {
-        List<BRASATECAuditCriteria> AuditCriteria { get; set; }
+        List<SSIAuditCriteria> AuditCriteria { get; set; }
     }
 
     public enum AuditType

@@ -1,7 +1,6 @@
 using Microsoft.Office.Interop.MSProject;
 using Newtonsoft.Json;
 using CyraVik.Common.TextServices;
-using TalteRo.MSPProxy;
 using TalteRo.ScheduleHealth.General;
 using System.ComponentModel;
 

@@ -9,7 +9,7 @@ namespace TalteRo.ScheduleHealth
     /// </summary>
     public class SSIAuditValue
     {
-        public SSIAuditValueRule Rule { get; set; }
+        public BRASATECAuditValueRule Rule { get; set; }
         public PjField ProjectField { get; set; }
         public string StringValue { get; set; }
     }

@@ -75,7 +75,7 @@ namespace TalteRo.ScheduleHealth
 
                 // A field missing from the active project is treated as an empty value, not as an
                 // error.
-                if (app.DoesFieldExistInActiveProject(criteria.ProjectField))
+                if (MSPFieldHelper.DoesFieldExistInActiveProject(app, criteria.ProjectField))
                 {
                     currentValue = t.GetField(criteria.ProjectField);
                 }
@@ -98,14 +98,14 @@ namespace TalteRo.ScheduleHealth
             {
                 returnString = "";
             }
-            else if (criteria.Value.Rule == SSIAuditValueRule.UseProjectField)
+            else if (criteria.Value.Rule == BRASATECAuditValueRule.UseProjectField)
             {
-                if (t.GetApplication().DoesFieldExistInActiveProject(criteria.Value.ProjectField))
+                if (MSPFieldHelper.DoesFieldExistInActiveProject(t.GetApplication(), criteria.Value.ProjectField))
                 {
                     returnString = t.GetField(criteria.Value.ProjectField);
                 }
             }
-            else if (criteria.Value.Rule == SSIAuditValueRule.UseStringValues)
+            else if (criteria.Value.Rule == BRASATECAuditValueRule.UseStringValues)
             {
                 returnString = criteria.Value.StringValue;
             }

@@ -13,7 +13,7 @@ namespace TalteRo.ScheduleHealth
     /// Base for schedule health settings. The exclusion flag field is stored per project as a
     /// custom property, seeded from the legacy audit settings when none exists yet.
     /// </summary>
-    public abstract class ScheduleHealthSettingsBase : SSISettingsBase, IScheduleHealthSettings
+    public abstract class ScheduleHealthSettingsBase : BRASATECSettingsBase, IScheduleHealthSettings
     {
         private bool excludeInactiveTasks;
         private bool observeExclusionFlag;

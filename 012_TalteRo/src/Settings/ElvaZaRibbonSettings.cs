@@ -11,7 +11,7 @@ namespace TalteRo.Settings
     {
         private string _regPath;
 
-        [SettingStorage(SettingStorageLocation.LocalRegistry)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public bool AlwaysShowPWAToolsGroup { get; set; }
 
         public ElvaZaRibbonSettings()

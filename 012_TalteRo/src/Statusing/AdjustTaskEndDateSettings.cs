@@ -1,5 +1,4 @@
 using MSProjectUtilities;
-using MSProjectUtilities.MSProjectExtensions;
 using Microsoft.Office.Interop.MSProject;
 using Prism.Ioc;
 using Prism.Mvvm;

@@ -1,5 +1,4 @@
 using MSProjectUtilities;
-using MSProjectUtilities.MSProjectExtensions;
 using Prism.Mvvm;
 
 namespace TalteRo.Subtasks

@@ -1,4 +1,4 @@
-using MSProjectUtilities.MSProjectExtensions;
+using Exception = System.Exception;
 using MSProjectUtilities;
 using System;
 using System.Collections.Generic;
@@ -7,11 +7,9 @@ using Microsoft.Office.Interop.MSProject;
 using Task = Microsoft.Office.Interop.MSProject.Task;
 using System.Windows.Forms;
 using System.Windows;
-using MSProjectUtilities.RedundantLogicRemover;
 using MSProjectUtilities.Events;
 using MSProjectUtilities.Models;
 using CyraVik.Common.Forms.Utilities;
-using MSProjectUtilities.FileServices;
 
 namespace TalteRo.Toolbox
 {
@@ -97,7 +95,7 @@ namespace TalteRo.Toolbox
                     {
                         // Each entry is a field ID held as text. GetCorrectedField maps it to the
                         // field that GetField and TrySetField2 should use.
-                        PjField pField = (PjField)int.Parse(rList[i]);
+                        PjField pField = (PjField)int.Parse(rList[i].ToString());
                         pField = MSPFieldHelper.GetCorrectedField(pField);
                         string val = t.GetField(pField);
 
@@ -235,11 +233,11 @@ namespace TalteRo.Toolbox
                 {
                     try
                     {
-                        if (depCat == MSPDependencyDirection.Predecessors)
+                        if (depCat == MSPDependencyDirection.Predecessor)
                         {
                             tsk.LinkPredecessors(dep, linkType);
                         }
-                        if (depCat == MSPDependencyDirection.Successors)
+                        if (depCat == MSPDependencyDirection.Successor)
                         {
                             tsk.LinkSuccessors(dep, linkType);
                         }

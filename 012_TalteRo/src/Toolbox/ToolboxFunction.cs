@@ -1,6 +1,5 @@
 using Microsoft.Office.Interop.MSProject;
 using CyraVik.Common.TextServices;
-using CyraVik.Common.Windows;
 using System.ComponentModel;
 using System.Linq;
 

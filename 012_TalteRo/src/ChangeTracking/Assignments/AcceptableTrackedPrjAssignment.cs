@@ -10,7 +10,7 @@ namespace TalteRo.ChangeTracking.Assignments
     /// Base for assignment changes that can be accepted. NativeUniqueID is the dictionary key used
     /// when these changes are serialized.
     /// </summary>
-    public abstract class AcceptableTrackedPrjAssignment : AcceptableTrackedChange, ITrackedPrjAssignment
+    public abstract class AcceptableTrackedPrjAssignment : AcceptableTrackedChange, ITrackedPrjAssignment, IAcceptableChildTrackedChange<IEditablePrjTask>
     {
         /* ITrackedPrjAssignment */
         [JsonIgnore]

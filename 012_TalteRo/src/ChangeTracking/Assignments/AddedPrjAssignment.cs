@@ -5,7 +5,7 @@ using System.Collections.Generic;
 
 namespace TalteRo.ChangeTracking.Assignments
 {
-    public class AddedPrjAssignment : AcceptableTrackedPrjAssignment, IEditablePrjAssignment
+    public class AddedPrjAssignment : AcceptableTrackedPrjAssignment, IEditablePrjAssignment, IAcceptableAddedItem
     {
         /* IEditablePrjAssignment */
         [JsonConverter(typeof(ChangedAssignmentFieldValuesDictionaryConverter))]

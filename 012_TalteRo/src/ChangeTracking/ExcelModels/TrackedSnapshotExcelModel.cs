@@ -40,7 +40,7 @@ namespace TalteRo.ChangeTracking.ExcelModels
         /// </summary>
         protected void SetTasksAffected(ITrackedSnapshot trackedSnapshot)
         {
-            if (trackedSnapshot.ForType == MSPSelectionOption.ForAllTasks)
+            if (trackedSnapshot.ForType == MSPSelectionOption.AllTasks)
             {
                 this.TasksAffected = "All Tasks";
             }

@@ -66,7 +66,7 @@ namespace TalteRo.ChangeTracking.Importing
                 NativeUniqueID = r.UniqueID,
                 TrackingUniqueID = trackingID,
                 Name = r.Name,
-                Type = r.Type,
+                Type = (MSPResourceType)System.Enum.Parse(typeof(MSPResourceType), r.Type.ToString().Replace("pjResourceType", "")),
                 Group = r.Group,
                 Code = r.Code,
                 MaxUnits = r.MaxUnits,

@@ -1117,7 +1117,7 @@ namespace TalteRo.ChangeTracking.Recording
 
             var ssType = typeof(T);
 
-            MSPSelectionOption selOp = AllTasks ? MSPSelectionOption.All : MSPSelectionOption.Selected;
+            MSPSelectionOption selOp = AllTasks ? MSPSelectionOption.AllTasks : MSPSelectionOption.SelectedTasks;
             SnapshotType shotType = Interim ? SnapshotType.Interim : SnapshotType.Baseline;
             // Saving a baseline always copies from the current plan, so InterimCopy only matters
             // for interim saves.
@@ -1510,7 +1510,7 @@ namespace TalteRo.ChangeTracking.Recording
 
         public static io.DirectoryInfo GetTCSFileOutputDirectory(IAldeTix brasatecApp)
         {
-            var outputDir = new io.DirectoryInfo(System.IO.Path.Combine(brasatecApp.BRASATECUserAppDataDirectory, "Exports", "Tracked Changes"));
+            var outputDir = new io.DirectoryInfo(System.IO.Path.Combine(brasatecApp.SSIUserAppDataDirectory, "Exports", "Tracked Changes"));
             if (!outputDir.Exists)
             {
                 outputDir.Create();

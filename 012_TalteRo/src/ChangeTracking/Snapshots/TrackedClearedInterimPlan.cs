@@ -27,7 +27,7 @@ namespace TalteRo.ChangeTracking.Snapshots
         protected override SnapshotAction GetSnapshotAction()
         {
             // Clearing maps to ClearSnapshot while both set types map to SetSnapshot.
-            return SnapshotAction.ClearSnapshot;
+            return SnapshotAction.CLEARED;
         }
     }
 }

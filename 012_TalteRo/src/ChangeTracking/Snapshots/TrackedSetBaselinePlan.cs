@@ -38,7 +38,7 @@ namespace TalteRo.ChangeTracking.Snapshots
 
         protected override SnapshotAction GetSnapshotAction()
         {
-            return SnapshotAction.SetSnapshot;
+            return SnapshotAction.SET;
         }
     }
 }

@@ -38,7 +38,7 @@ namespace TalteRo.ChangeTracking.Tasks
             this.NativeUniqueID = t.UniqueID;
             // Re-reads both ids from the live task, so call it after the task's native id or
             // tracking field may have shifted.
-            this.TrackingUniqueID = BRASATECChangeRecorder.GetTrackingUniqueID(t, trackingUidField);
+            this.TrackingUniqueID = Recording.BRASATECChangeRecorder2.GetTrackingUniqueID(t, trackingUidField);
         }
 
         public void UpdateUniqueIDs(int nativeUniqueID, string trackingUniqueID)

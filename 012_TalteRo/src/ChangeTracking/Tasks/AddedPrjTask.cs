@@ -1,6 +1,6 @@
+using Exception = System.Exception;
 using System;
 using System.Collections.Generic;
-using TalteRo.Common;
 using TalteRo.ChangeTracking.Assignments;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
@@ -14,7 +14,7 @@ namespace TalteRo.ChangeTracking.Tasks
     /// A task added since tracking began; records its position (the task above it) and every field,
     /// dependency and assignment set on it.
     /// </summary>
-    public class AddedPrjTask : AcceptableTrackedPrjTask, IEditablePrjTask, IPossibilyContingentOnAddedItems
+    public class AddedPrjTask : AcceptableTrackedPrjTask, IEditablePrjTask, IPossibilyContingentOnAddedItems, IAcceptableAddedItem
     {
         private bool _addedFromPaste;
         [EpplusIgnore]

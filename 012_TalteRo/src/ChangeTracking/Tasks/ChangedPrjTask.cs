@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using TalteRo.Common;
 using TalteRo.ChangeTracking.Assignments;
 using Microsoft.Office.Interop.MSProject;
 using Newtonsoft.Json;

@@ -42,7 +42,7 @@ namespace TalteRo.ChangeTracking.Tasks
         public void ChangeTaskInfo(Task t, PjField trackingUidField)
         {
             this.NativeUniqueID = t.UniqueID;
-            this.TrackingUniqueID = BRASATECChangeRecorder.GetTrackingUniqueID(t, trackingUidField);
+            this.TrackingUniqueID = Recording.BRASATECChangeRecorder2.GetTrackingUniqueID(t, trackingUidField);
         }
 
         public void UpdateUniqueIDs(int nativeUniqueID, string trackingUniqueID)

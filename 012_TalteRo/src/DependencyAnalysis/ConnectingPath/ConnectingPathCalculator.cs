@@ -32,8 +32,8 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
             var start = ConnectingPathPoint.FromTask(firstTask, firstUID);
             var end = ConnectingPathPoint.FromTask(lastTask, lastUID);
 
-            var forwardPass = GetForwardOrBackwardPass(start, MSPDependencyDirection.MSPD_FORWARD, end);
-            var backwardPass = GetForwardOrBackwardPass(end, MSPDependencyDirection.MSPD_BACKWARD, start);
+            var forwardPass = GetForwardOrBackwardPass(start, MSPDependencyDirection.Successor, end);
+            var backwardPass = GetForwardOrBackwardPass(end, MSPDependencyDirection.Predecessor, start);
 
             // Either pass being empty means the tasks are not linked in that direction.
             if (forwardPass.Count == 0 || backwardPass.Count == 0) return null;
@@ -88,19 +88,19 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
             {
                 var cpt = connectingPathTasks[cptUID];
                 cpt.Parent = cp;
-                cpt.ForwardDependencies.AddRange(GetConnectingPathTaskDependencies(connectingPathTasks, cpt, MSPDependencyDirection.MSPD_FORWARD));
-                cpt.BackwardDependencies.AddRange(GetConnectingPathTaskDependencies(connectingPathTasks, cpt, MSPDependencyDirection.MSPD_BACKWARD));
+                cpt.ForwardDependencies.AddRange(GetConnectingPathTaskDependencies(connectingPathTasks, cpt, MSPDependencyDirection.Successor));
+                cpt.BackwardDependencies.AddRange(GetConnectingPathTaskDependencies(connectingPathTasks, cpt, MSPDependencyDirection.Predecessor));
                 cp.PathTasks.Add(cpt);
             }
 
             if (_settings != null && _settings.CalculateDrivingSlackFromStartTask)
             {
-                PopulateDrivingSlackValues(cp, MSPDependencyDirection.MSPD_FORWARD);
+                PopulateDrivingSlackValues(cp, MSPDependencyDirection.Successor);
             }
 
             if (_settings != null && _settings.CalculateDrivingSlackToEndTask)
             {
-                PopulateDrivingSlackValues(cp, MSPDependencyDirection.MSPD_BACKWARD);
+                PopulateDrivingSlackValues(cp, MSPDependencyDirection.Predecessor);
             }
 
             SetTraceLogValues(cp);
@@ -113,14 +113,14 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
             var list = new List<ConnectingPathDependency>();
             var deps = Array.Empty<TaskDependency>();
 
-            if (depDir == MSPDependencyDirection.MSPD_BACKWARD) deps = cpt.PathTask.PredecessorDependencies(_mph);
+            if (depDir == MSPDependencyDirection.Predecessor) deps = cpt.PathTask.PredecessorDependencies(_mph);
             else deps = cpt.PathTask.SuccessorDependencies(_mph);
 
             foreach (var dep in deps)
             {
                 Task internalTask;
 
-                if (depDir == MSPDependencyDirection.MSPD_BACKWARD) internalTask = dep.From;
+                if (depDir == MSPDependencyDirection.Predecessor) internalTask = dep.From;
                 else internalTask = dep.To;
 
                 // An external task is replaced by its source task when one is found, so its UID
@@ -141,7 +141,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
                 if (!connectingPathTasks.ContainsKey(internalUID)) continue;
 
                 var cpDep = new ConnectingPathDependency() { DrivingSlack = dep.DrivingSlack(), MSPDependency = dep };
-                if (depDir == MSPDependencyDirection.MSPD_BACKWARD)
+                if (depDir == MSPDependencyDirection.Predecessor)
                 {
                     cpDep.From = connectingPathTasks[internalUID];
                     cpDep.FromUID = internalUID;
@@ -150,7 +150,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
                     cpDep.ToUID = cpt.UniqueID;
                     cpDep.ToMSPTask = cpt.PathTask;
                 }
-                if (depDir == MSPDependencyDirection.MSPD_FORWARD)
+                if (depDir == MSPDependencyDirection.Successor)
                 {
                     cpDep.From = cpt;
                     cpDep.FromUID = cpt.UniqueID;
@@ -172,7 +172,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
 
             var cpts = cp.PathTasks.ToDictionary(x => x.UniqueID);
             ConnectingPathTask cpt;
-            if (depDir == MSPDependencyDirection.MSPD_BACKWARD)
+            if (depDir == MSPDependencyDirection.Predecessor)
             {
                 cpt = cpts[cp.End.UniqueID];
                 // The root task of the slack walk gets 0, and every other value is measured from
@@ -194,7 +194,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
         private void PopulateDrivingSlackValuesRecursive(ConnectingPathTask cpt, Dictionary<int, ConnectingPathTask> lookedAtCpts, MSPDependencyDirection depDir)
         {
             List<ConnectingPathDependency> cpds;
-            if (depDir == MSPDependencyDirection.MSPD_BACKWARD)
+            if (depDir == MSPDependencyDirection.Predecessor)
             {
                 cpds = cpt.BackwardDependencies;
             }
@@ -211,7 +211,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
             {
                 var drivingSlackVal = cpd.DrivingSlack;
                 ConnectingPathTask cptOpposite;
-                if (depDir == MSPDependencyDirection.MSPD_BACKWARD)
+                if (depDir == MSPDependencyDirection.Predecessor)
                 {
                     cptOpposite = cpd.From;
                     drivingSlackVal = SetDrivingSlackConsiderActiveStatus(drivingSlackVal, cpt.DrivingSlackMinutesToEndTask, cptOpposite);
@@ -232,12 +232,12 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
                 if (lookedAtCpts.ContainsKey(cptOpposite.UniqueID))
                 {
                     var shouldGoDeeper = false;
-                    if (depDir == MSPDependencyDirection.MSPD_BACKWARD && cptOpposite.DrivingSlackMinutesToEndTask > drivingSlackVal)
+                    if (depDir == MSPDependencyDirection.Predecessor && cptOpposite.DrivingSlackMinutesToEndTask > drivingSlackVal)
                     {
                         cptOpposite.DrivingSlackMinutesToEndTask = drivingSlackVal;
                         shouldGoDeeper = true;
                     }
-                    else if (depDir == MSPDependencyDirection.MSPD_FORWARD && cptOpposite.DrivingSlackMinutesFromStartTask > drivingSlackVal)
+                    else if (depDir == MSPDependencyDirection.Successor && cptOpposite.DrivingSlackMinutesFromStartTask > drivingSlackVal)
                     {
                         cptOpposite.DrivingSlackMinutesFromStartTask = drivingSlackVal;
                         shouldGoDeeper = true;
@@ -250,7 +250,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
                 }
                 else
                 {
-                    if (depDir == MSPDependencyDirection.MSPD_BACKWARD) cptOpposite.DrivingSlackMinutesToEndTask = drivingSlackVal;
+                    if (depDir == MSPDependencyDirection.Predecessor) cptOpposite.DrivingSlackMinutesToEndTask = drivingSlackVal;
                     else cptOpposite.DrivingSlackMinutesFromStartTask = drivingSlackVal;
 
                     lookedAtCpts.Add(cptOpposite.UniqueID, cptOpposite);
@@ -284,11 +284,11 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
             var ret = new Dictionary<int, ConnectingPathTaskInfo>();
 
             HashSet<int> stopUIDs = null;
-            if ((depDir == MSPDependencyDirection.MSPD_BACKWARD && !string.IsNullOrWhiteSpace(start.PointTask.Predecessors))
-                || (depDir == MSPDependencyDirection.MSPD_FORWARD && !string.IsNullOrWhiteSpace(start.PointTask.Successors))
+            if ((depDir == MSPDependencyDirection.Predecessor && !string.IsNullOrWhiteSpace(start.PointTask.Predecessors))
+                || (depDir == MSPDependencyDirection.Successor && !string.IsNullOrWhiteSpace(start.PointTask.Successors))
                )
             {
-                var stopTasks = (depDir == MSPDependencyDirection.MSPD_BACKWARD)
+                var stopTasks = (depDir == MSPDependencyDirection.Predecessor)
                     ? end.PointTask.PredecessorTasks.ToArray()
                     : end.PointTask.SuccessorTasks.ToArray();
 
@@ -310,25 +310,25 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
             // The end point ends the recursion without being expanded.
             if (tUID == endT.UniqueID) return;
 
-            var dependencies = (depDir == MSPDependencyDirection.MSPD_BACKWARD) ? t.PredecessorDependencies(_mph) : t.SuccessorDependencies(_mph);
+            var dependencies = (depDir == MSPDependencyDirection.Predecessor) ? t.PredecessorDependencies(_mph) : t.SuccessorDependencies(_mph);
             if (dependencies.Length == 0) return;
             var app = t.GetApplication();
 
             foreach (var dep in dependencies)
             {
-                var internalTask = (depDir == MSPDependencyDirection.MSPD_BACKWARD) ? dep.From : dep.To;
+                var internalTask = (depDir == MSPDependencyDirection.Predecessor) ? dep.From : dep.To;
                 var internalUID = _mph.GetTaskUID(internalTask);
 
                 // Tasks already collected or in the stop set are skipped.
                 if (depInfo.ContainsKey(internalUID) || stopUIDs.Contains(internalUID)) continue;
 
-                var t1Start = (depDir == MSPDependencyDirection.MSPD_BACKWARD) ? endT.Start : internalTask.ScheduledFinish;
-                var t2Finish = (depDir == MSPDependencyDirection.MSPD_BACKWARD) ? internalTask.ScheduledFinish : internalTask.ScheduledStart;
-                var dependencyDate = (depDir == MSPDependencyDirection.MSPD_BACKWARD) ? app.DateSubtract(t1Start, endT.Duration, endT.Calendar) : app.DateAdd(t1Start, endT.Duration, endT.Calendar);
+                var t1Start = (depDir == MSPDependencyDirection.Predecessor) ? endT.Start : internalTask.ScheduledFinish;
+                var t2Finish = (depDir == MSPDependencyDirection.Predecessor) ? internalTask.ScheduledFinish : internalTask.ScheduledStart;
+                var dependencyDate = (depDir == MSPDependencyDirection.Predecessor) ? app.DateSubtract(t1Start, endT.Duration, endT.Calendar) : app.DateAdd(t1Start, endT.Duration, endT.Calendar);
 
                 var doesTaskQualify = false;
-                if ((depDir == MSPDependencyDirection.MSPD_BACKWARD && t2Finish >= dependencyDate)
-                    || (depDir == MSPDependencyDirection.MSPD_FORWARD && t2Finish <= dependencyDate))
+                if ((depDir == MSPDependencyDirection.Predecessor && t2Finish >= dependencyDate)
+                    || (depDir == MSPDependencyDirection.Successor && t2Finish <= dependencyDate))
                 {
                     doesTaskQualify = true;
                 }
@@ -356,10 +356,10 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
 
             // A backward pass needs predecessors on its start and successors on its end point, or
             // it returns an empty result.
-            if (depDir == MSPDependencyDirection.MSPD_BACKWARD && (string.IsNullOrWhiteSpace(start.PointTask.Predecessors) || string.IsNullOrWhiteSpace(end.PointTask.Successors))) return ret;
+            if (depDir == MSPDependencyDirection.Predecessor && (string.IsNullOrWhiteSpace(start.PointTask.Predecessors) || string.IsNullOrWhiteSpace(end.PointTask.Successors))) return ret;
             // A forward pass needs successors on its start and predecessors on its end point, or
             // it returns an empty result.
-            if (depDir == MSPDependencyDirection.MSPD_FORWARD && (string.IsNullOrWhiteSpace(start.PointTask.Successors) || string.IsNullOrWhiteSpace(end.PointTask.Predecessors))) return ret;
+            if (depDir == MSPDependencyDirection.Successor && (string.IsNullOrWhiteSpace(start.PointTask.Successors) || string.IsNullOrWhiteSpace(end.PointTask.Predecessors))) return ret;
 
             // Stop tasks are those linked straight to the end task on the far side: its
             // predecessors on the backward pass and its successors on the forward pass. The walk
@@ -370,7 +370,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
                 var fromUID = _mph.GetTaskUID(dep.From);
                 var toUID = _mph.GetTaskUID(dep.To);
 
-                if (depDir == MSPDependencyDirection.MSPD_BACKWARD)
+                if (depDir == MSPDependencyDirection.Predecessor)
                 {
                     if (toUID == end.UniqueID) stopUIDs.Add(fromUID);
                 }
@@ -410,11 +410,11 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
                 // is no later than the end point's finish plus its duration. Both dates are worked
                 // out in the end point's calendar, and branches scheduled well beyond the end
                 // point are pruned.
-                var t1Start = depDir == MSPDependencyDirection.MSPD_BACKWARD ? endCpt.Start : endCpt.Finish;
-                var t2 = depDir == MSPDependencyDirection.MSPD_BACKWARD ? nextTask.ScheduledFinish : nextTask.ScheduledStart;
-                var date = depDir == MSPDependencyDirection.MSPD_BACKWARD ? prjApp.DateSubtract(t1Start, endCpt.Duration, endCpt.Calendar) : prjApp.DateAdd(t1Start, endCpt.Duration, endCpt.Calendar);
+                var t1Start = depDir == MSPDependencyDirection.Predecessor ? endCpt.Start : endCpt.Finish;
+                var t2 = depDir == MSPDependencyDirection.Predecessor ? nextTask.ScheduledFinish : nextTask.ScheduledStart;
+                var date = depDir == MSPDependencyDirection.Predecessor ? prjApp.DateSubtract(t1Start, endCpt.Duration, endCpt.Calendar) : prjApp.DateAdd(t1Start, endCpt.Duration, endCpt.Calendar);
                 var doesTaskQualify = false;
-                if ((depDir == MSPDependencyDirection.MSPD_BACKWARD && t2 >= date) || (depDir == MSPDependencyDirection.MSPD_FORWARD && t2 <= date)) doesTaskQualify = true;
+                if ((depDir == MSPDependencyDirection.Predecessor && t2 >= date) || (depDir == MSPDependencyDirection.Successor && t2 <= date)) doesTaskQualify = true;
 
                 if (!doesTaskQualify) continue;
 

@@ -30,7 +30,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
         }
 
         private bool _calculateDrivingSlackFromStartTask;
-        [SettingStorage]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public bool CalculateDrivingSlackFromStartTask
         {
             get => _calculateDrivingSlackFromStartTask;
@@ -38,7 +38,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
         }
 
         private PjField _drivingSlackFromStartTaskField;
-        [SettingStorage]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public PjField DrivingSlackFromStartTaskField
         {
             get => _drivingSlackFromStartTaskField;
@@ -46,7 +46,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
         }
 
         private bool _calculateDrivingSlackToEndTask;
-        [SettingStorage]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public bool CalculateDrivingSlackToEndTask
         {
             get => _calculateDrivingSlackToEndTask;
@@ -54,7 +54,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
         }
 
         private PjField _drivingSlackToEndTaskField;
-        [SettingStorage]
+        [SettingStorage(SettingStorageLocation.FileProperties)]
         public PjField DrivingSlackToEndTaskField
         {
             get => _drivingSlackToEndTaskField;

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using System;
 using System.Linq;
 using Microsoft.Office.Interop.MSProject;
@@ -45,10 +46,10 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
             // by ID with outline shown. Otherwise tasks are ordered by scheduled finish, then
             // scheduled start, then ID.
             var sumary = _settings.DisplayOption == TracePathDisplayOption.Summaries;
-            app.FilterTaskViewForUniqueValues(PjField.pjTaskUniqueID, tmpUIDs, sumary);
+            MSPViewUtilities.FilterTaskViewForUniqueValues(app, PjField.pjTaskUniqueID, tmpUIDs, sumary);
             // Old values are cleared before new ones are written, so tasks that dropped off the
             // path keep no stale log or slack entries.
-            ClearLogFields(app.ActiveProject, _settings.DrivingSlackFromStartTaskField, _settings.DrivingSlackToEndTaskField, _settings.TraceLogField);
+            ClearLogFields(app.ActiveProject, new[] { _settings.DrivingSlackFromStartTaskField, _settings.DrivingSlackToEndTaskField, _settings.TraceLogField });
             SetLogFields(cp);
 
             // Grouping uses the trace log field, so it has to run after SetLogFields has filled
@@ -63,11 +64,11 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
             if (sumary)
             {
                 app.Sort(sortName, true);
-                app.OptionsViewEx(DispPropOutlineSummaryTasks: true);
+                app.OptionsViewEx(DisplaySummaryTasks: true);
             }
             else
             {
-                app.OptionsViewEx(DispPropOutlineSummaryTasks: false);
+                app.OptionsViewEx(DisplaySummaryTasks: false);
                 var earlyField =
                     app.FieldConstantToFieldName(PjField.pjTaskScheduledFinish);
                 var lateFiled =
@@ -75,7 +76,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
                 app.Sort(earlyField, true, lateFiled, true, sortName, true);
             }
 
-            app.ActiveProject.FindValueInTaskView(PjField.pjTaskUniqueID,
+            MSPViewUtilities.FindValueInTaskView(app.ActiveProject, PjField.pjTaskUniqueID,
                 cp.Start.UniqueID.ToString());
         }
 

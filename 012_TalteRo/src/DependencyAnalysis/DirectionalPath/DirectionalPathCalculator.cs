@@ -68,14 +68,14 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
             {
                 // The direction is kept in a field that the shared helpers read, so it must be set
                 // before each walk starts.
-                _tempDepDir = MSPDependencyDirection.Backwards;
+                _tempDepDir = MSPDependencyDirection.Predecessor;
                 GetAllDependencyPathTaskRecursive(dp.BackwardPath.PrimaryPath.PathTasks[0], dp.BackwardPath.PrimaryPath, dptsAlreadyEvaluated);
             }
 
             //Forward Path
             if (_settings.PathDirection == DirectionalPathDirection.Successors || _settings.PathDirection == DirectionalPathDirection.Both)
             {
-                _tempDepDir = MSPDependencyDirection.Forwards;
+                _tempDepDir = MSPDependencyDirection.Successor;
                 GetAllDependencyPathTaskRecursive(dp.ForwardPath.PrimaryPath.PathTasks[0], dp.ForwardPath.PrimaryPath, dptsAlreadyEvaluated);
             }
 
@@ -92,10 +92,10 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
         private void GetDrivingSlackRangePath(MultiDirectionalPath dp, Dictionary<int, DirectionalPathTask> dptsAlreadyEvaluated)
         {
             if (_settings.PathDirection == DirectionalPathDirection.Predecessors || _settings.PathDirection == DirectionalPathDirection.Both)
-                GetDirectionalPaths(dp, MSPDependencyDirection.Backwards, dptsAlreadyEvaluated);
+                GetDirectionalPaths(dp, MSPDependencyDirection.Predecessor, dptsAlreadyEvaluated);
 
             if (_settings.PathDirection == DirectionalPathDirection.Successors || _settings.PathDirection == DirectionalPathDirection.Both)
-                GetDirectionalPaths(dp, MSPDependencyDirection.Forwards, dptsAlreadyEvaluated);
+                GetDirectionalPaths(dp, MSPDependencyDirection.Successor, dptsAlreadyEvaluated);
         }
 
         private void GetDirectionalPaths(MultiDirectionalPath dp, MSPDependencyDirection direction,
@@ -103,7 +103,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
         {
             _tempDepDir = direction;
             PrimaryPath pp;
-            if (_tempDepDir == MSPDependencyDirection.Backwards)
+            if (_tempDepDir == MSPDependencyDirection.Predecessor)
                 pp = dp.BackwardPath.PrimaryPath;
             else
                 pp = dp.ForwardPath.PrimaryPath;
@@ -122,7 +122,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
 
             SingleDirectionPath sdp;
             string dirText;
-            if (_tempDepDir == MSPDependencyDirection.Backwards)
+            if (_tempDepDir == MSPDependencyDirection.Predecessor)
             {
                 dirText = "Backward";
                 sdp = dp.BackwardPath;
@@ -284,7 +284,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
 
                     nextDpt.ConstraintIgnoredPathDrivingSlack = nextDpt.PathDrivingSlack - nextDpt.ConstraintDrivingSlackOffset;
                     nextDpt.LevelingDelayIgnoredPathDrivingSlack = nextDpt.PathDrivingSlack - nextDpt.LevelingDelayDrivingSlackOffset;
-                    if (_tempDepDir == MSPDependencyDirection.Backwards)
+                    if (_tempDepDir == MSPDependencyDirection.Predecessor)
                     {
                         nextDpt.UniqueID = _mph.GetTaskUID(dep.FromMSPTask);
                         nextDpt.PathTask = dep.FromMSPTask;
@@ -354,7 +354,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
                 if (dependencyTask.IsActive())
                 {
                     DirectionalPathDependency drivingDep;
-                    if (_tempDepDir == MSPDependencyDirection.Backwards)
+                    if (_tempDepDir == MSPDependencyDirection.Predecessor)
                         drivingDep = DirectionalPathDependency.Create(dependencyTask, pathTask, taskDep);
                     else
                         drivingDep = DirectionalPathDependency.Create(pathTask, dependencyTask, taskDep);
@@ -371,7 +371,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
                 for (int i = 0; i < tempDeps.Count; i++)
                 {
                     DirectionalPathDependency drivingDep = tempDeps[i];
-                    if (_tempDepDir == MSPDependencyDirection.Backwards)
+                    if (_tempDepDir == MSPDependencyDirection.Predecessor)
                     {
                         drivingDep.To = dpt;
                         drivingDep.ToUID = dpt.UniqueID;
@@ -407,7 +407,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
             {
                 int inferedDrivingSlack;
                 InferedTaskDependency iDep;
-                if (_tempDepDir == MSPDependencyDirection.Backwards)
+                if (_tempDepDir == MSPDependencyDirection.Predecessor)
                 {
                     iDep = InferedTaskDependency.Create(actDep.ActiveTask, activeInactiveDep.ActiveTask, activeInactiveDep.Type,
                         actDep.LagMinutes, actDep.LagType);
@@ -442,7 +442,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
             {
                 MSP.Task origPathTask;
                 MSP.Task origDepTask;
-                if (_tempDepDir == MSPDependencyDirection.Backwards)
+                if (_tempDepDir == MSPDependencyDirection.Predecessor)
                 {
                     origPathTask = taskDep.To;
                     origDepTask = taskDep.From;
@@ -486,7 +486,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
                 pathTaskDate = predDep.ActiveTask.ScheduledStart;
 
             pathTaskDate = MSPDependencyUtilities.GetDepEarliestDate(pathTaskDate, predDep.LagMinutes, cal, app,
-                predDep.LagType.IsDurationFormatElapsed());
+                MSPDurationUtilities.IsDurationFormatElapsed(predDep.LagType));
 
             //Get Dependency Task Date
             if (sucDep.Type == MSP.PjTaskLinkType.pjFinishToStart || sucDep.Type == MSP.PjTaskLinkType.pjStartToStart)
@@ -514,7 +514,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
             {
                 DirectionalPathDependency dd = drivingDeps[i];
                 MSP.Task t;
-                if (_tempDepDir == MSPDependencyDirection.Backwards)
+                if (_tempDepDir == MSPDependencyDirection.Predecessor)
                     t = dd.FromMSPTask;
                 else
                     t = dd.ToMSPTask;
@@ -542,7 +542,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
                     dptsAlreadyEvaluated.Add(newDpt.UniqueID, newDpt);
                 }
 
-                if (_tempDepDir == MSPDependencyDirection.Backwards)
+                if (_tempDepDir == MSPDependencyDirection.Predecessor)
                     dd.From = newDpt;
                 else
                     dd.To = newDpt;
@@ -639,7 +639,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
                     Parent = nextSDP
                 };
 
-                if (_tempDepDir == MSPDependencyDirection.Backwards)
+                if (_tempDepDir == MSPDependencyDirection.Predecessor)
                 {
                     upt.PathDrivingSlack = dep.DrivingSlack + dep.To.PathDrivingSlack;
                     upt.SetTaskProperties(dep.FromMSPTask);
@@ -676,7 +676,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
 
                 if (needsLooking)
                 {
-                    if (_settings.NearPathsDefinition == NearPathDefinition.UsingDrivingSlackValue)
+                    if (_settings.NearPathsDefinition == NearDirectionalPathDefinition.AnythingWithinXDays)
                         _drivingSlackUpperLimit = (double)upt.PathDrivingSlack / upt.PathTask.TaskCalendar().MinutesPerDay();
 
                     GetDrivingSlackPathTasksRecursive(upt, nextSDP, currentPathTasksPlusDepTasks);
@@ -697,7 +697,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
                 {
                     MSP.Task t;
                     int taskUID;
-                    if (_tempDepDir == MSPDependencyDirection.Backwards)
+                    if (_tempDepDir == MSPDependencyDirection.Predecessor)
                     {
                         t = dd.FromMSPTask;
                         dd.FromUID = _mph.GetTaskUID(t);
@@ -731,10 +731,10 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
                 return new List<DirectionalPathDependency>();
 
             var depToFollow = new List<DirectionalPathDependency>();
-            if (_settings.NearPathsDefinition == NearPathDefinition.UsingDrivingSlackValue)
+            if (_settings.NearPathsDefinition == NearDirectionalPathDefinition.AnythingWithinXDays)
             {
                 int minDS;
-                if (_tempDepDir == MSPDependencyDirection.Backwards)
+                if (_tempDepDir == MSPDependencyDirection.Predecessor)
                 {
                     minDS = potentialDeps.Min(d => d.DrivingSlack + d.To.PathDrivingSlack);
                     // The value definition follows only the unclaimed links with the lowest total
@@ -763,7 +763,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
         {
             int totalDS;
             MSP.Task pathTask;
-            if (_tempDepDir == MSPDependencyDirection.Backwards)
+            if (_tempDepDir == MSPDependencyDirection.Predecessor)
             {
                 pathTask = d.MSPDependency.From;
                 totalDS = d.DrivingSlack + d.To.PathDrivingSlack;
@@ -793,7 +793,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
             string headerLevel = string.Empty;
             if (_settings.PathDirection == DirectionalPathDirection.Both)
             {
-                if (dp.Direction == MSPDependencyDirection.Backwards)
+                if (dp.Direction == MSPDependencyDirection.Predecessor)
                     headerLevel = "Predecessors ";
                 else
                     headerLevel = "Successors ";

@@ -1,4 +1,4 @@
-using Gma.System.MouseKeyHook;
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using Newtonsoft.Json;
@@ -96,67 +96,67 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
             Tertiary
         }
 
-        [SettingStorage(SettingStorageLocation.RegistryBased)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public DirectionalPathDirection PathDirection
         {
             get { return _pathDirection; }
             set { SetProperty(ref _pathDirection, value); }
         }
-        [SettingStorage(SettingStorageLocation.RegistryBased)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public PathDependencyRange DependencyRange
         {
             get { return _dependencyRange; }
             set { SetProperty(ref _dependencyRange, value); }
         }
-        [SettingStorage(SettingStorageLocation.RegistryBased)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public double DrivingSlackToleranceValue
         {
             get { return _DrivingSlackToleranceValue; }
             set { SetProperty(ref _DrivingSlackToleranceValue, value); }
         }
-        [SettingStorage(SettingStorageLocation.RegistryBased)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public bool ExcludeCompletedTasks
         {
             get { return _excludeCompletedTasks; }
             set { SetProperty(ref _excludeCompletedTasks, value); }
         }
-        [SettingStorage(SettingStorageLocation.RegistryBased)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public bool IgnoreConstraints
         {
             get { return _ignoreConstraints; }
             set { SetProperty(ref _ignoreConstraints, value); }
         }
-        [SettingStorage(SettingStorageLocation.RegistryBased)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public bool IgnoreLevelingDelay
         {
             get { return _ignoreLevelingDelay; }
             set { SetProperty(ref _ignoreLevelingDelay, value); }
         }
-        [SettingStorage(SettingStorageLocation.RegistryBased)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public bool CalculateNearPaths
         {
             get { return _calculateNearPaths; }
             set { SetProperty(ref _calculateNearPaths, value); }
         }
-        [SettingStorage(SettingStorageLocation.RegistryBased)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public int NumberOfNearPathsToCalculate
         {
             get { return _numberOfNearPathsToCalculate; }
             set { SetProperty(ref _numberOfNearPathsToCalculate, value); }
         }
-        [SettingStorage(SettingStorageLocation.RegistryBased)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public NearDirectionalPathDefinition NearPathsDefinition
         {
             get { return _nearPathsDefinition; }
             set { SetProperty(ref _nearPathsDefinition, value); }
         }
-        [SettingStorage(SettingStorageLocation.RegistryBased)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public int NearPathSlackAdder
         {
             get { return _nearPathSlackAdder; }
             set { SetProperty(ref _nearPathSlackAdder, value); }
         }
-        [SettingStorage(SettingStorageLocation.RegistryBased)]
+        [SettingStorage(SettingStorageLocation.Registry)]
         public PjField DrivingSlackLogField
         {
             get { return _drivingSlackLogField; }

@@ -1,9 +1,9 @@
+using Exception = System.Exception;
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
-using CyraVik.Common.Framework;
 using PjField = Microsoft.Office.Interop.MSProject.PjField;
 
 namespace TalteRo.DependencyAnalysis.DirectionalPath
@@ -108,7 +108,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
 				var showOutlineSummaries = _settings.SeparateParallelPaths
 					|| _settings.PathDirection == DirectionalPathDirection.Both
 					|| _settings.CalculateNearPaths;
-				MSPApp.OptionsViewEx(outlineSummaryTasks: showOutlineSummaries);
+				MSPApp.OptionsViewEx(DisplaySummaryTasks: showOutlineSummaries);
 
 				var FinishField = MSPApp.FieldConstantToFieldName(PjField.pjTaskFinish);
 				var StartField = MSPApp.FieldConstantToFieldName(PjField.pjTaskStart);
@@ -119,7 +119,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
 			{
 				// The simple path view sorts by ID alone and always shows outline summaries.
 				MSPApp.Sort(IDField, true, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing);
-				MSPApp.OptionsViewEx(outlineSummaryTasks: true);
+				MSPApp.OptionsViewEx(DisplaySummaryTasks: true);
 			}
 
 			// find the focus point, scroll to it (just probably stays top of windo, after a grouped view), and select it

@@ -33,9 +33,9 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
         public MultiDirectionalPath(PathFocusPoint focusPoint)
         {
             FocusPoint = focusPoint;
-            BackwardPath = new SingleDirectionPath(FocusPoint, MSPDependencyDirection.mspPredecessors);
+            BackwardPath = new SingleDirectionPath(FocusPoint, MSPDependencyDirection.Predecessor);
             BackwardPath.PrimaryPath.Name = "Backward Path 01";
-            ForwardPath = new SingleDirectionPath(FocusPoint, MSPDependencyDirection.mspSuccessors);
+            ForwardPath = new SingleDirectionPath(FocusPoint, MSPDependencyDirection.Successor);
             ForwardPath.PrimaryPath.Name = "Forward Path 01";
         }
 

@@ -229,7 +229,7 @@ namespace TalteRo.DependencyAnalysis.ConnectingPath
     }
 
     [Serializable]
-    public class ConnectingPathSameStartAndEndPointException : Exception
+    public class ConnectingPathSameStartAndEndPointException : System.Exception
     {
         public ConnectingPathSameStartAndEndPointException() : base("The Start and End provided for the connecting path are the same task.") { }
     }

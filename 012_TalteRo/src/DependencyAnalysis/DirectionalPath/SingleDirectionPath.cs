@@ -83,7 +83,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
                 return base.ToString();
             }
 
-            if(Direction == MSPDependencyDirection.Backward)
+            if(Direction == MSPDependencyDirection.Predecessor)
             {
                 return $"Backward Path to {FocusPoint.UniqueID}";
             }

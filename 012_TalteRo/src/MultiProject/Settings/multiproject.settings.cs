@@ -93,7 +93,7 @@ namespace TalteRo.MultiProject.Settings
             CopyStartFinishDates = false;
             // StartActual is the default date field, and it is used whether or not
             // CopyStartFinishDates is on.
-            SelectedStartFinishField = StartFinishFields.StartActual;
+            SelectedStartFinishField = StartFinishFields.ActualStart_ActualFinish;
             CopyUIDs = false;
             AddSFNETToInputs = false;
             AddDeadlineToOutputs = false;
@@ -163,7 +163,7 @@ namespace TalteRo.MultiProject.Settings
         /// </summary>
         private void SetDefaultValues()
         {
-            SelectedStartFinishField = StartFinishFields.StartActual;
+            SelectedStartFinishField = StartFinishFields.ActualStart_ActualFinish;
             // Alerts are the only option that defaults to on.
             ShowAlerts = true;
             LinkToSourceFile = false;

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -684,7 +685,7 @@ namespace TalteRo.MultiProject.Tools
         /// <param name="subProjectSeedValues">The sub project seed values.</param>
         private void AddProjectExternallyLinkedTasksToDictionary(Project prj, Dictionary<int, ExternallyLinkedTaskInfo> externallyLinkedTasks, Dictionary<string, int> subProjectSeedValues)
         {
-            Task[] allTasks = MSPTaskUtilities.GetTaskArray(prj);
+            Task[] allTasks = MSPTaskUtilities.GetTaskArray(prj, OperationOption.AllTasks);
             _pk.Value = 0;
             // Max grows by one per scanned task, plus one closing tick, and is then replaced in
             // ConvertExternalDependencies.

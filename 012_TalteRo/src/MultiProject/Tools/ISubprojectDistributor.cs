@@ -1,6 +1,5 @@
 using Microsoft.Office.Interop.MSProject;
 using TalteRo.MultiProject.Settings;
-using TalteRo.Utilities;
 using System.IO;
 using MSProj = Microsoft.Office.Interop.MSProject;
 

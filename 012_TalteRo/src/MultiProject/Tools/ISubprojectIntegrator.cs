@@ -1,7 +1,6 @@
 using Microsoft.Office.Interop.MSProject;
 using TalteRo.MultiProject.Models;
 using TalteRo.MultiProject.Settings;
-using TalteRo.Utilities;
 using System.Collections.Generic;
 using MSProj = Microsoft.Office.Interop.MSProject;
 

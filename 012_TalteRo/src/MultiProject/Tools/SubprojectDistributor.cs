@@ -235,7 +235,7 @@ namespace TalteRo.MultiProject.Tools
 									task.UniqueID.ToString());
 							}
 
-							if ((DistributeSettings.AddSFNETToInputs) && (task.GetField(_handoffSettings.ReceiverFlagField).ParseFlagFieldValue()))
+							if ((DistributeSettings.AddSFNETToInputs) && (MSPFieldHelper.ParseFlagFieldValue(task.GetField(_handoffSettings.ReceiverFlagField))))
 							{
 								// The scheduled start is captured before the constraint type
 								// changes, so the constraint pins the task to the date it already
@@ -245,7 +245,7 @@ namespace TalteRo.MultiProject.Tools
 								task.ConstraintDate = startTime;
 							}
 
-							if ((DistributeSettings.AddDeadlineToOutputs) && (task.GetField(_handoffSettings.GiverFlagField).ParseFlagFieldValue()))
+							if ((DistributeSettings.AddDeadlineToOutputs) && (MSPFieldHelper.ParseFlagFieldValue(task.GetField(_handoffSettings.GiverFlagField))))
 							{
 								task.Deadline = task.Finish;
 							}

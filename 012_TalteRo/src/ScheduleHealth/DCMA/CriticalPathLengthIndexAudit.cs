@@ -19,6 +19,8 @@ namespace TalteRo.ScheduleHealth.DCMA
         /// <summary>
         /// PathTotalFloat and PathLength can only be set inside this assembly.
         /// </summary>
+        public MSProjectUtilities.Tasks.MSPSimpleTask PathFocusTaskInfo { get; internal set; }
+
         public double PathTotalFloat { get; internal set; }
 
         public double PathLength { get; internal set; }

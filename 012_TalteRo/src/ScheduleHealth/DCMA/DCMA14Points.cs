@@ -1,3 +1,5 @@
+using Application = Microsoft.Office.Interop.MSProject.Application;
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Converters;
@@ -129,7 +131,7 @@ namespace TalteRo.ScheduleHealth.DCMA
                     var items = new List<IAdvancedScheduleAuditResult>(GetType().GetProperties().Where(i => i.PropertyType == typeof(IAdvancedScheduleAuditResult)).Select(i => i.GetValue(this) as IAdvancedScheduleAuditResult));
                     ExcelWorksheet summaryWs = pak.Workbook.Worksheets.Add("Summary");
                     FourteenPointSummaryExporter.ExportSummary(
-                        selectedExportLayout: selectedExportLayout,
+                        layout: selectedExportLayout,
                         summaryWs, items, AdditionalAuditResults, CriticalPathTest, CriticalPathLengthIndex, TotalTasksInspected, CompletedTasksInspected, IncompleteTasksInspected, BaselinedTasksInspected);
 
                     if (pk != null) pk.IncrementProgressValue();

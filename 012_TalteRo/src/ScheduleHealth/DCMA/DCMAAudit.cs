@@ -5,7 +5,7 @@ using TalteRo.ScheduleHealth.Integrity;
 
 namespace TalteRo.ScheduleHealth.DCMA
 {
-    public class DCMAAudit : ScheduleAudit
+    public class DCMAAudit : ScheduleAudit, IDCMAAudit
     {
         /// <summary>
         /// Subtype value that the JSON converter reads as "DCMAAuditType" to choose the factory

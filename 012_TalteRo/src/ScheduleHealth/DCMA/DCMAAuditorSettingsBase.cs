@@ -182,9 +182,9 @@ namespace TalteRo.ScheduleHealth.DCMA
             MSPFieldHelper.GetMSPLocalFields(this.prjApp.Application, MSPFieldDataType.Text, PjFieldType.pjTask).ForEach(f => fieldsList.Add(f.FieldConstant));
             // Enterprise fields come from the saved list, not from the active project.
             projectServerHelper.GetSavedEnterpriseFields().Where(f => f.DataType == MSPFieldDataType.Text).ToList().ForEach(f => fieldsList.Add(f.FieldConstant));
-            MSPFieldHelper.GetMSPLocalFields(this.prjApp.Application, MSPFieldDataType.Outline, PjFieldType.pjTask).ForEach(f => fieldsList.Add(f.FieldConstant));
-            projectServerHelper.GetSavedEnterpriseFields().Where(f => f.DataType == MSPFieldDataType.Outline).ToList().ForEach(f => fieldsList.Add(f.FieldConstant));
-            MSPFieldHelper.GetMSPLocalFields(this.prjApp.Application, MSPFieldDataType.Boolean, PjFieldType.pjTask).ForEach(f => fieldsList.Add(f.FieldConstant));
+            MSPFieldHelper.GetMSPLocalFields(this.prjApp.Application, MSPFieldDataType.OutlineCode, PjFieldType.pjTask).ForEach(f => fieldsList.Add(f.FieldConstant));
+            projectServerHelper.GetSavedEnterpriseFields().Where(f => f.DataType == MSPFieldDataType.OutlineCode).ToList().ForEach(f => fieldsList.Add(f.FieldConstant));
+            MSPFieldHelper.GetMSPLocalFields(this.prjApp.Application, MSPFieldDataType.Flag, PjFieldType.pjTask).ForEach(f => fieldsList.Add(f.FieldConstant));
             PjField[] f2use = fieldsList.ToArray();
 
 
@@ -218,7 +218,7 @@ namespace TalteRo.ScheduleHealth.DCMA
                 }
 
                 //calculate high total float minute definition from a number of days
-                int loadedTFInMinutes = (int)MSPDurationUtilities.ConvertPrjDurationToMinutes(44, MSPDurationType.Day, p);
+                int loadedTFInMinutes = (int)MSPDurationUtilities.ConvertPrjDurationToMinutes(44, MSPDurationType.Days, p);
                 this.HighTotalFloatMinutesDefinition = MSPProjectExtensions.GetCustomProperty<int>(p, settingsPrefix + nameof(this.HighTotalFloatMinutesDefinition), loadedTFInMinutes);
 
             }
@@ -265,7 +265,7 @@ namespace TalteRo.ScheduleHealth.DCMA
                 }
 
                 //calculate high total float minute definition from a number of days
-                int loadedTFInMinutes = (int)MSPDurationUtilities.ConvertPrjDurationToMinutes(44, MSPDurationType.Day, p);                
+                int loadedTFInMinutes = (int)MSPDurationUtilities.ConvertPrjDurationToMinutes(44, MSPDurationType.Days, p);                
                 p.AddCustomProperty(settingsPrefix + nameof(this.HighTotalFloatMinutesDefinition), loadedTFInMinutes);
             }
         }

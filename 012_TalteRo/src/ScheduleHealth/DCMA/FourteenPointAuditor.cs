@@ -3,7 +3,6 @@ using Microsoft.Win32;
 using MSPTask = Microsoft.Office.Interop.MSProject.Task;
 using MSProjectUtilities;
 using MSProjectUtilities.MultiProject;
-using MSProjectUtilities.MSPFields;
 using MSProjectUtilities.Tasks;
 using System;
 using System.Collections.Generic;
@@ -423,14 +422,14 @@ namespace TalteRo.ScheduleHealth.DCMA
             var returnValue = new AuditedItemResult() { Passed = true };
 
 
-            if (t != null && t.HasBaseline(bl))
+            if (t != null && t.HasBaseline((emi.PjBaselines)bl))
             {
                 DateTime dtStatusDate;
                 if (DateTime.TryParse(t.ProjectObject().StatusDate.ToString(), out dtStatusDate))
                 {
                     // HasBaseline was checked above, which is what makes reading Value on the
                     // baseline finish acceptable here.
-                    var chReportDate = t.GetBaselineFinish(bl).Value;
+                    var chReportDate = t.GetBaselineFinish((emi.PjBaselines)bl).Value;
                     if ((chReportDate <= dtStatusDate && t.Finish > chReportDate))
                     {
                         returnValue.Passed = false;

@@ -321,7 +321,7 @@ namespace TalteRo.ScheduleHealth.DCMA
         private void RunLateToBaselineFinishAudit(ref FourteenPointResult result, Microsoft.Office.Interop.MSProject.Project prj, Microsoft.Office.Interop.MSProject.Task[] tList)
         {
 
-            var bl = Settings.SelectedBaseline;
+            var bl = (Microsoft.Office.Interop.MSProject.PjBaselines)Settings.SelectedBaseline;
             // Only tasks that carry the selected baseline are considered, and of those only tasks
             // whose baseline finish falls on or before the project status date. Tasks not yet due
             // never reach the denominator.
@@ -347,7 +347,7 @@ namespace TalteRo.ScheduleHealth.DCMA
 
             var statusDate = prj.ProjectStatusDate();
 
-            var bl = Settings.SelectedBaseline;
+            var bl = (Microsoft.Office.Interop.MSProject.PjBaselines)Settings.SelectedBaseline;
             // Candidates are non-summary tasks whose baseline finish falls on or before the status
             // date, plus tasks with no baseline finish at all. The numerator counts every
             // non-summary task with an actual finish, whatever its baseline date. For example, 8

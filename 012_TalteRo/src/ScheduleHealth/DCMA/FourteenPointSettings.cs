@@ -1,9 +1,9 @@
+using Exception = System.Exception;
 using MSProjectUtilities;
 using MSProjectUtilities.ProjectServer;
 using Newtonsoft.Json;
 using Prism.Ioc;
 using CyraVik.Common;
-using CyraVik.Common.EventMessaging;
 using CyraVik.Common.Events;
 using CyraVik.Common.FileServices;
 using CyraVik.Common.Registry;
@@ -374,9 +374,9 @@ namespace TalteRo.ScheduleHealth.DCMA {
         /// </summary>
         private void SetupPossibleAudits() {
             var list = new List<IScheduleAudit>();
-            list.Add(ScheduleHealthFactory.CreateSSIBuiltInAudit(SSIBuiltInAuditType.DanglingStart));
-            list.Add(ScheduleHealthFactory.CreateSSIBuiltInAudit(SSIBuiltInAuditType.DanglingFinish));
-            list.Add(ScheduleHealthFactory.CreateSSIBuiltInAudit(SSIBuiltInAuditType.InvalidStatus));
+            list.Add(ScheduleHealthFactory.CreateBRASATECBuiltInAudit(BRASATECBuiltInAuditType.DanglingStart));
+            list.Add(ScheduleHealthFactory.CreateBRASATECBuiltInAudit(BRASATECBuiltInAuditType.DanglingFinish));
+            list.Add(ScheduleHealthFactory.CreateBRASATECBuiltInAudit(BRASATECBuiltInAuditType.InvalidStatus));
 
             // The first criterion has no operator because nothing precedes it. The second ANDs
             // with it, so the audit needs both predecessors and successors to be non-null.
@@ -408,7 +408,7 @@ namespace TalteRo.ScheduleHealth.DCMA {
             dependenciesOnSummaries.RunOnTasks = false;
             list.Add(dependenciesOnSummaries);
 
-            list.Add(ScheduleHealthFactory.CreateSSIBuiltInAudit(SSIBuiltInAuditType.DependencyOutOfSequencePerCurrentSchedule));
+            list.Add(ScheduleHealthFactory.CreateBRASATECBuiltInAudit(BRASATECBuiltInAuditType.DependencyOutOfSequencePerCurrentSchedule));
 
             // The catalogue is a List<IScheduleAudit>. GetRegistryLevelSettings and DeepClone cast
             // it back to List, so assigning another IList type here would make those casts throw.

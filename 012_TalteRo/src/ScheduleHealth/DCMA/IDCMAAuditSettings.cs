@@ -8,5 +8,10 @@ namespace TalteRo.ScheduleHealth.DCMA
         /// Float threshold given in minutes.
         /// </summary>
         int HighTotalFloatMinutesDefinition { get; set; }
+
+        MSProjectUtilities.Tasks.MSPTaskTypeDefinition LOETaskDefinition { get; set; }
+        MSProjectUtilities.Tasks.MSPTaskTypeDefinition SVTTaskDefinition { get; set; }
+        MSProjectUtilities.Tasks.MSPTaskTypeDefinition PlannningPackageTaskDefinition { get; set; }
+        MSProjectUtilities.Tasks.MSPTaskTypeDefinition ScheduleMarginTaskDefinition { get; set; }
     }
 }

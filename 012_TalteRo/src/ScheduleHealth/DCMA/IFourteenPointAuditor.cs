@@ -1,7 +1,6 @@
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using System.Threading.Tasks;
-using TalteRo.MSPProxy;
 using TalteRo.DependencyAnalysis;
 
 namespace TalteRo.ScheduleHealth.DCMA

@@ -78,9 +78,9 @@ namespace TalteRo.ScheduleHealth.General
                     //User-Defined audits are the only time we don't automatically create criteria in the factory
                     result = ScheduleHealthFactory.CreateUserDefinedAudit((InspectionObjectType)t.Value<int>(), new List<SSIAuditCriteria>());
                     break;
-                case AuditType.SSIBuiltIn:
+                case AuditType.BRASATECBuiltIn:
                     t = properties.FirstOrDefault(x => x.Path.Equals("BuiltInAuditType"));
-                    result = ScheduleHealthFactory.CreateSSIBuiltInAudit((Integrity.SSIBuiltInAuditType)t.Value<int>());
+                    result = ScheduleHealthFactory.CreateBRASATECBuiltInAudit((Integrity.BRASATECBuiltInAuditType)t.Value<int>());
                     break;
                 case AuditType.DCMA:
                     t = properties.FirstOrDefault(x => x.Path.Equals("DCMAAuditType"));

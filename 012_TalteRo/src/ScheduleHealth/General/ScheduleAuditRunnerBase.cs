@@ -9,6 +9,8 @@ namespace TalteRo.ScheduleHealth.General
     /// </summary>
     public abstract class ScheduleAuditRunnerBase
     {
+        protected MSProjectUtilities.MultiProject.IMSPIntegratedProjectHelper mph;
+
         #region Methods
 
         #region Protected Methods

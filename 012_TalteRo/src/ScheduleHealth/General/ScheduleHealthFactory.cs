@@ -540,14 +540,14 @@ namespace TalteRo.ScheduleHealth.General
         /// null, so callers must check the result. The criteria list is assigned as given, and
         /// nothing here checks it for null or empty.
         /// </summary>
-        public static ISSIUserDefinedAudit CreateUserDefinedAudit(InspectionObjectType inspectionObject, List<BRASATECAuditCriteria> auditCriteria)
+        public static ISSIUserDefinedAudit CreateUserDefinedAudit(InspectionObjectType inspectionObject, List<SSIAuditCriteria> auditCriteria)
         {
             // This stays null for every inspection object except Tasks.
             ISSIUserDefinedAudit auditInstance = null;
 
             if (inspectionObject == InspectionObjectType.Tasks)
             {
-                auditInstance = new BRASATECUserDefinedTaskAudit()
+                auditInstance = new SSIUserDefinedTaskAudit()
                 {
                     AuditCriteria = auditCriteria
                 };

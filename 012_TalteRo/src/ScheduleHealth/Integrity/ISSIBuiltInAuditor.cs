@@ -2,7 +2,6 @@ using Microsoft.Office.Interop.MSProject;
 using MSP = Microsoft.Office.Interop.MSProject;
 using CyraVik.Common.Extensions;
 using MSProjectUtilities;
-using TalteRo.MSPProxy;
 
 namespace TalteRo.ScheduleHealth.Integrity
 {

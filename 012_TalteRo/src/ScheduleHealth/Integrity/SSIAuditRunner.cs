@@ -1,10 +1,8 @@
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.MultiProject;
-using CyraVik.Common.Agility;
 using CyraVik.Common.ProgressIndication;
 using TalteRo.ScheduleHealth.General;
-using TalteRo.ScheduleHealth.General.TaskActivity;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -24,7 +22,7 @@ namespace TalteRo.ScheduleHealth.Integrity
         public SSIAuditRunner(ISSIAuditorSettings settings, IMSPIntegratedProjectHelper multiProjectHelper, IProgressKeeper progressKeeper) : base()
         {
             Settings = settings;
-            this.multiProjectHelper = multiProjectHelper;
+            base.mph = multiProjectHelper;
             this.progressKeeper = progressKeeper;
         }
 
@@ -54,7 +52,7 @@ namespace TalteRo.ScheduleHealth.Integrity
                 {
                     if (audit.AuditType == AuditType.UserDefined)
                     {
-                        if (audit.InspectionObject == InspectionObject.Task)
+                        if (audit.InspectionObject == InspectionObjectType.Tasks)
                         {
                             //Now run the audit
                             (audit as SSIUserDefinedTaskAudit).Run(t);
@@ -62,10 +60,10 @@ namespace TalteRo.ScheduleHealth.Integrity
                     }
                     else
                     {
-                        if (audit.InspectionObject == InspectionObject.Task)
+                        if (audit.InspectionObject == InspectionObjectType.Tasks)
                         {
                             //Now run the audit
-                            (audit as SSIBuiltInTaskAudit).Run(t);
+                            (audit as BRASATECBuiltInTaskAudit).Run(t);
                         }
                     }
                 }

@@ -2,8 +2,6 @@ using Microsoft.Office.Interop.MSProject;
 using Microsoft.Win32;
 using MSProject = Microsoft.Office.Interop.MSProject;
 using System.Windows;
-using PropertyObserver;
-using PropertyObserver.Support;
 using CyraVik.Common.Events;
 using MSProjectUtilities;
 using CyraVik.Common.TextServices;

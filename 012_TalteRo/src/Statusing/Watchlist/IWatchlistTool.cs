@@ -1,6 +1,4 @@
 using Microsoft.Win32;
-using PropertyObserver;
-using PropertyObserver.Support;
 using CyraVik.Common.Settings;
 using CyraVik.Common.TextServices;
 using System.Windows;

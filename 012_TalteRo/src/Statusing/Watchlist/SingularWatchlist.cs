@@ -1,7 +1,6 @@
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;
-using MSProjectUtilities.MSPTaskHelper;
 using Prism.Ioc;
 using Prism.Mvvm;
 using CyraVik.Common;

@@ -1,10 +1,10 @@
+using Exception = System.Exception;
 using System;
 using Prism.Mvvm;
 using Prism.Events;
 using Prism.Ioc;
 using CyraVik.Common.Globalization;
 using MSProjectUtilities;
-using MSProjectUtilities.MSPObjects;
 using MSProjectUtilities.MultiProject;
 using Microsoft.Office.Interop.MSProject;
 
@@ -162,7 +162,7 @@ namespace TalteRo.Statusing.Watchlist
       if (MSPTask != null)
       {
         this.Name = MSPTask.Name;
-        CurrentDate = MSPTask.GetFieldValue(PjField.pjTaskFinish);
+        CurrentDate = (DateTime?)MSPTask.GetFieldValue(PjField.pjTaskFinish);
         CurrentDateDisplayString = MSPTask.GetField(PjField.pjTaskFinish);
         // The slip is computed only when both dates exist; otherwise it is zeroed and shown as
         // "NA".
@@ -223,7 +223,7 @@ namespace TalteRo.Statusing.Watchlist
         // show "NA" for the slip.
         if (this.MSPTask.HasDate(initialDateField))
         {
-          this.InitialDate = MSPTask.GetFieldValue(initialDateField);
+          this.InitialDate = (DateTime?)MSPTask.GetFieldValue(initialDateField);
           this.InitialDateDisplayString = MSPTask.GetField(initialDateField);
         }
         else

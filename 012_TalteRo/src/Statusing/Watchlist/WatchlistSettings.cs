@@ -4,14 +4,13 @@ using Prism.Events;
 using Prism.Mvvm;
 using Prism.Ioc;
 using CyraVik.Common;
-using CyraVik.Common.Collections;
 using CyraVik.Common.Events;
 using CyraVik.Common.Globalization;
-using CyraVik.Common.FontIcons;
 using CyraVik.Common.Registry;
 using TalteRo.Settings;
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;
+using IMSPField = MSProjectUtilities.Fields.IMSPField;
 using Microsoft.Office.Interop.MSProject;
 
 namespace TalteRo.Statusing.Watchlist
@@ -88,7 +87,7 @@ namespace TalteRo.Statusing.Watchlist
       };
       fields.AddRange(this._mspHelper.Fields.GetMSPFields(MSPFieldDataType.Date, PjFieldType.pjTask));
       fields.Add(this._mspHelper.Fields.GetMSPField(PjField.pjTaskBaselineFinish));
-      fields.AddRange(this._mspHelper.Fields.GetMSPFields(MSPFieldDataType.DateTime, PjFieldType.pjTask));
+      fields.AddRange(this._mspHelper.Fields.GetMSPFields(MSPFieldDataType.Date, PjFieldType.pjTask));
       return fields;
     }
 

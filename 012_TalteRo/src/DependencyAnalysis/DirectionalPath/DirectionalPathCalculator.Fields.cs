@@ -1,0 +1,8 @@
+using MSProjectUtilities.MultiProject;
+namespace TalteRo.DependencyAnalysis.DirectionalPath
+{
+    public partial class DirectionalPathCalculator
+    {
+        private readonly IMSPIntegratedProjectHelper _mph;
+    }
+}

@@ -1,0 +1,8 @@
+using MSProjectUtilities;
+namespace TalteRo.DependencyAnalysis
+{
+    public partial class TraceToolsController
+    {
+        private readonly IMSPHelper _mspHelper;
+    }
+}

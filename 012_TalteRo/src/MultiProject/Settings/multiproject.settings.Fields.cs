@@ -1,0 +1,8 @@
+
+namespace TalteRo.MultiProject.Settings
+{
+    public partial class DistributeSubprojectSettings
+    {
+        private MSProjectUtilities.Fields.IMSPField _copyUIDSelectedField;
+    }
+}

@@ -1,0 +1,8 @@
+using MSProjectUtilities.MultiProject;
+namespace TalteRo.RiskAssessments
+{
+    public partial class BRASATECScheduleRiskTool
+    {
+        private readonly IMSPIntegratedProjectHelper _mph;
+    }
+}

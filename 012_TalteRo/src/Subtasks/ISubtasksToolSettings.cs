@@ -1,0 +1,8 @@
+using TalteRo.Settings;
+
+namespace TalteRo.Subtasks
+{
+    public interface ISubtasksToolSettings : ITaskPaneSettings
+    {
+    }
+}

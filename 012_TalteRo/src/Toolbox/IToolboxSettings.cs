@@ -1,0 +1,8 @@
+using TalteRo.Settings;
+
+namespace TalteRo.Toolbox
+{
+    public interface IToolboxSettings : ITaskPaneSettings
+    {
+    }
+}
