@@ -11,7 +11,7 @@ Public Class AdvancedDefaultSettings
     End Property
 
     Public Sub New()
-        RegistryPath = "Software\Contoso Labs\Presentation Professional\Default Settings\Default Advanced Settings"
+        RegistryPath = "Software\CyraVik\Presentation Professional\Default Settings\Default Advanced Settings"
         ' Set the path first: the setup below checks this key, and the base accessors presumably
         ' read and write under it.
         SetupDefaultRegistryKeys()

@@ -238,7 +238,7 @@ Public Class MSPImportDefaultSettings : Inherits DefaultSettings
         ' This path is relative to the current-user hive. The last segment must stay Default MSP
         ' Import Settings, because DeleteDefaultSettingsRegistryKeys removes that subkey when
         ' settings are reset or a template is loaded.
-        RegistryPath = "Software\BRASATEC Tools\Presentation Professional\Default Settings\Default MSP Import Settings"
+        RegistryPath = "Software\CyraVik\Presentation Professional\Default Settings\Default MSP Import Settings"
 
         SetupDefaultRegistryKeys()
 

@@ -38,7 +38,7 @@ Public Class ProgressbarDefaultSettings
 
    Public Sub New()
       MyBase.New()
-      RegistryPath = "Software\BRASATEC Tools\Presentation Professional\Default Settings\Default ProgressBar Settings"
+      RegistryPath = "Software\CyraVik\Presentation Professional\Default Settings\Default ProgressBar Settings"
       ' Must run after RegistryPath is assigned, so the default values are seeded under this
       ' class's key rather than the base path.
       SetupDefaultRegistryKeys()

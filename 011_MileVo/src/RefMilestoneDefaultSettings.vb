@@ -27,7 +27,7 @@ Public Class RefMilestoneDefaultSettings
 		Me.ReferenceType = RefType
       ' The reference type name ends the path, so each type keeps its own values. ReferenceType
       ' has to be set first, because SetupRefDefaultRegistryKeys branches on it.
-      RegistryPath = ("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Reference Milestone Settings\" + RefType.ToString)
+      RegistryPath = ("Software\CyraVik\Presentation Professional\Default Settings\Default Reference Milestone Settings\" + RefType.ToString)
       ' 50 is the default relative size for milestones, against 30 for reference tasks.
       SetupRefDefaultRegistryKeys(50)
       SetupDefaultRegistryKey("AddConnectingLine", True)

@@ -12,7 +12,7 @@ Public Class RefTaskDefaultSettings
 	Public Sub New(ByVal RefType As TaskReferenceType)
 		MyBase.New()
 		Me.ReferenceType = RefType
-      RegistryPath = ("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Ref Task Settings\" + RefType.ToString)
+      RegistryPath = ("Software\CyraVik\Presentation Professional\Default Settings\Default Ref Task Settings\" + RefType.ToString)
       ' 30 is the default relative size for reference tasks.
       SetupRefDefaultRegistryKeys(30)
    End Sub
