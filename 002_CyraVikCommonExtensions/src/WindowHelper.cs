@@ -23,7 +23,7 @@ namespace CyraVik.Common.Extensions
 
         /// <summary>
         /// Fills rect with the window's screen bounds. A Windows Forms window of this process is read
-        /// from the form itself; any other handle goes to user32, and false is returned where there is none.
+        /// from the form itself; any other handle goes to user32.
         /// </summary>
         public static bool GetWindowRect(IntPtr hWnd, ref Rect rect)
         {
@@ -34,14 +34,7 @@ namespace CyraVik.Common.Extensions
                 rect = new Rect { Left = b.Left, Top = b.Top, Right = b.Right, Bottom = b.Bottom };
                 return true;
             }
-            try
-            {
-                return NativeGetWindowRect(hWnd, ref rect);
-            }
-            catch (Exception e) when (e is DllNotFoundException || e is EntryPointNotFoundException)
-            {
-                return false;
-            }
+            return NativeGetWindowRect(hWnd, ref rect);
         }
     }
 }

@@ -19,7 +19,11 @@ namespace Microsoft.Office.Interop.Excel
         readonly WorkbooksClass workbooks;
         internal WorkbookClass active;
 
-        public ApplicationClass() { workbooks = new WorkbooksClass(this); }
+        static readonly List<ApplicationClass> running = new List<ApplicationClass>();
+        /// <summary>The Excel instances started in this process, oldest first, as the running object table lists them.</summary>
+        public static ApplicationClass[] Running { get { lock (running) return running.ToArray(); } }
+
+        public ApplicationClass() { workbooks = new WorkbooksClass(this); lock (running) running.Add(this); }
 
         /// <summary>The macros the add-in ran, as "book!macro", in order.</summary>
         public List<string> RanMacros { get; } = new List<string>();

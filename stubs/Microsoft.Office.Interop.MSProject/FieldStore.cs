@@ -142,7 +142,7 @@ namespace Microsoft.Office.Interop.MSProject
         internal readonly List<T> List;
         public Items(IEnumerable<T> items) { List = items as List<T> ?? items.ToList(); }
         public int Count => List.Count;
-        public T this[object Index] => Index is string name ? List.FirstOrDefault(i => string.Equals(Prop(i, "Name"), name, StringComparison.OrdinalIgnoreCase)) ?? throw new ArgumentException("No item named " + name) : List[Convert.ToInt32(Index) - 1];
+        public T this[object Index] => Index is string name ? List.FirstOrDefault(i => string.Equals(Prop(i, "Name"), name, StringComparison.OrdinalIgnoreCase)) ?? throw new ArgumentException("No item named " + name) : Convert.ToInt32(Index) is int i && i > 0 && i <= List.Count ? List[i - 1] : throw new System.Runtime.InteropServices.COMException("The argument value is not valid.");
         public IEnumerator GetEnumerator() => List.GetEnumerator();
         static string Prop(T i, string n) => i.GetType().GetProperty(n)?.GetValue(i) as string;
     }

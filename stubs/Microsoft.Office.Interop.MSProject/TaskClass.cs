@@ -153,6 +153,8 @@ namespace Microsoft.Office.Interop.MSProject
         public TasksClass(ProjectClass p, IEnumerable<Task> tasks) : base(tasks) { this.p = p; }
         public Application Application => ApplicationClass.Current;
         public UniqueIDIndex<Task> UniqueID => this;
+        /// <summary>Task 0 is the project summary task, as in MS Project.</summary>
+        public new Task this[object Index] => Index is int i && i == 0 ? p.ProjectSummaryTask : base[Index];
         Task UniqueIDIndex<Task>.this[object UniqueID] => List.FirstOrDefault(t => t.UniqueID == Convert.ToInt32(UniqueID)) ?? throw new ArgumentException("No task with unique ID " + UniqueID);
         /// <summary>Adds a task to the project, before the task of ID Before or at the end.</summary>
         public Task Add(object Name = null, object Before = null)

@@ -36,73 +36,73 @@ namespace MibeTra.Converters
                 switch (dependency.LagType)
                 {
                     case MSProject.PjFormatUnit.pjMinutes:
-                        lagTypeLabel = MSPU.MSPMinuteLabelDisplay.Min.DescriptionAttr();
+                        lagTypeLabel = MSPU.MSPMinuteLabelDisplay.displayMiddle.DescriptionAttr();
                         return $"{lagValue}{lagSeparator}{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjHours:
-                        lagTypeLabel = MSPU.MSPHourLabelDisplay.Hr.DescriptionAttr();
+                        lagTypeLabel = MSPU.MSPHourLabelDisplay.displayMiddle.DescriptionAttr();
                         // Integer division truncates, so 90 minutes shows as 1 hour with no
                         // fraction. The same holds for every hours case below.
                         return $"{lagValue / 60}{lagSeparator}{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjDays:
-                        lagTypeLabel = MSPU.MSPDayLabelDisplay.Day.DescriptionAttr();
-                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.days, project)}{lagSeparator}{lagTypeLabel}";
+                        lagTypeLabel = MSPU.MSPDayLabelDisplay.displayMiddle.DescriptionAttr();
+                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Days, project)}{lagSeparator}{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjWeeks:
-                        lagTypeLabel = MSPU.MSPWeekLabelDisplay.Wk.DescriptionAttr();
-                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.weeks, project)}{lagSeparator}{lagTypeLabel}";
+                        lagTypeLabel = MSPU.MSPWeekLabelDisplay.displayMiddle.DescriptionAttr();
+                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Weeks, project)}{lagSeparator}{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjMonths:
-                        lagTypeLabel = MSPU.MSPMonthLabelDisplay.Mon.DescriptionAttr();
-                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.months, project)}{lagSeparator}{lagTypeLabel}";
+                        lagTypeLabel = MSPU.MSPMonthLabelDisplay.displayMiddle.DescriptionAttr();
+                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Months, project)}{lagSeparator}{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjElapsedMinutes:
-                        lagTypeLabel = MSPU.MSPMinuteLabelDisplay.Min.DescriptionAttr();
+                        lagTypeLabel = MSPU.MSPMinuteLabelDisplay.displayMiddle.DescriptionAttr();
                         // An "e" before the unit label marks elapsed time, mirroring the "e"
                         // prefixes that GetParsedLagType accepts.
                         return $"{lagValue}{lagSeparator}e{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjElapsedHours:
-                        lagTypeLabel = MSPU.MSPHourLabelDisplay.Hr.DescriptionAttr();
+                        lagTypeLabel = MSPU.MSPHourLabelDisplay.displayMiddle.DescriptionAttr();
                         return $"{lagValue / 60}{lagSeparator}e{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjElapsedDays:
-                        lagTypeLabel = MSPU.MSPDayLabelDisplay.Day.DescriptionAttr();
+                        lagTypeLabel = MSPU.MSPDayLabelDisplay.displayMiddle.DescriptionAttr();
                         // The extra true argument is passed only for elapsed units, so those
                         // conversions differ from working-time ones.
-                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.days, project, true)}{lagSeparator}e{lagTypeLabel}";
+                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Days, project, true)}{lagSeparator}e{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjElapsedWeeks:
-                        lagTypeLabel = MSPU.MSPWeekLabelDisplay.Wk.DescriptionAttr();
-                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.weeks, project, true)}{lagSeparator}e{lagTypeLabel}";
+                        lagTypeLabel = MSPU.MSPWeekLabelDisplay.displayMiddle.DescriptionAttr();
+                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Weeks, project, true)}{lagSeparator}e{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjElapsedMonths:
-                        lagTypeLabel = MSPU.MSPMonthLabelDisplay.Mon.DescriptionAttr();
-                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.months, project, true)}{lagSeparator}e{lagTypeLabel}";
+                        lagTypeLabel = MSPU.MSPMonthLabelDisplay.displayMiddle.DescriptionAttr();
+                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Months, project, true)}{lagSeparator}e{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjMinutesEstimated:
-                        lagTypeLabel = MSPU.MSPMinuteLabelDisplay.Min.DescriptionAttr();
+                        lagTypeLabel = MSPU.MSPMinuteLabelDisplay.displayMiddle.DescriptionAttr();
                         // A trailing "?" marks an estimated unit, matching the "?" suffixes
                         // accepted when parsing.
                         return $"{lagValue}{lagSeparator}{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjHoursEstimated:
-                        lagTypeLabel = MSPU.MSPHourLabelDisplay.Hr.DescriptionAttr();
+                        lagTypeLabel = MSPU.MSPHourLabelDisplay.displayMiddle.DescriptionAttr();
                         return $"{lagValue / 60}{lagSeparator}{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjDaysEstimated:
-                        lagTypeLabel = MSPU.MSPDayLabelDisplay.Day.DescriptionAttr();
-                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.days, project)}{lagSeparator}{lagTypeLabel}?";
+                        lagTypeLabel = MSPU.MSPDayLabelDisplay.displayMiddle.DescriptionAttr();
+                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Days, project)}{lagSeparator}{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjWeeksEstimated:
-                        lagTypeLabel = MSPU.MSPWeekLabelDisplay.Wk.DescriptionAttr();
-                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.weeks, project)}{lagSeparator}{lagTypeLabel}?";
+                        lagTypeLabel = MSPU.MSPWeekLabelDisplay.displayMiddle.DescriptionAttr();
+                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Weeks, project)}{lagSeparator}{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjMonthsEstimated:
-                        lagTypeLabel = MSPU.MSPMonthLabelDisplay.Mon.DescriptionAttr();
-                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.months, project)}{lagSeparator}{lagTypeLabel}?";
+                        lagTypeLabel = MSPU.MSPMonthLabelDisplay.displayMiddle.DescriptionAttr();
+                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Months, project)}{lagSeparator}{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjElapsedMinutesEstimated:
-                        lagTypeLabel = MSPU.MSPMinuteLabelDisplay.Min.DescriptionAttr();
+                        lagTypeLabel = MSPU.MSPMinuteLabelDisplay.displayMiddle.DescriptionAttr();
                         return $"{lagValue}{lagSeparator}e{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjElapsedHoursEstimated:
-                        lagTypeLabel = MSPU.MSPHourLabelDisplay.Hr.DescriptionAttr();
+                        lagTypeLabel = MSPU.MSPHourLabelDisplay.displayMiddle.DescriptionAttr();
                         return $"{lagValue / 60}{lagSeparator}e{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjElapsedDaysEstimated:
-                        lagTypeLabel = MSPU.MSPDayLabelDisplay.Day.DescriptionAttr();
-                        return $"{(MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.days, project, true))}{lagSeparator}e{lagTypeLabel}?";
+                        lagTypeLabel = MSPU.MSPDayLabelDisplay.displayMiddle.DescriptionAttr();
+                        return $"{(MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Days, project, true))}{lagSeparator}e{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjElapsedWeeksEstimated:
-                        lagTypeLabel = MSPU.MSPWeekLabelDisplay.Wk.DescriptionAttr();
-                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.weeks, project, true)}{lagSeparator}e{lagTypeLabel}?";
+                        lagTypeLabel = MSPU.MSPWeekLabelDisplay.displayMiddle.DescriptionAttr();
+                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Weeks, project, true)}{lagSeparator}e{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjElapsedMonthsEstimated:
-                        lagTypeLabel = MSPU.MSPMonthLabelDisplay.Mon.DescriptionAttr();
-                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.months, project, true)}{lagSeparator}e{lagTypeLabel}?";
+                        lagTypeLabel = MSPU.MSPMonthLabelDisplay.displayMiddle.DescriptionAttr();
+                        return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Months, project, true)}{lagSeparator}e{lagTypeLabel}?";
 
                     // Any other unit, such as a percentage lag format, falls through here and the
                     // raw value is shown with "%".

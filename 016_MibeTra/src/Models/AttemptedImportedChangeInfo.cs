@@ -1,3 +1,4 @@
+using CyraVik.Common.TextServices;
 using TalteRo.ChangeTracking;
 using CyraVik.WPF.Extended;
 

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using MibeTra.ViewModels;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;

@@ -3,7 +3,6 @@ using Newtonsoft.Json;
 using Prism.Events;
 using TalteRo.DependencyAnalysis;
 using TalteRo.DependencyAnalysis.DirectionalPath;
-using TalteRo.Models;
 
 namespace MibeTra.Models
 {

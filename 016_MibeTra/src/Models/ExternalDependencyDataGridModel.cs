@@ -12,7 +12,7 @@ namespace MibeTra.Models
     /// <summary>
     /// External link flattened to strings for grid display, search and spreadsheet export.
     /// </summary>
-    public class ExternalDependencyDataGridModel : ExternalDependency
+    public partial class ExternalDependencyDataGridModel : ExternalDependency
     {
         private bool _isChecked;
         [EpplusIgnore]
@@ -77,7 +77,7 @@ namespace MibeTra.Models
         [EpplusTableColumn(Header = "Link Type", Order = 14)]
         public MSPTaskLinkType LinkType
         {
-            get { return this.Type; }
+            get { return (MSPTaskLinkType)this.Type; }
         }
 
         /// <summary>

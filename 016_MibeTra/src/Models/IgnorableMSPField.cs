@@ -1,7 +1,6 @@
 using MSProjectUtilities.Fields;
 using Prism.Mvvm;
 using TalteRo;
-using TalteRo.EVM;
 using System.Collections.ObjectModel;
 using System.Runtime.CompilerServices;
 

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.Models;
@@ -102,7 +103,7 @@ namespace MibeTra.Models
             if (taskDependency == null) { throw new ArgumentNullException(nameof(taskDependency)); }
 
             Dependency = taskDependency;
-            Type = taskDependency.Type;
+            Type = (MSPTaskLinkType)taskDependency.Type;
             Lag = (int)taskDependency.Lag;
             FormattedLag = LagToFormattedLag(Lag);
 
@@ -147,7 +148,7 @@ namespace MibeTra.Models
             To = null;
             FromUID = string.Empty;
             ToUID = string.Empty;
-            Type = MSPTaskLinkType.FinishToStart;
+            Type = MSPTaskLinkType.pjFinishToStart;
             Lag = 0;
             FormattedLag = LagToFormattedLag(Lag);
 
@@ -380,7 +381,7 @@ namespace MibeTra.Models
                     {
                         MainTask = t,
                         DependencyTask = curDependTask,
-                        DependencyType = this.Type,
+                        DependencyType = (PjTaskLinkType)this.Type,
                         LagString = this.FormattedLag,
                     };
 
@@ -601,7 +602,7 @@ namespace MibeTra.Models
                 // errors are swallowed and the row keeps its value.
                 if ((int)Dependency.Type != (int)Type)
                 {
-                    Dependency.Type = Type;
+                    Dependency.Type = (PjTaskLinkType)Type;
                 }
             }
             catch(COMException)

@@ -1,3 +1,4 @@
+using CyraVik.Common.TextServices;
 using MSProjectUtilities;
 using MSProjectUtilities.ProjectServer;
 
@@ -40,7 +41,7 @@ namespace MibeTra.Models
                     MessageBoxButtons.YesNo,
                     MessageBoxIcon.Question);
 
-                if(enterPWAUrl == DialogResult.Yes)
+                if(enterPWAUrl == System.Windows.Forms.DialogResult.Yes)
                 {
                     ViewHelper.ShowDialogWindowCenter("SetupEnterpriseFields");
                 }
@@ -73,7 +74,7 @@ namespace MibeTra.Models
             {
                 // If the user cancels, serverURL stays empty and the dialog still opens with that
                 // value.
-                var popup = BRASATECInputBox.Show("Server URL", "Please enter your PWA server URL", "");
+                var popup = SSIInputBox.Show("Server URL", "Please enter your PWA server URL", "");
                 if (popup.OK)
                 {
                     serverURL = popup.UserInput;

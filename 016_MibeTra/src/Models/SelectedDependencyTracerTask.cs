@@ -1,13 +1,14 @@
+using Exception = System.Exception;
 using System;
 using Prism.Commands;
 using Prism.Mvvm;
 using Microsoft.Office.Interop.MSProject;
+using Task = Microsoft.Office.Interop.MSProject.Task;
 using MSProjectUtilities;
 using CyraVik.WPF.Extended.BRASATECDataGridModels;
 using System.Threading.Tasks;
 using System.ComponentModel;
 using Prism.Events;
-using TalteRo.GanttPainting;
 
 namespace MibeTra.Models
 {

@@ -257,7 +257,7 @@ namespace MibeTra.ViewModels
 
         private void Application_WindowSelectionChange(MSProject.Window Window, MSProject.Selection sel, object selType)
         {
-            if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.CurrentlySelectedTask)
+            if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.SelectedItem)
             {
                 SetCriticalPathTaskInfo();
             }
@@ -380,7 +380,7 @@ namespace MibeTra.ViewModels
 
             if (ActiveProjectHasSubprojects)
             {
-                Settings.CriticalPathSettings.TaskIdentificationMode = MSPIdentifier.TaskUID;
+                Settings.CriticalPathSettings.TaskIdentificationMode = MSPIdentifier.UID;
             }
         }
 
@@ -407,7 +407,7 @@ namespace MibeTra.ViewModels
             // The ID shown matches the identification mode. In UID mode the UID comes from the
             // multi-project helper, because a task's own UniqueID is only unique inside its
             // subproject.
-            if (Settings.CriticalPathSettings.TaskIdentificationMode == MSPIdentifier.TaskID)
+            if (Settings.CriticalPathSettings.TaskIdentificationMode == MSPIdentifier.ID)
             {
                 CriticalPathTaskID = task.ID;
             }
@@ -446,7 +446,7 @@ namespace MibeTra.ViewModels
 
         private bool AskToDefineTaskTypes(DCMASpecialTaskType taskType)
         {
-            if (MessageBox.Show($"You must set up the definitions of {taskType.DescriptionAttr()} to check this option. Would you like to setup task type definitions now?", "BRASATEC Tools", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
+            if (MessageBox.Show($"You must set up the definitions of {taskType.DescriptionAttr()} to check this option. Would you like to setup task type definitions now?", "BRASATEC Tools", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
             {
                 // Opens settings on the task type tab. Returning true keeps the option checked
                 // even if the user closes the dialog without defining the type.
@@ -462,7 +462,7 @@ namespace MibeTra.ViewModels
         {
             // With no critical path method there is no focus task to resolve, so the current info
             // and PathFocusTaskUniqueID are left as they are.
-            if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.None)
+            if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.MSProjectCriticalField)
             {
                 return;
             }
@@ -495,20 +495,20 @@ namespace MibeTra.ViewModels
             }
             else //error
             {
-                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.TaskIdentifier)
+                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.ExplicitItem)
                 {
-                    if (Settings.CriticalPathSettings.TaskIdentificationMode == MSPIdentifier.TaskID)
+                    if (Settings.CriticalPathSettings.TaskIdentificationMode == MSPIdentifier.ID)
                     {
                         CriticalPathTaskInfo.Name = "The ID entered is not valid";
                     }
 
-                    if (Settings.CriticalPathSettings.TaskIdentificationMode == MSPIdentifier.TaskUID)
+                    if (Settings.CriticalPathSettings.TaskIdentificationMode == MSPIdentifier.UID)
                     {
                         CriticalPathTaskInfo.Name = "The UID entered is not valid";
                     }
                 }
 
-                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.CurrentlySelectedTask)
+                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.SelectedItem)
                 {
                     CriticalPathTaskInfo.Name = "The item selected is not valid.";
                 }
@@ -527,11 +527,11 @@ namespace MibeTra.ViewModels
             Task task = null;
             try
             {
-                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.TaskIdentifier)
+                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.ExplicitItem)
                 {
                     // The Tasks collection is indexed by the int in UID mode and by the value
                     // boxed as object otherwise; the two calls are kept apart on purpose.
-                    if (Settings.CriticalPathSettings.TaskIdentificationMode == MSPIdentifier.TaskUID)
+                    if (Settings.CriticalPathSettings.TaskIdentificationMode == MSPIdentifier.UID)
                     {
                         task = _mspHelper.Application.ActiveProject.Tasks[CriticalPathTaskID];
                     }
@@ -541,7 +541,7 @@ namespace MibeTra.ViewModels
                     }
                 }
 
-                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.CurrentlySelectedTask)
+                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.SelectedItem)
                 {
                     task = MSPApplicationExtension.FirstSelectedTask(_mspHelper.Application);
                 }
@@ -585,7 +585,7 @@ namespace MibeTra.ViewModels
                 IsAnalyzing = true;
                 // OptimizeEnd is called after the try/catch, so screen updating is always
                 // restored, even when the run throws.
-                _mspHelper.Optimizer.OptimizeStart(calculate: true);
+                _mspHelper.Optimizer.OptimizeStart();
                 try
                 {
                     AuditResults = fourteenPointRunner.Run(_mspHelper.Application.ActiveProject);
@@ -609,11 +609,11 @@ namespace MibeTra.ViewModels
             }
             else
             {
-                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.TaskIdentifier)
+                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.ExplicitItem)
                 {
                     MessageBox.Show("The task identified for the critical path analysis is not valid. Please enter a valid task.", "BRASATEC Tools", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
-                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.CurrentlySelectedTask)
+                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.SelectedItem)
                 {
                     MessageBox.Show("The critical path test cannot be run on the currently selected task. Please select a differnt task and try again.", "BRASATEC Tools", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
@@ -684,7 +684,7 @@ namespace MibeTra.ViewModels
             var isOK = true;
             try
             {
-                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.TaskIdentifier)
+                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.ExplicitItem)
                 {
                     Task t = null;
 
@@ -706,7 +706,7 @@ namespace MibeTra.ViewModels
 
                 // With method None both branches are skipped and isOK stays true, so the run goes
                 // ahead without a focus task.
-                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.CurrentlySelectedTask)
+                if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.SelectedItem)
                 {
 
                     var t = MSPApplicationExtension.FirstSelectedTask(_mspHelper.Application);
@@ -860,7 +860,7 @@ namespace MibeTra.ViewModels
             }
             else
             {
-                _mspHelper.Optimizer.OptimizeStart(calculate: false);
+                _mspHelper.Optimizer.OptimizeStart();
                 _mspHelper.Application.SetAutoFilter("Critical", MSProject.PjAutoFilterType.pjAutoFilterCustom, "Equals", "Yes");
 
                 // Only the last two arguments are set; the others are Type.Missing so those

@@ -2,7 +2,6 @@ using MSProjectUtilities;
 using Prism.Commands;
 using Prism.Regions;
 using CyraVik.Common.FileServices;
-using CyraVik.Common.Forms.Extensions;
 using CyraVik.Common.Forms.ViewModels;
 using TalteRo.ChangeTracking;
 using TalteRo.ChangeTracking.Dependnecies;
@@ -17,7 +16,7 @@ using System.Windows.Forms;
 
 namespace MibeTra.ViewModels
 {
-	public abstract class BRASATECChangeImporterBrowserBase : BRASATECChangeImporterViewModelBase
+	public abstract partial class BRASATECChangeImporterBrowserBase : BRASATECChangeImporterViewModelBase
 	{
 		public BRASATECChangeImporterBrowserBase(IMSPHelper mspHelper, IRegionManager regionManager, ISSIChangeImporter changeImporter) : base(mspHelper, regionManager, changeImporter)
 		{
@@ -26,6 +25,8 @@ namespace MibeTra.ViewModels
 			// IsBusy.
 			BrowseForTrackedChangesCommand.ObservesProperty(() => IsBusy);
 		}
+		protected abstract void AcceptImportableChanges(ImportableChanges changes);
+
 		#region Commands ================================================================================================
 		#region BrowseForTrackedChanges
 		public DelegateCommand BrowseForTrackedChangesCommand =>
@@ -87,7 +88,7 @@ namespace MibeTra.ViewModels
 			// it during CleanChangesForImport, and the check below reads it right afterwards.
 			// Without the reset, one cancelled dialog would block every later import.
 			_canProceedImportingChanges = true;
-            CurrentProjectSettings currentProjectSettings = _changeImporter.Settings.GetProjectLevelSettings();
+            _changeImporter.Settings.GetProjectLevelSettings();
 
 			// The UID dictionary is loaded before cleaning because CleanChangesForImport reads it
 			// to map tracked IDs onto tasks in the active project.

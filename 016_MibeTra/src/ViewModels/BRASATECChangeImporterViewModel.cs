@@ -1,7 +1,6 @@
 using MSProjectUtilities;
 using Prism.Events;
 using Prism.Regions;
-using CyraVikForMSP.Enums;
 using TalteRo.ChangeTracking;
 using System;
 

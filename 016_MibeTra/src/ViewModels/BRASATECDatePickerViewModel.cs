@@ -207,7 +207,7 @@ namespace MibeTra.ViewModels
         {
             if ((!_mspHelper.Application.ActiveSelectionHasTasks())) return;
             Task t = _mspHelper.Application.ActiveSelection.Tasks[1];
-            if (t.HasDate(_settings.InitialDateField)) SelectedDate = t.GetFieldValue(_settings.InitialDateField);
+            if (t.HasDate(_settings.InitialDateField)) SelectedDate = t.GetFieldValue(_settings.InitialDateField) as DateTime?;
         }
         #endregion
         #region DialogAware Methods

@@ -14,8 +14,6 @@ using TalteRo.Statusing.Watchlist;
 using MSProjectUtilities.Fields;
 using Prism.Events;
 using MSProjectUtilities;
-using TalteRo.Helpers;
-using TalteRo.Helpers.PresentationHelpers;
 using Prism.Commands;
 using Prism.Services.Dialogs;
 using Prism.Regions;

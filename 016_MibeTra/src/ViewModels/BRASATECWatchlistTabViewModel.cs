@@ -14,8 +14,6 @@ using TalteRo.Statusing.Watchlist;
 using MSProjectUtilities.Fields;
 using MSProjectUtilities;
 using Prism.Events;
-using TalteRo.Helpers;
-using TalteRo.Helpers.PresentationHelpers;
 using Prism.Commands;
 using CyraVik.Common.Events;
 using Prism.Services.Dialogs;

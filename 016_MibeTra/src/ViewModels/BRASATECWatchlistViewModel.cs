@@ -1,15 +1,10 @@
-using ExcelApi;
 using MSProjectUtilities;
-using NetOffice.ExcelApi.Tools;
 using Newtonsoft.Json;
 using Prism.Commands;
 using Prism.Events;
 using Prism.Services.Dialogs;
 using CyraVik.Common.Events;
 using CyraVik.Common.Forms.ViewModels;
-using CyraVik.Common.QueryBuilder;
-using CyraVik.WPF.Extended.UserControls;
-using TalteRo.Reporting;
 using TalteRo.Statusing.Watchlist;
 using MibeTra.Models;
 using MibeTra.Views;
@@ -148,70 +143,70 @@ namespace MibeTra.ViewModels
             // member needs its own case here.
             switch (Watchlister.Settings.DefaultWatchSelection)
             {
-                case AddWatchSelection.SelectedTasks:
+                case AddWatchSelection.SelectedItems:
                     tasks = _mspHelper.Application.SelectedTasks();
                     break;
-                case AddWatchSelection.ZeroDurationTasks:
+                case AddWatchSelection.ZeroDurationItems:
                     tasks = _mspHelper.Application.ActiveProject.GetZeroDurationTasks();
                     break;
-                case AddWatchSelection.TaskFlag1:
+                case AddWatchSelection.Flag1Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag1);
                     break;
-                case AddWatchSelection.TaskFlag2:
+                case AddWatchSelection.Flag2Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag2);
                     break;
-                case AddWatchSelection.TaskFlag3:
+                case AddWatchSelection.Flag3Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag3);
                     break;
-                case AddWatchSelection.TaskFlag4:
+                case AddWatchSelection.Flag4Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag4);
                     break;
-                case AddWatchSelection.TaskFlag5:
+                case AddWatchSelection.Flag5Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag5);
                     break;
-                case AddWatchSelection.TaskFlag6:
+                case AddWatchSelection.Flag6Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag6);
                     break;
-                case AddWatchSelection.TaskFlag7:
+                case AddWatchSelection.Flag7Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag7);
                     break;
-                case AddWatchSelection.TaskFlag8:
+                case AddWatchSelection.Flag8Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag8);
                     break;
-                case AddWatchSelection.TaskFlag9:
+                case AddWatchSelection.Flag9Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag9);
                     break;
-                case AddWatchSelection.TaskFlag10:
+                case AddWatchSelection.Flag10Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag10);
                     break;
-                case AddWatchSelection.TaskFlag11:
+                case AddWatchSelection.Flag11Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag11);
                     break;
-                case AddWatchSelection.TaskFlag12:
+                case AddWatchSelection.Flag12Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag12);
                     break;
-                case AddWatchSelection.TaskFlag13:
+                case AddWatchSelection.Flag13Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag13);
                     break;
-                case AddWatchSelection.TaskFlag14:
+                case AddWatchSelection.Flag14Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag14);
                     break;
-                case AddWatchSelection.TaskFlag15:
+                case AddWatchSelection.Flag15Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag15);
                     break;
-                case AddWatchSelection.TaskFlag16:
+                case AddWatchSelection.Flag16Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag16);
                     break;
-                case AddWatchSelection.TaskFlag17:
+                case AddWatchSelection.Flag17Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag17);
                     break;
-                case AddWatchSelection.TaskFlag18:
+                case AddWatchSelection.Flag18Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag18);
                     break;
-                case AddWatchSelection.TaskFlag19:
+                case AddWatchSelection.Flag19Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag19);
                     break;
-                case AddWatchSelection.TaskFlag20:
+                case AddWatchSelection.Flag20Yes:
                     tasks = _mspHelper.Application.ActiveProject.GetFlaggedTasks(Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag20);
                     break;
                 default:

@@ -9,7 +9,7 @@ namespace MibeTra.ViewModels {
     /// <summary>
     /// Browse page: loads a change file and hands importable changes to the summary page.
     /// </summary>
-    public class ChangeImporterBrowsePageViewModel : BRASATECChangeImporterBrowserBase, INavigationAware, IFileDragDropTarget, IFileDragDropMouseEffect {
+    public partial class ChangeImporterBrowsePageViewModel : BRASATECChangeImporterBrowserBase, INavigationAware, IFileDragDropTarget, IFileDragDropMouseEffect {
         public bool Show { get => show; set => SetProperty(ref show, value); }
         public ChangeImporterBrowsePageViewModel(IMSPHelper mspHelper, IRegionManager regionManager, ISSIChangeImporter changeImporter) : base(mspHelper, regionManager, changeImporter) {
         }

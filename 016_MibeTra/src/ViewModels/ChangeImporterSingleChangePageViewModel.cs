@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using FontAwesome.WPF;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
@@ -6,16 +7,12 @@ using Prism.Common;
 using Prism.Mvvm;
 using Prism.Regions;
 using MibeTra.Models;
-using MibeTra.Models.ProjectTasks;
-using MibeTra.Services;
-using MibeTra.Services.Interfaces;
 using MibeTra.WinFormHosts;
 using TalteRo;
 using TalteRo.ChangeTracking;
 using TalteRo.ChangeTracking.Assignments;
 using TalteRo.ChangeTracking.Snapshots;
 using TalteRo.ChangeTracking.Tasks;
-using TalteRo.Models;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -212,7 +209,7 @@ namespace MibeTra.ViewModels
                             // unfiltered and nothing is selected.
                             if (uniqueIDs.Count != 0)
                             {
-                                _mspHelper.Application.FilterTaskViewForUniqueValues(_changeImporter.Settings.TrackingUniqueIDField, uniqueIDs);
+                                MSPViewUtilities.FilterTaskViewForUniqueValues(_mspHelper.Application, _changeImporter.Settings.TrackingUniqueIDField, uniqueIDs, true);
                                 _mspHelper.Application.SelectAll();
                             }
                         }
@@ -361,7 +358,7 @@ namespace MibeTra.ViewModels
                     else if(CurrentChange.TrackedChange is DeletedPrjDependency deletedDep)
                     {
                         string dependecyActionMessage;
-                        if(deletedDep.Direction == MSPDependencyDirection.pjTaskPredecessors)
+                        if(deletedDep.Direction == MSPDependencyDirection.Predecessor)
                         {
                             dependecyActionMessage = $"Deleted {deletedDep.TrackingUniqueID} as predecessor to {deletedDep.Parent.TrackingUniqueID}";
                         }
@@ -377,7 +374,7 @@ namespace MibeTra.ViewModels
                     else if (CurrentChange.TrackedChange is AddedPrjDependency addedDep)
                     {
                         string dependecyActionMessage;
-                        if (addedDep.Direction == MSPDependencyDirection.pjTaskPredecessors)
+                        if (addedDep.Direction == MSPDependencyDirection.Predecessor)
                         {
                             dependecyActionMessage = $"Added {addedDep.TrackingUniqueID} as predecessor to {addedDep.Parent.TrackingUniqueID}";
                         }
@@ -393,7 +390,7 @@ namespace MibeTra.ViewModels
                     else if (CurrentChange.TrackedChange is ChangedPrjDependency changedDep)
                     {
                         string dependecyActionMessage;
-                        if (changedDep.Direction == MSPDependencyDirection.pjTaskPredecessors)
+                        if (changedDep.Direction == MSPDependencyDirection.Predecessor)
                         {
                             dependecyActionMessage = $"Changed predecessor {changedDep.TrackingUniqueID} on {changedDep.Parent.TrackingUniqueID}";
                         }
@@ -638,7 +635,7 @@ namespace MibeTra.ViewModels
 
         private bool HasAddedTaskParentBeenAccepted(IChildTrackedChange<IEditablePrjTask> childChange)
         {
-            if (childChange.Parent.ChangeType == TrackedChangeType.New && 
+            if (childChange.Parent.ChangeType == TrackedChangeType.Added && 
                 childChange.Parent as AddedPrjTask is AddedPrjTask addedTask && addedTask.Accepted == false)
             {
                 return false;

@@ -1,8 +1,6 @@
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;
-using MSProjectUtilities.Selections;
 using OfficeOpenXml;
-using PresentationInformation;
 using Prism.Commands;
 using Prism.Events;
 using Prism.Regions;
@@ -10,13 +8,11 @@ using CyraVik.Common;
 using CyraVik.Common.EPPlusExcelUtilities;
 using CyraVik.Common.ProgressIndication;
 using TalteRo.ChangeTracking;
+using TalteRo.ChangeTracking.Events;
 using TalteRo.ChangeTracking.Assignments;
-using TalteRo.ChangeTracking.Contexts;
 using TalteRo.ChangeTracking.Importing;
-using TalteRo.ChangeTracking.Messaging;
 using TalteRo.ChangeTracking.Snapshots;
 using TalteRo.ChangeTracking.Tasks;
-using MibeTra.Common.MSProject;
 using MibeTra.Models;
 using MibeTra.ViewModels.ChangeTracking;
 using CyraVik.WPF.Extended.BRASATECDataGridModels;
@@ -401,7 +397,7 @@ namespace MibeTra.ViewModels
                         }
                     }
 
-                    if (item.TrackedChange.EventType == AcceptableChangeType.ChangedField)
+                    if (item.TrackedChange.EventType == AcceptableChangeType.ChangedTaskField)
                     {
                         // Changed fields are removed if their task type's option is off, and also
                         // if the field is listed in TaskFieldsToIgnore. The same item may be
@@ -423,7 +419,7 @@ namespace MibeTra.ViewModels
                             }
                         }
 
-                        if (_changeImporter.Settings.TaskFieldsToIgnore.Contains(changedField.RecordedField))
+                        if (_changeImporter.Settings.TaskFieldsToIgnore.Contains((Microsoft.Office.Interop.MSProject.PjField)changedField.RecordedField))
                         {
                             listOfItemsToRemove.Add(item);
                         }
@@ -464,13 +460,13 @@ namespace MibeTra.ViewModels
                     if (item.TrackedChange.EventType == AcceptableChangeType.ChangedAssignmentField)
                     {
                         var changedAssignment = item.TrackedChange as ChangedFieldValue<IEditablePrjAssignment>;
-                        if (_changeImporter.Settings.AssignmentFieldsToIgnore.Contains(changedAssignment.RecordedField))
+                        if (_changeImporter.Settings.AssignmentFieldsToIgnore.Contains((Microsoft.Office.Interop.MSProject.PjAssignmentField)changedAssignment.RecordedField))
                         {
                             listOfItemsToRemove.Add(item);
                         }
                     }
 
-                    if (item.TrackedChange.EventType == AcceptableChangeType.SetBaseline)
+                    if (item.TrackedChange.EventType == AcceptableChangeType.SetBaselinePlan)
                     {
                         if (!_changeImporter.Settings.AcceptSetBaselinePlans)
                         {
@@ -478,7 +474,7 @@ namespace MibeTra.ViewModels
                         }
                     }
 
-                    if (item.TrackedChange.EventType == AcceptableChangeType.SetInterim)
+                    if (item.TrackedChange.EventType == AcceptableChangeType.SetInterimPlan)
                     {
                         if (!_changeImporter.Settings.AcceptSetInterimPlans)
                         {
@@ -486,7 +482,7 @@ namespace MibeTra.ViewModels
                         }
                     }
 
-                    if (item.TrackedChange.EventType == AcceptableChangeType.ClearInterim)
+                    if (item.TrackedChange.EventType == AcceptableChangeType.ClearedInterimPlan)
                     {
                         if (!_changeImporter.Settings.AcceptClearedInterimPlans)
                         {
@@ -554,7 +550,7 @@ namespace MibeTra.ViewModels
                 {
                     if (item.MustHaveChildren)
                     {
-                        if (!item.HasChildren)
+                        if (item.Children.Count == 0)
                         {
                             loopMore = false;
                             listOfItemsToRemove.Add(item);
@@ -582,7 +578,7 @@ namespace MibeTra.ViewModels
                 {
                     // Children is rebuilt as a new array rather than edited in place, and the
                     // parent's property is reassigned with it.
-                    item.Parent.Children = item.Parent.Children.Where(x => x != item).ToArray();
+                    item.Parent.Children.Remove(item);
                 }
             });
         }
@@ -712,7 +708,7 @@ namespace MibeTra.ViewModels
         {
             try
             {
-                string saveLocationDir = Path.Combine(_brasatecApp.BRASATECUserAppDataDirectory, "Exports", "Change Import Results");
+                string saveLocationDir = Path.Combine(_brasatecApp.SSIUserAppDataDirectory, "Exports", "Change Import Results");
                 // The timestamp is second-resolution, for example
                 // "Plan_ChangeImportLog_20240131_142505.xlsx". Two exports in the same second
                 // share a name, and the later one replaces the earlier.
@@ -831,7 +827,7 @@ namespace MibeTra.ViewModels
                     TrackedChangeHieracrchicalItems.Where(x => x.Name == oldTrackingUID).ToList().ForEach(x => x.Name = addedTask.Name);
                 }
             }
-            else if (change.EventType == AcceptableChangeType.ChangedField)
+            else if (change.EventType == AcceptableChangeType.ChangedTaskField)
             {
                 attemptAcceptChangeResults = _changeImporter.AcceptChangedTaskField(change as ChangedFieldValue<IEditablePrjTask>);
             }
@@ -859,15 +855,15 @@ namespace MibeTra.ViewModels
             {
                 attemptAcceptChangeResults = _changeImporter.AcceptChangedAssignmentField(change as ChangedFieldValue<IEditablePrjAssignment>);
             }
-            else if (change.EventType == AcceptableChangeType.SetBaseline)
+            else if (change.EventType == AcceptableChangeType.SetBaselinePlan)
             {
                 attemptAcceptChangeResults = _changeImporter.AcceptSetBaselinePlan(change as TrackedSetBaselinePlan, true);
             }
-            else if (change.EventType == AcceptableChangeType.SetInterim)
+            else if (change.EventType == AcceptableChangeType.SetInterimPlan)
             {
                 attemptAcceptChangeResults = _changeImporter.AcceptSetInterimPlan(change as TrackedSetInterimPlan, true);
             }
-            else if (change.EventType == AcceptableChangeType.ClearInterim)
+            else if (change.EventType == AcceptableChangeType.ClearedInterimPlan)
             {
                 attemptAcceptChangeResults = _changeImporter.AcceptClearedInterimPlan(change as TrackedClearedInterimPlan, true);
             }

@@ -13,7 +13,7 @@ namespace MibeTra.ViewModels
     /// ViewModel for the <see cref="Views"/> namespace updating the changes that need to be imported 
     /// </summary>
     /// <seealso cref="Prism.Mvvm.BindableBase" />
-    public  class ChangeImporterTaskChangesPageViewModel : BRASATECChangeImporterViewModelBase, INavigationAware
+    public  partial class ChangeImporterTaskChangesPageViewModel : BRASATECChangeImporterViewModelBase, INavigationAware
     {
 
 		private ObservableCollection<MibeTra.Models.TrackedChangeHierarchicalItem> _trackedChangeHieracrchicalItems;

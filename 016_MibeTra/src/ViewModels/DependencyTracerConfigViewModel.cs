@@ -283,8 +283,8 @@ namespace MibeTra.ViewModels
       // dropdowns.
       addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjTask));
       addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Number, PjFieldType.pjTask));
-      addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.MicrosoftProjectDefined, PjFieldType.pjTask));
-      addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.UserDefined, PjFieldType.pjTask));
+      addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Flag, PjFieldType.pjTask));
+      addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.OutlineCode, PjFieldType.pjTask));
 
       addFields.Add(app.GetMSPField(Microsoft.Office.Interop.MSProject.PjField.pjTaskStart));
       addFields.Add(app.GetMSPField(Microsoft.Office.Interop.MSProject.PjField.pjTaskEarlyStart));
@@ -295,18 +295,18 @@ namespace MibeTra.ViewModels
 
       addFields.Add(app.GetMSPField(Microsoft.Office.Interop.MSProject.PjField.pjTaskBaselineStart));
 
-      addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.BaselineDate, PjFieldType.pjTask));
+      addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.BaselineStart, PjFieldType.pjTask));
 
       addFields.Add(app.GetMSPField(Microsoft.Office.Interop.MSProject.PjField.pjTaskFinish));
       addFields.Add(app.GetMSPField(Microsoft.Office.Interop.MSProject.PjField.pjTaskEarlyFinish));
       addFields.Add(app.GetMSPField(Microsoft.Office.Interop.MSProject.PjField.pjTaskLateFinish));
       addFields.Add(app.GetMSPField(Microsoft.Office.Interop.MSProject.PjField.pjTaskActualFinish));
 
-      addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.FinishDate, PjFieldType.pjTask));
+      addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Finish, PjFieldType.pjTask));
 
       addFields.Add(app.GetMSPField(Microsoft.Office.Interop.MSProject.PjField.pjTaskBaselineFinish));
 
-      addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.BaselineFinishDate, PjFieldType.pjTask));
+      addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.BaselineFinish, PjFieldType.pjTask));
       addFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Duration, PjFieldType.pjTask));
 
       addFields.Add(app.GetMSPField(Microsoft.Office.Interop.MSProject.PjField.pjTaskDuration));

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;
 using Prism.Commands;
@@ -13,7 +14,6 @@ using CyraVik.Common.Extensions;
 using CyraVik.Common.Forms.ViewModels;
 using CyraVik.Common.ProgressIndication;
 using CyraVik.Common.TextServices;
-using CyraVik.Common.TextServices.Framework;
 using CyraVik.WPF.Extended;
 using System;
 using System.Collections.Generic;
@@ -57,7 +57,7 @@ namespace MibeTra.ViewModels
 
         #region public bindable properties
 
-        public BRASATECButton FocusCommandParameter 
+        public SSIButton FocusCommandParameter 
         {
             get { return focusCommand; }
             set 
@@ -702,11 +702,11 @@ namespace MibeTra.ViewModels
 
             if (addToCurrentView)
             {
-                tList.AddTasksToCurrentView(showSummaries, _mspHelper.MultiProject);
+                MSPViewUtilities.AddTasksToCurrentView(tList, showSummaries, _mspHelper.MultiProject);
             }
             else
             {
-                tList.FilterForTaskList(showSummaries, _mspHelper.MultiProject);
+                MSPViewUtilities.FilterForTaskList(tList, showSummaries, _mspHelper.MultiProject);
             }
 
             _mspHelper.Optimizer.OptimizeEnd();
@@ -1005,7 +1005,7 @@ namespace MibeTra.ViewModels
         {
             if (parameter == null) { return; }
             var routedEventArgs = parameter as RoutedEventArgs;
-            var origSender = routedEventArgs.OriginalSource as BRASATECButton;
+            var origSender = routedEventArgs.OriginalSource as SSIButton;
             FocusCommandParameter = origSender;
         }
         private bool CanExecuteFocusCommand(object parameter)

@@ -7,21 +7,18 @@ using Prism.Regions;
 using Prism.Services.Dialogs;
 using CyraVik.Common;
 using CyraVik.Common.Extensions;
-using CyraVik.Forms.Services;
-using CyraVik.WPF.Extended.Interactivity;
 using TalteRo;
 using TalteRo.DependencyAnalysis;
-using CyraVikForMSPWpf.DependencyAnalysis;
-using MibeTra.Core;
+using CyraVik.Common.EPPlusExcelUtilities;
 using MibeTra.Views;
 using System;
 using System.Linq;
 using System.Threading.Tasks;
+using Task = System.Threading.Tasks.Task;
 using System.Windows;
 using System.Windows.Controls;
 using MibeTra.ViewModels.TraceTools;
 using Prism.Ioc;
-using CyraVik.Core;
 using CyraVik.WPF.Extended;
 using CyraVik.Common.Registry;
 
@@ -32,7 +29,7 @@ namespace MibeTra.ViewModels
     /// choice is written straight into the shared settings object through the PropertyChanged
     /// handler, so the panel keeps no state of its own beyond what is mirrored there.
     /// </summary>
-    public class DrivingPathAnalysisViewModel : TraceToolsViewModelBase, INavigationAware, IActiveAware
+    public partial class DrivingPathAnalysisViewModel : TraceToolsViewModelBase, INavigationAware, IActiveAware
     {
 
         public event EventHandler IsActiveChanged;
@@ -112,8 +109,8 @@ namespace MibeTra.ViewModels
 
         public DrivingPathAnalysisViewModel(IRegionManager regionManager,
             IEventAggregator eventAggregator, IDialogService dialogService, ITraceToolsSettings settings,
-            IMSPHelper mspHelper, ITraceToolsController traceToolsController)
-            : base(regionManager, eventAggregator, mspHelper, dialogService, settings, traceToolsController)
+            IMSPHelper mspHelper, ITraceToolsController traceToolsController, ISSIExcelHelper xlHelper)
+            : base(regionManager, eventAggregator, mspHelper, dialogService, settings, traceToolsController, xlHelper)
         {
             // FirstOrDefault yields 0 when the stored tolerance is not one of the offered values,
             // so an unlisted saved value shows as 0. Because PropertyChanged is hooked only at the
@@ -121,8 +118,8 @@ namespace MibeTra.ViewModels
             SelectedPrimaryPathDrivingSlackTolerance = settings.DrivingSlackToleranceValues.Where(x=>x==settings.PathSlackToleranceValue).FirstOrDefault();
             SelectedSecondaryPathDrivingSlackTolerance = settings.NearPathSlackToleranceValues.Where(x => x == settings.SecondaryPathSettings.AdditionalSlackToleranceValue).FirstOrDefault();
             SelectedTertiaryPathDrivingSlackTolerance = settings.NearPathSlackToleranceValues.Where(x => x == settings.TertiaryPathSettings.AdditionalSlackToleranceValue).FirstOrDefault();
-            SelectedSecondaryPathOption = settings.SecondaryPathSettings.PathOption;
-            SelectedTertiaryPathOption = settings.TertiaryPathSettings.PathOption;
+            SelectedSecondaryPathOption = (SecondaryPathOption)settings.SecondaryPathSettings.PathOption;
+            SelectedTertiaryPathOption = (TertiaryPathOption)settings.TertiaryPathSettings.PathOption;
             AnalysisMessage = "Trace Path analysis notes will appear hear once an analysis has been run.";
             Title = "Trace Options";
             SetRadioButtons();
@@ -239,27 +236,27 @@ namespace MibeTra.ViewModels
         private void SetRadioButtons()
         {
 
-            if (settings.TracePathOption == PathDirection.Pred)
+            if (settings.TracePathOption == PathDirection.Predecessors)
             {
                 ShowPredecessors = true;
                 ShowSuccessors = false;
                 ShowPathMessage = "Run Driving Path Analysis";
             }
 
-            if (settings.TracePathOption == PathDirection.Succ)
+            if (settings.TracePathOption == PathDirection.Successors)
             {
                 ShowPredecessors = false;
                 ShowSuccessors = true;
                 ShowPathMessage = "Run Driven Path Analysis";
             }
 
-            if (settings.DisplayOption == TracePathDisplayOption.WaterFall)
+            if (settings.DisplayOption == TracePathDisplayOption.Waterfall)
             {
                 ShowWaterfall = true;
                 ShowSummaries = false;
             }
 
-            if (settings.DisplayOption == TracePathDisplayOption.Drivers)
+            if (settings.DisplayOption == TracePathDisplayOption.Summaries)
             {
                 ShowWaterfall = false;
                 ShowSummaries = true;
@@ -276,7 +273,7 @@ namespace MibeTra.ViewModels
         {
             if (e.PropertyName == "ShowPredecessors" && ShowPredecessors)
             {
-                settings.TracePathOption = PathDirection.Pred;
+                settings.TracePathOption = PathDirection.Predecessors;
                 ShowPathMessage = "Show Driving Path";
                 ShowSuccessors = false;
             }
@@ -284,20 +281,20 @@ namespace MibeTra.ViewModels
 
             if (e.PropertyName == "ShowSuccessors" && ShowSuccessors)
             {
-                settings.TracePathOption = PathDirection.Succ;
+                settings.TracePathOption = PathDirection.Successors;
                 ShowPathMessage = "Show Driven Path";
                 ShowPredecessors = false;
             }
 
             if (e.PropertyName == "ShowWaterfall" && ShowWaterfall)
             {
-                settings.DisplayOption = TracePathDisplayOption.WaterFall;
+                settings.DisplayOption = TracePathDisplayOption.Waterfall;
                 ShowSummaries = false;
             }
 
             if (e.PropertyName == "ShowSummaries" && ShowSummaries)
             {
-                settings.DisplayOption = TracePathDisplayOption.Drivers;
+                settings.DisplayOption = TracePathDisplayOption.Summaries;
                 ShowWaterfall = false;
             }
 
@@ -325,12 +322,12 @@ namespace MibeTra.ViewModels
 
             if (e.PropertyName == "SelectedSecondaryPathOption") 
             {
-                settings.SecondaryPathSettings.PathOption = SelectedSecondaryPathOption;
+                settings.SecondaryPathSettings.PathOption = (NearDrivingPathOption)SelectedSecondaryPathOption;
             }
 
             if (e.PropertyName == "SelectedTertiaryPathOption")
             {
-                settings.TertiaryPathSettings.PathOption = SelectedTertiaryPathOption;
+                settings.TertiaryPathSettings.PathOption = (NearDrivingPathOption)SelectedTertiaryPathOption;
             }
         }
         #endregion

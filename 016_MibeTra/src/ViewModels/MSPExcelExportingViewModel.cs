@@ -1,8 +1,10 @@
+using Exception = System.Exception;
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.Threading.Tasks;
+using Task = System.Threading.Tasks.Task;
 using System.Windows;
 using System.Windows.Input;
 using Microsoft.Office.Interop.MSProject;
@@ -22,8 +24,8 @@ namespace MibeTra.ViewModels
     {
         #region Fields
 
-        private ISSIExcelHelper _xlHelper;
-        private DirectoryInfo _exportDirectory;
+        protected ISSIExcelHelper _xlHelper;
+        protected DirectoryInfo _exportDirectory;
         private DelegateCommand _openExportsFolderCommand;
 
         #endregion Fields

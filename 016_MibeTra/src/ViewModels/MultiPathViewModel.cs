@@ -11,7 +11,6 @@ using Prism.Regions;
 using MSProjectUtilities;
 using MSProjectUtilities.MultiProject;
 using TalteRo.DependencyAnalysis;
-using MibeTra.Views.TraceTools;
 using MibeTra.ViewModels.TraceTools;
 using System.Windows.Input;
 using CyraVik.Common.EPPlusExcelUtilities;
@@ -139,7 +138,7 @@ namespace MibeTra.ViewModels
 
         private void SetPathMessage(ITraceToolsSettings settings)
         {
-            if (settings.TracePathOption == PathDirection.Driving)
+            if (settings.TracePathOption == PathDirection.Predecessors)
             {
                 PathMessage = "Run New Driving Path Analysis";
                 return;
@@ -267,7 +266,7 @@ namespace MibeTra.ViewModels
             // off; with several paths the view is shown regardless.
             if (payload.Count > 1)
             {
-                _regionManager.RequestNavigate("TraceTools", nameof(MultiPath));
+                _regionManager.RequestNavigate("TraceTools", nameof(Views.MultiPath));
             }
 
             // The collection is replaced rather than refilled, so the PropertyChanged handler and

@@ -1,5 +1,5 @@
 using System.ComponentModel;
-using EnumMarkupExtention;
+using CyraVik.Common.TextServices;
 
 namespace MibeTra.ViewModels
 {

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -108,14 +109,14 @@ namespace MibeTra.ViewModels
             AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Duration,
                 PjFieldType.pjResource));
 
-            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Boolean,
+            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Flag,
                 PjFieldType.pjTask));
-            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Boolean,
+            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Flag,
                 PjFieldType.pjResource));
 
-            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Percent,
+            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Number,
                 PjFieldType.pjTask));
-            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Percent,
+            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Number,
                 PjFieldType.pjResource));
 
             AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Start,
@@ -136,9 +137,9 @@ namespace MibeTra.ViewModels
             AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Finish, 
                 PjFieldType.pjTask));
 
-            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Rate, 
+            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Cost, 
                 PjFieldType.pjTask));
-            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Rate, 
+            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Cost, 
                 PjFieldType.pjResource));
 
             //Outline Codes

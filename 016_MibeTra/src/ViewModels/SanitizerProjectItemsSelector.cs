@@ -227,7 +227,7 @@ namespace MibeTra.ViewModels
                     }
                 }
 
-                foreach (Microsoft.Office.Interop.MSProject.Group rg in proj.ResourceGroup)
+                foreach (Microsoft.Office.Interop.MSProject.Group rg in proj.ResourceGroups)
                 {
                     if (!rg.BuiltIn())
                     {

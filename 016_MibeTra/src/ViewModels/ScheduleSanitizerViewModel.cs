@@ -253,13 +253,13 @@ namespace MibeTra.ViewModels
             {
                 this.SanitizeAllTasks = false;
                 this.DeleteResourcesMessage = "Delete resource assignments (selected tasks)";
-                ScheduleSanitizer.SanitizerSettings.SanitizationOption = OperationOption.Selected;
+                ScheduleSanitizer.SanitizerSettings.SanitizationOption = OperationOption.SelectedTasks;
             }
             if (e.PropertyName == "SanitizeAllTasks" && this.SanitizeAllTasks)
             {
                 this.SanitizeSelectedTasks = false;
                 this.DeleteResourcesMessage = "Delete all resources";
-                ScheduleSanitizer.SanitizerSettings.SanitizationOption = OperationOption.All;
+                ScheduleSanitizer.SanitizerSettings.SanitizationOption = OperationOption.AllTasks;
             }
         }
 
@@ -294,12 +294,12 @@ namespace MibeTra.ViewModels
         /// </summary>
         private void SetVMSanitizationOption()
         {
-            if (ScheduleSanitizer.SanitizerSettings.SanitizationOption == OperationOption.All)
+            if (ScheduleSanitizer.SanitizerSettings.SanitizationOption == OperationOption.AllTasks)
             {
                 SanitizeAllTasks = true;
                 SanitizeSelectedTasks = false;
             }
-            if (ScheduleSanitizer.SanitizerSettings.SanitizationOption == OperationOption.Selected)
+            if (ScheduleSanitizer.SanitizerSettings.SanitizationOption == OperationOption.SelectedTasks)
             {
                 SanitizeAllTasks = false;
                 SanitizeSelectedTasks = true;
@@ -328,33 +328,33 @@ namespace MibeTra.ViewModels
             }
             // Unknown or missing headers fall back to text, and "Misc" maps to msp_field_unknown.
             // The header strings must match the view's tab headers exactly.
-            MSPFieldDataType dataType = MSPFieldDataType.msp_field_text;
+            MSPFieldDataType dataType = MSPFieldDataType.Text;
             if (tab != null)
             {
                 if (tab.Header.ToString() == "Text")
-                    dataType = MSPFieldDataType.msp_field_text;
+                    dataType = MSPFieldDataType.Text;
                 if (tab.Header.ToString() == "Number")
-                    dataType = MSPFieldDataType.msp_field_number;
+                    dataType = MSPFieldDataType.Number;
                 if (tab.Header.ToString() == "Flag")
-                    dataType = MSPFieldDataType.msp_field_flag;
+                    dataType = MSPFieldDataType.Flag;
                 if (tab.Header.ToString() == "Outline Code")
-                    dataType = MSPFieldDataType.msp_field_outline_code;
+                    dataType = MSPFieldDataType.OutlineCode;
                 if (tab.Header.ToString() == "Start")
-                    dataType = MSPFieldDataType.msp_field_start;
+                    dataType = MSPFieldDataType.Start;
                 if (tab.Header.ToString() == "Finish")
-                    dataType = MSPFieldDataType.msp_field_finish;
+                    dataType = MSPFieldDataType.Finish;
                 if (tab.Header.ToString() == "Baseline Start")
-                    dataType = MSPFieldDataType.msp_field_baseline_start;
+                    dataType = MSPFieldDataType.BaselineStart;
                 if (tab.Header.ToString() == "Baseline Finish")
-                    dataType = MSPFieldDataType.msp_field_baseline_finish;
+                    dataType = MSPFieldDataType.BaselineFinish;
                 if (tab.Header.ToString() == "Duration")
-                    dataType = MSPFieldDataType.msp_field_duration;
+                    dataType = MSPFieldDataType.Duration;
                 if (tab.Header.ToString() == "Date")
-                    dataType = MSPFieldDataType.msp_field_date;
+                    dataType = MSPFieldDataType.Date;
                 if (tab.Header.ToString() == "Cost")
-                    dataType = MSPFieldDataType.msp_field_cost;
+                    dataType = MSPFieldDataType.Cost;
                 if (tab.Header.ToString() == "Misc")
-                    dataType = MSPFieldDataType.msp_field_unknown;
+                    dataType = MSPFieldDataType.Misc;
             }
 
             _eventAggregator.GetEvent<PassSanitizationMSPFieldType>().Publish(dataType);
@@ -454,7 +454,7 @@ namespace MibeTra.ViewModels
 
                 switch (result.Result)
                 {
-                    case SanitizationResult.NothingSelected:
+                    case SanitizationResult.Warning:
                         System.Windows.Forms.MessageBox.Show(result.Message, "BRASATEC Tools for Microsoft Project", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information);
                         break;
 
@@ -487,7 +487,7 @@ namespace MibeTra.ViewModels
                         }
                         break;
 
-                    case SanitizationResult.Failed:
+                    case SanitizationResult.Failure:
                         System.Windows.Forms.MessageBox.Show(result.Message, "BRASATEC Tools for Microsoft Project", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Stop);
                         break;
                 }
@@ -545,7 +545,7 @@ namespace MibeTra.ViewModels
             var defaultValue = string.Empty;
             if (SelectedSettingsFile != "None")
                 defaultValue = SelectedSettingsFile;
-            var input = BRASATECInputBox.Show("Save Sanitizer Settings", "Please enter a name for your sanitizer settings. To overwrite existing settings, use the same name.", defaultValue, Path.GetInvalidFileNameChars());
+            var input = SSIInputBox.Show("Save Sanitizer Settings", "Please enter a name for your sanitizer settings. To overwrite existing settings, use the same name.", defaultValue, Path.GetInvalidFileNameChars());
             if (input.OK)
             {
                 ScheduleSanitizer.SanitizerSettings.Name = input.UserInput;

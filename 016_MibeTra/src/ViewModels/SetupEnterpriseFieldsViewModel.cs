@@ -1,7 +1,6 @@
-using DataServices;
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 using Microsoft.Win32;
-using MSProjectExtensions;
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;
 using MSProjectUtilities.ProjectServer;
@@ -14,10 +13,7 @@ using CyraVik.Common.FileServices;
 using CyraVik.Common.Forms;
 using CyraVik.Common.Logging;
 using CyraVik.Common.Extensions;
-using CyraVik.Common.NetOfficeExtensions;
 using CyraVik.WPF.Extended;
-using CyraVik.WPF.Services;
-using CyraVik.WPF.VMExtensions;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -32,7 +28,7 @@ using MibeTra.Views;
 
 namespace MibeTra.ViewModels
 {
-    public class SetupEnterpriseFieldsViewModel : MSProjectViewModelBase, IDialogAware
+    public partial class SetupEnterpriseFieldsViewModel : MSProjectViewModelBase, IDialogAware
     {
         #region Properties
 
@@ -253,7 +249,7 @@ namespace MibeTra.ViewModels
             p.Add("FileDialogSettings", fileDialogSettings);
             
             //send it to the BRASATECColumnMapper
-            MibeTra.Views.ViewHelper.ShowDialogWindowOffsetCenter("DataSourceImporter", offsetPercentage:.25, p, OnDataSourceImporterClosed, hideTitle: true);
+            MibeTra.Views.ViewHelper.ShowDialogWindowOffsetCenter("DataSourceImporter", offsetPercentage:.25, p, OnDataSourceImporterClosed);
 
             // IsBusy is only set around the call to show the importer. The import itself is
             // applied in OnDataSourceImporterClosed.
@@ -449,7 +445,7 @@ namespace MibeTra.ViewModels
                     PjField field = _mspHelper.Application.FieldNameToFieldConstant2(detail.Name, ftype);
 
                     //ensure field is Enterprise Field
-                    if (field.IsFieldAnEnterpriseField())
+                    if (MSPFieldHelper.IsFieldAnEnterpriseField(field))
                     {
                         // Loaded fields always start with no department. Departments must be
                         // assigned again after each load.

@@ -11,7 +11,6 @@ using MSProjectUtilities;
 using MSProjectUtilities.MultiProject;
 
 
-using MibeTra.Views.TraceTools;
 using TalteRo.DependencyAnalysis;
 using Prism.Services.Dialogs;
 using MibeTra.Events;

@@ -5,7 +5,7 @@ using System.Windows.Controls;
 
 namespace MibeTra.Views
 {
-    public partial class BRASATECChangeImporter : CyraVik.WPF.Extended.BRASATECUserControl, ITaskPaneView
+    public partial class BRASATECChangeImporter : CyraVik.WPF.Extended.SSIUserControl, ITaskPaneView
     {
         /// <summary>
         /// Hosts the change importer pages in a Prism region.

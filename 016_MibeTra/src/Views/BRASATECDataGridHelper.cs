@@ -6,7 +6,6 @@ using System.Reflection;
 using CyraVik.WPF.Extended;
 using System.Windows;
 using System.Windows.Controls;
-using CyraVik.WPF.Extended.BRASATECDataGridNS.AttachedProperties;
 using System.Windows.Input;
 
 namespace MibeTra.Views
@@ -20,10 +19,10 @@ namespace MibeTra.Views
         /// One shared handler per grid, kept for the life of the process so the same delegate can
         /// be detached later.
         /// </summary>
-        public static Dictionary<BRASATECDataGrid, KeyEventHandler> Controls { get; set; } = new Dictionary<BRASATECDataGrid, System.Windows.Input.KeyEventHandler>();
+        public static Dictionary<SSIDataGrid, KeyEventHandler> Controls { get; set; } = new Dictionary<SSIDataGrid, System.Windows.Input.KeyEventHandler>();
         // Using a DependencyProperty as the backing store for CanUserDeleteRecords.  This enables animation, styling, binding, etc...
         public static readonly DependencyProperty CanUserDeleteRecordsProperty =
-            DependencyProperty.RegisterAttached("CanUserDeleteRecords", typeof(bool), typeof(BRASATECDataGrid), new PropertyMetadata(
+            DependencyProperty.RegisterAttached("CanUserDeleteRecords", typeof(bool), typeof(SSIDataGrid), new PropertyMetadata(
                 new PropertyChangedCallback(OnCanUserDeleteRecordsChanged)));
 
         public static bool GetCanUserDeleteRecords(DependencyObject obj) {
@@ -39,7 +38,7 @@ namespace MibeTra.Views
         /// match the new value.
         /// </summary>
         private static void OnCanUserDeleteRecordsChanged(DependencyObject d, DependencyPropertyChangedEventArgs e) {
-            BRASATECDataGrid dg = d as BRASATECDataGrid;
+            SSIDataGrid dg = d as SSIDataGrid;
             bool newValue = (bool)e.NewValue;
 
             // Reusing the stored delegate keeps the unsubscribe matched to the earlier subscribe.
@@ -56,7 +55,7 @@ namespace MibeTra.Views
         /// </summary>
         private static void Control_KeyDown(object sender, KeyEventArgs e) {
             if (e.Key != Key.Delete) return;
-            BRASATECDataGrid dg = sender as BRASATECDataGrid;
+            SSIDataGrid dg = sender as SSIDataGrid;
             object rowToDelete = dg.SelectedItem;
             if (rowToDelete == null) return;
             IEnumerable source = dg.ItemsSource;

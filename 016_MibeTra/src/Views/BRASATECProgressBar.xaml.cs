@@ -12,7 +12,7 @@ namespace MibeTra.Views
 	/// Base control that shows progress published through Prism events. Derived classes must assign
 	/// progressMessage and progressBar before any event arrives.
 	/// </summary>
-	public class BRASATECProgressBarUserControl : BRASATECUserControl
+	public class BRASATECProgressBarUserControl : SSIUserControl
 	{
 		protected BRASATECTextBlock progressMessage;
 		protected ProgressBar progressBar;

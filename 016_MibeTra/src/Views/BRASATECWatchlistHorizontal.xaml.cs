@@ -16,7 +16,7 @@ namespace MibeTra.Views
     /// <summary>
     /// Interaction logic for BRASATECWatchlistHorizontal.xaml
     /// </summary>
-    public partial class BRASATECWatchlistHorizontal : BRASATECUserControl, ITaskPaneView
+    public partial class BRASATECWatchlistHorizontal : SSIUserControl, ITaskPaneView
     {
         /// <summary>
         /// Horizontal watch list pane; the first tab is handed to the view model as the starting

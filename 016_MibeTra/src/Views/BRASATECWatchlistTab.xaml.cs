@@ -15,7 +15,7 @@ namespace MibeTra.Views
     /// <summary>
     /// Interaction logic for BRASATECWatchlistTab.xaml
     /// </summary>
-    public partial class BRASATECWatchlistTab : BRASATECUserControl
+    public partial class BRASATECWatchlistTab : SSIUserControl
     {
         /// <summary>
         /// A single watch list tab with no code-behind logic; its data comes from whatever data

@@ -16,7 +16,7 @@ namespace MibeTra.Views
     /// <summary>
     /// Interaction logic for BRASATECWatchlistVertical.xaml
     /// </summary>
-    public partial class BRASATECWatchlistVertical : BRASATECUserControl, ITaskPaneView
+    public partial class BRASATECWatchlistVertical : SSIUserControl, ITaskPaneView
     {
         /// <summary>
         /// Vertical twin of the horizontal watch list, and it sets up the first tab and data

@@ -3,7 +3,7 @@ using CyraVik.WPF.Extended;
 
 namespace MibeTra.Views
 {
-    public partial class ChangeImporterBrowsePage : BRASATECUserControl
+    public partial class ChangeImporterBrowsePage : SSIUserControl
     {
         /// <summary>
         /// Page with no code-behind logic beyond loading its markup.

@@ -4,7 +4,7 @@ using System.Windows.Controls;
 
 namespace MibeTra.Views
 {
-    public partial class ChangeImporterSingleChangePage : BRASATECUserControl
+    public partial class ChangeImporterSingleChangePage : SSIUserControl
     {
         /// <summary>
         /// Page with no code-behind logic beyond loading its markup.

@@ -6,7 +6,7 @@ using System.Windows.Controls;
 
 namespace MibeTra.Views
 {
-    public partial class ChangeImporterSummaryPage : CyraVik.WPF.Extended.BRASATECUserControl
+    public partial class ChangeImporterSummaryPage : CyraVik.WPF.Extended.SSIUserControl
     {
         /// <summary>
         /// Importer summary page that follows the shared progress events, the same way the recorder

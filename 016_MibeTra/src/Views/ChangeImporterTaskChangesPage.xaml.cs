@@ -3,7 +3,7 @@ using System.Windows.Controls;
 
 namespace MibeTra.Views
 {
-    public partial class ChangeImporterTaskChangesPage : BRASATECUserControl
+    public partial class ChangeImporterTaskChangesPage : SSIUserControl
     {
         /// <summary>
         /// Page with no code-behind logic beyond loading its markup.

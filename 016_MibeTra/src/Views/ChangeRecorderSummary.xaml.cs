@@ -7,7 +7,7 @@ using System.Windows.Controls;
 
 namespace MibeTra.Views
 {
-    public partial class ChangeRecorderSummary : BRASATECUserControl, ITaskPaneView
+    public partial class ChangeRecorderSummary : SSIUserControl, ITaskPaneView
     {
         /// <summary>
         /// Subscribes to the shared progress events so this summary shows progress reported from

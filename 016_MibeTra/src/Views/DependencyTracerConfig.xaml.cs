@@ -2,7 +2,7 @@ using CyraVik.WPF.Extended;
 
 namespace MibeTra.Views
 {
-    public partial class DependencyTracerConfig : BRASATECUserControl
+    public partial class DependencyTracerConfig : SSIUserControl
     {
         public DependencyTracerConfig()
         {

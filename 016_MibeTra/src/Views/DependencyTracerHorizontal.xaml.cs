@@ -7,7 +7,7 @@ using System.Windows.Controls;
 
 namespace MibeTra.Views
 {
-    public partial class DependencyTracerHorizontal : CyraVik.WPF.Extended.BRASATECUserControl, ITaskPaneView
+    public partial class DependencyTracerHorizontal : CyraVik.WPF.Extended.SSIUserControl, ITaskPaneView
     {
         /// <summary>
         /// Task pane for the dependency tracer. Its view model comes from the container rather than

@@ -2,7 +2,6 @@ using MibeTra.ViewModels;
 using Prism.Events;
 using Prism.Ioc;
 using CyraVik.WPF.Extended;
-using CyraVik.WPF.Extended.Forms;
 using System;
 using System.Windows;
 using System.Windows.Controls;
@@ -16,7 +15,7 @@ namespace MibeTra.Views
     /// <summary>
     /// Interaction logic for ScheduleSanitizer.xaml
     /// </summary>
-    public partial class ScheduleSanitizer : BRASATECUserControl
+    public partial class ScheduleSanitizer : SSIUserControl
     {
         private Action _emptyDelegate = delegate { };
         /// <summary>

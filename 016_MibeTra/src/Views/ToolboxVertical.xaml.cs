@@ -9,7 +9,7 @@ namespace MibeTra.Views
     /// <summary>
     /// Interaction logic for ToolboxVertical.xaml
     /// </summary>
-    public partial class ToolboxVertical : BRASATECUserControl, ITaskPaneView
+    public partial class ToolboxVertical : SSIUserControl, ITaskPaneView
     {
         /// <summary>
         /// Vertical toolbox pane; its data context comes from the container rather than from XAML.

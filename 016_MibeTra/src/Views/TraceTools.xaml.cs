@@ -5,7 +5,6 @@ using CyraVik.Common.Extensions;
 
 using CyraVik.WPF.Extended;
 
-using CyraVik.WPF.Extended.Attributes;
 using System.ComponentModel;
 using System.Windows;
 using System.Windows.Controls;
@@ -16,7 +15,7 @@ namespace MibeTra.Views
     /// <summary>
     /// Interaction logic for TraceTools.xaml
     /// </summary>
-    public partial class TraceTools : BRASATECUserControl
+    public partial class TraceTools : SSIUserControl
     {
         /// <summary>
         /// Hosts the tab control as the Prism region named "TraceTools"; views registered under

@@ -3,7 +3,6 @@ using Prism.Ioc;
 using Prism.Services.Dialogs;
 using CyraVik.Common.Extensions;
 using CyraVik.Common.Forms;
-using CyraVik.WPF.Extended.Forms;
 using System;
 using System.Linq;
 using System.Windows;

@@ -1,7 +1,6 @@
 using Prism.Commands;
 using Prism.Services.Dialogs;
 using CyraVik.Common.Forms.ViewModels;
-using CyraVik.Shared.Settings;
 using TalteRo.Settings;
 using System;
 using System.Windows.Forms;

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using Prism.Commands;
@@ -20,7 +21,7 @@ namespace MibeTra.ViewModels.BRASATECToolbox
         {
             _ea = ea;
             Title = "Add Common Dependency";
-            SelectedDependencyType = MSPTaskLinkTypeDescriptive.FinishToStart;
+            SelectedDependencyType = MSPTaskLinkTypeDescriptive.pjFinishToStart;
             SelectedIdentificationMethod = MSPIdentifier.ID;
 
             // Runs before events are hooked so the identifier choice is right when the dialog
@@ -98,7 +99,7 @@ namespace MibeTra.ViewModels.BRASATECToolbox
             if (_mspHelper.Application.ActiveProject.Subprojects.Count > 0)
             {
                 ActiveProjectHasSubprojects = true;
-                SelectedIdentificationMethod = MSPIdentifier.UniqueID;
+                SelectedIdentificationMethod = MSPIdentifier.UID;
             }
             else
             {
@@ -160,7 +161,7 @@ namespace MibeTra.ViewModels.BRASATECToolbox
                     {
                         _mspHelper.Application.OpenUndoTransaction("Added Common " + DependencyCategory.ToString() + "s");
 
-                        TalteRo.Toolbox.BRASATECToolbox.AddCommonDependency(_mspHelper.Application.ActiveSelection.Tasks, dTask, SelectedDependencyType, DependencyCategory, _ea);
+                        TalteRo.Toolbox.SSIToolbox.AddCommonDependency(_mspHelper.Application.ActiveSelection.Tasks, dTask, (PjTaskLinkType)SelectedDependencyType, DependencyCategory, _ea);
                         _mspHelper.Application.CloseUndoTransaction();
                     }
                 }
@@ -196,7 +197,7 @@ namespace MibeTra.ViewModels.BRASATECToolbox
                     // not the fifth item.
                     dTask = _mspHelper.Application.ActiveProject.Tasks[depID];
                 }
-                if (SelectedIdentificationMethod == MSPIdentifier.UniqueID)
+                if (SelectedIdentificationMethod == MSPIdentifier.UID)
                 {
                     dTask = _mspHelper.Application.ActiveProject.Tasks.UniqueID[depID];
                 } 

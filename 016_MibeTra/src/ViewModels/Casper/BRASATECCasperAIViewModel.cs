@@ -8,7 +8,6 @@ using Prism.Commands;
 using Prism.Mvvm;
 
 using CyraVik.Common.Forms.ViewModels;
-using CyraVik.WPF.Extended.ViewModels;
 
 using MibeTra.Models;
 

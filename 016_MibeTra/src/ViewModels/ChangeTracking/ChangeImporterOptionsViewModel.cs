@@ -7,7 +7,6 @@ using Prism.Services.Dialogs;
 using Prism.Events;
 using MibeTra.Models;
 using System.Collections.Generic;
-using MibeTra.Views.MSP;
 using System.ComponentModel;
 using Prism.Commands;
 using System.Linq;
@@ -93,7 +92,7 @@ namespace MibeTra.ViewModels.ChangeTracking
             Settings.ChangedTaskImportOptions.PropertyChanged -= ChangedTaskImportOptions_PropertyChanged;
             // Turning the master flag on or off sets every changed-field, dependency and
             // assignment option to the same value.
-            if (e.PropertyName == nameof(ChangedTaskImportOptions.AcceptChangedTasks))
+            if (e.PropertyName == nameof(ChangedTaskImportSettings.AcceptChangedTasks))
             {
                 Settings.ChangedTaskImportOptions.AcceptChangedFields = Settings.ChangedTaskImportOptions.AcceptChangedTasks;
                 Settings.ChangedTaskImportOptions.AcceptDependencyChanges = Settings.ChangedTaskImportOptions.AcceptChangedTasks;
@@ -107,13 +106,13 @@ namespace MibeTra.ViewModels.ChangeTracking
             }
             // Changing a group flag sets only its added, deleted and changed sub-options; the
             // master flag is left as it is.
-            if (e.PropertyName == nameof(ChangedTaskImportOptions.AcceptDependencyChanges))
+            if (e.PropertyName == nameof(ChangedTaskImportSettings.AcceptDependencyChanges))
             {
                 Settings.ChangedTaskImportOptions.AcceptAddedDependencies = Settings.ChangedTaskImportOptions.AcceptDependencyChanges;
                 Settings.ChangedTaskImportOptions.AcceptDeletedDependencies = Settings.ChangedTaskImportOptions.AcceptDependencyChanges;
                 Settings.ChangedTaskImportOptions.AcceptChangedDependencies = Settings.ChangedTaskImportOptions.AcceptDependencyChanges;
             }
-            if(e.PropertyName == nameof(ChangedTaskImportOptions.AcceptAssignmentChanges))
+            if(e.PropertyName == nameof(ChangedTaskImportSettings.AcceptAssignmentChanges))
             {
                 Settings.ChangedTaskImportOptions.AcceptAddedAssignments = Settings.ChangedTaskImportOptions.AcceptAssignmentChanges;
                 Settings.ChangedTaskImportOptions.AcceptDeletedAssignments = Settings.ChangedTaskImportOptions.AcceptAssignmentChanges;
@@ -128,7 +127,7 @@ namespace MibeTra.ViewModels.ChangeTracking
         private void AddedTaskImportOptions_PropertyChanged(object sender, PropertyChangedEventArgs e)
         {
             Settings.AddedTaskImportOptions.PropertyChanged -= AddedTaskImportOptions_PropertyChanged;
-            if (e.PropertyName == nameof(AddedTaskImportOptions.AcceptAddedTasks))
+            if (e.PropertyName == nameof(AddedTaskImportSettings.AcceptAddedTasks))
             {
                 Settings.AddedTaskImportOptions.AcceptChangedFields = Settings.AddedTaskImportOptions.AcceptAddedTasks;
                 Settings.AddedTaskImportOptions.AcceptAddedDependencies = Settings.AddedTaskImportOptions.AcceptAddedTasks;

@@ -9,9 +9,7 @@ using MibeTra.Events;
 using System.Windows;
 using System.Windows.Controls;
 using MibeTra.Models;
-using Microsoft.Practices.Unity;
 using Prism.Services.Dialogs;
-using MibeTra.Views.MSP;
 using System.ComponentModel;
 using Prism.Mvvm;
 

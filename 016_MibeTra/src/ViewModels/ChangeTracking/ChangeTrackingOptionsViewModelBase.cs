@@ -7,6 +7,7 @@ using Prism.Commands;
 using Prism.Events;
 using Prism.Services.Dialogs;
 using TalteRo.ChangeTracking;
+using TalteRo.ChangeTracking.Events;
 using MibeTra.Models;
 using MibeTra.Views;
 using MibeTra.Views.ChangeTracking;
@@ -27,7 +28,7 @@ namespace MibeTra.ViewModels.ChangeTracking
     /// An abstract base view model for viewing and editing change tracking settings.
     /// </summary>
     /// <typeparam name="T"></typeparam>
-    public abstract class ChangeTrackingOptionsViewModelBase<T> : MSProjectViewModelBase, IDialogAware where T : ChangeTrackingSettings
+    public abstract partial class ChangeTrackingOptionsViewModelBase<T> : MSProjectViewModelBase, IDialogAware where T : ChangeTrackingSettings
     {
         #region Constructors
         public ChangeTrackingOptionsViewModelBase(IMSPHelper mspHelper,
@@ -177,6 +178,8 @@ namespace MibeTra.ViewModels.ChangeTracking
         #endregion Protected Methods
 
         #region Protected Virtual Methods
+        protected abstract void SaveSpecificSettings();
+
         protected virtual void PopulateFieldsCollections()
         {
             List<IMSPField> fields = new List<IMSPField>();
@@ -246,14 +249,14 @@ namespace MibeTra.ViewModels.ChangeTracking
             SaveSpecificSettings();
 
             Settings.Save();
-            if (Settings.Mode == ChangeTrackingMode.Tracking)
+            if (Settings.Mode == ChangeTrackingMode.Record)
             {
                 // Only the event that matches the mode is published, so the listeners for the
                 // other mode are not refreshed.
                 _eventAggregator.GetEvent<ChangeRecordingSettingsSaved>().Publish();
             }
 
-            if(Settings.Mode == ChangeTrackingMode.Importing)
+            if(Settings.Mode == ChangeTrackingMode.Import)
             {
                 _eventAggregator.GetEvent<ChangeImportingSettingsSaved>().Publish();
             }

@@ -9,7 +9,7 @@ using MSProjectUtilities;
 using MSProjectUtilities.Utilities;
 using CyraVik.Common.ProgressIndication;
 using CyraVik.Common.TextServices;
-using CyraVik.WPF.Extended.SSIDataGridModels;
+using CyraVik.WPF.Extended.BRASATECDataGridModels;
 using TalteRo.ChangeTracking.Tasks;
 
 namespace MibeTra.ViewModels.ChangeTracking
@@ -86,7 +86,7 @@ namespace MibeTra.ViewModels.ChangeTracking
 
             // Flattens the tree into the flat list the data grid binds to, parents before their
             // children.
-            SSIHierarchicalItemHlper.GetAllChildren(HierarchicalChanges, ref hierarchicalItemsList);
+            BRASATECHierarchicalItemHlper.GetAllChildren(HierarchicalChanges, ref hierarchicalItemsList);
             hierarchicalItemsList.ForEach(x =>
             {
                 trackedChangeHieracrchicalItems.Add(x as TrackedChangeHierarchicalItem);
@@ -141,7 +141,7 @@ namespace MibeTra.ViewModels.ChangeTracking
             {
                 // Field-value changes are checked first, before node type, so they are labelled by
                 // field name.
-                if(change.EventType == AcceptableChangeType.FieldValue)
+                if(change.EventType == AcceptableChangeType.ChangedTaskField)
                 {
                     string name = GetSavedFieldName(mspHelper, savedTaskFieldNames, change as ChangedFieldValue<IEditablePrjTask>);
                     CreateHierarchicalItem(parentChildren, name, false,
@@ -172,7 +172,7 @@ namespace MibeTra.ViewModels.ChangeTracking
                     // parentheses.
                     var newParent = CreateHierarchicalItem(parentChildren, $"{MSPApplicationUtilities.GetSnapshotName(ta.SnapshotFields)} ({ta.ForType.DescriptionAttr()})",
                         false, ((IAcceptableTrackedChange)ta).ChangeMessage, ta);
-                    if(ta.ForType == MSPSelectionOption.Task)
+                    if(ta.ForType == MSPSelectionOption.SelectedTasks)
                     {
                         // Task snapshots are shown condensed.
                         newParent.CondenseInformation = true;
@@ -218,13 +218,13 @@ namespace MibeTra.ViewModels.ChangeTracking
             savedFieldNames.TryGetValue(changedField.WriteToField, out name);
             if(string.IsNullOrWhiteSpace(name))
             {
-                if(changedField.EventType == AcceptableChangeType.FieldValue)
+                if(changedField.EventType == AcceptableChangeType.ChangedTaskField)
                 {
                     // Task-level fields and assignment fields have separate constant enums, so the
                     // event type decides which lookup interprets WriteToField.
                     name = mspHelper.Fields.GetMSPField((Microsoft.Office.Interop.MSProject.PjField)changedField.WriteToField).FullName;
                 }
-                else if(changedField.EventType == AcceptableChangeType.AssignmentFieldValue)
+                else if(changedField.EventType == AcceptableChangeType.ChangedAssignmentField)
                 {
                     name = mspHelper.Application.AssignmentFieldConstantToFieldName((Microsoft.Office.Interop.MSProject.PjAssignmentField)changedField.WriteToField);
                 }

@@ -108,7 +108,7 @@ namespace MibeTra.ViewModels.ChangeTracking
         {
             DialogParameters parameters = new DialogParameters();
             parameters.Add("Fields", CustomFields);
-            ViewHelper.ShowDialogWindowCenter("FieldMapping", parameters, OnAddFieldMappingRecordClosed, showInTaskbar: true);
+            ViewHelper.ShowDialogWindowCenter("FieldMapping", parameters, OnAddFieldMappingRecordClosed);
         }
 
         private void OnAddFieldMappingRecordClosed(IDialogResult obj)

@@ -1,8 +1,6 @@
 using Microsoft.Office.Interop.MSProject;
 using Prism.Commands;
 using Prism.Mvvm;
-using CyraVik.Common.Framework.ViewModels;
-using TalteRo.MSPUtilities;
 using MibeTra.Models;
 using System.Threading.Tasks;
 using System.Windows.Controls;

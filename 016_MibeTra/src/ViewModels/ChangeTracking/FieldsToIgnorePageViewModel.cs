@@ -106,12 +106,12 @@ namespace MibeTra.ViewModels.ChangeTracking
                 {
                     //add custom fields
                     ignorableFields.AddRange(_mspHelper.Fields.CustomFields
-                        .Where(cf => cf.EntityType == MSPEntityType.MSP_TASK)
+                        .Where(cf => cf.EntityType == MSPEntityType.Task)
                         .Select(f => f as T).ToList());
 
                     //remove non-task fields
                     availableFields = availableFields
-                        .Where(f => MSPFieldHelper.GetFieldEntity(f) == MSPEntityType.MSP_TASK)
+                        .Where(f => MSPFieldHelper.GetFieldEntity(f) == MSPEntityType.Task)
                         .ToArray();
 
                     //remove any that have already been added
@@ -149,12 +149,12 @@ namespace MibeTra.ViewModels.ChangeTracking
                 {
                     //add custom fields
                     ignorableFields.AddRange(_mspHelper.Fields.CustomFields
-                        .Where(cf => cf.EntityType == MSPEntityType.MSP_RESOURCE)
+                        .Where(cf => cf.EntityType == MSPEntityType.Resource)
                         .Select(f => f as T).ToList());
 
                     //remove non-resource fields
                     availableFields = availableFields
-                        .Where(f => MSPFieldHelper.GetFieldEntity(f) == MSPEntityType.MSP_RESOURCE)
+                        .Where(f => MSPFieldHelper.GetFieldEntity(f) == MSPEntityType.Resource)
                         .ToArray();
 
                     //remove any that have already been added
@@ -194,8 +194,7 @@ namespace MibeTra.ViewModels.ChangeTracking
             // once through this command.
             dialogParameters.Add("Fields", availFields);
             
-            ViewHelper.ShowDialogWindowCenter("IgnorableFieldSelection", dialogParameters, OnIgnorableFieldSelectionClosed,
-                parentCentering: true);
+            ViewHelper.ShowDialogWindowCenter("IgnorableFieldSelection", dialogParameters, OnIgnorableFieldSelectionClosed);
         }
 
         /// <summary>

@@ -113,13 +113,13 @@ namespace MibeTra.ViewModels.ChangeTracking
 
                 switch (CurrentMismatchedResource.MismatchReason)
                 {
-                    case MismatchedResourceReason.RecordedIDNotFound:
+                    case MismatchedResourceReason.NoResourceWithTheSameTrackingUID:
                         CurrentConflictMessage = $"No resources in this project had the Tracking Unique ID \"{CurrentMismatchedResource.RecordedResourceTrackingUID}\" but other resource(s) were found that have the same name \"{CurrentMismatchedResource.RecordedResourceName}\".";
                         break;
-                    case MismatchedResourceReason.RecordedNameNotFound:
+                    case MismatchedResourceReason.NoResourcesWithTheSameName:
                         CurrentConflictMessage = $"No resources in this project had the name \"{CurrentMismatchedResource.RecordedResourceName}\".";
                         break;
-                    case MismatchedResourceReason.DuplicateResourceNamesFound:
+                    case MismatchedResourceReason.MultipleResourcesWithTheSameName:
                         CurrentConflictMessage = $"Multiple resources in this project have the same name \"{CurrentMismatchedResource.RecordedResourceName}\".";
                         break;
                 }

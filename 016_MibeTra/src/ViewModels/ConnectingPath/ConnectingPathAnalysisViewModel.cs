@@ -12,9 +12,7 @@ using System.Runtime.InteropServices;
 using System.Threading.Tasks;
 using System.Windows;
 using TalteRo.DependencyAnalysis;
-using static TalteRo.DependencyAnalysis.DependencyPath;
 using TalteRo;
-using TalteRo.Models;
 using CyraVik.Common.ProgressIndication;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities.Fields;
@@ -25,9 +23,7 @@ using System.Windows.Forms;
 using TalteRo.DependencyAnalysis.ConnectingPath;
 using CyraVik.Common.Logging;
 using CyraVik.Common.Forms.Views;
-using TalteRo.Models.Task;
 using MibeTra.Models;
-using TalteRo.UI.Windows;
 using CyraVik.Common.Extensions;
 
 #endregion

@@ -12,18 +12,14 @@ using CyraVik.Common.Forms;
 using CyraVik.Common.ProgressIndication;
 using MibeTra.Models;
 using Application = Microsoft.Office.Interop.MSProject.Application;
-using LogicLink = Microsoft.Office.Interop.MSProject.LogicLink;
 using Microsoft.Office.Interop.Excel;
 using OfficeOpenXml;
 using OfficeOpenXml.Style;
-using CyraVik.Common.Framework;
-using CyraVik.Common.FileServices.Framework;
 using CyraVik.Common.Logging;
 using System.IO;
 using TalteRo.DependencyAnalysis;
 using CyraVik.Common.Extensions;
 using MSProject = Microsoft.Office.Interop.MSProject;
-using MSPExtensions = TalteRo.Extensions.MSProjectExtensions;
 using Task = Microsoft.Office.Interop.MSProject.Task;
 
 namespace MibeTra.ViewModels.DependencyAnalysis
@@ -32,6 +28,9 @@ namespace MibeTra.ViewModels.DependencyAnalysis
         where TModel : DependencyPathTaskModel
     {
         #region Command Props
+        protected abstract void ExecuteRecalculateDependencyPathCommand();
+        protected abstract void ExecuteShowDependencyPathCommand();
+        protected abstract void ExecuteExportDependencyPathToExcelCommand();
         /// <summary>
         /// Every command here observes IsBusy, so all of them are disabled while an analysis is
         /// running.

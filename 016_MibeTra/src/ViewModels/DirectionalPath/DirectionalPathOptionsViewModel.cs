@@ -114,7 +114,7 @@ namespace MibeTra.ViewModels.DirectionalPath
         {
             // Ignore options only make sense beyond plain task links; turning them off also clears
             // the related settings in DirectionalPathOptionsViewModel_PropertyChanged.
-            if (PathSettings.DependencyRange == PathDependencyRange.TaskLinks)
+            if (PathSettings.DependencyRange == PathDependencyRange.AllDependencies)
             {
                 EnableIgnoreOptions = false;
                 return;

@@ -12,7 +12,6 @@ using TalteRo.DependencyAnalysis.DirectionalPath;
 using CyraVik.Common.Extensions;
 using CyraVik.Common.Forms;
 using CyraVik.Common.Logging;
-using CyraVik.WPF.Extended.Extensions;
 using MibeTra.ViewModels.DependencyAnalysis;
 using Application = Microsoft.Office.Interop.MSProject.Application;
 using MSProject = Microsoft.Office.Interop.MSProject;
@@ -79,13 +78,13 @@ namespace MibeTra.ViewModels.DirectionalPath
             // Any direction value outside these three cases leaves the previous icon in place.
             switch (_pathSettings.PathDirection)
             {
-                case DirectionalPathDirection.UpstreamPath:
+                case DirectionalPathDirection.Predecessors:
                     AnalyzeButtonIconName = "LongArrowLeft";
                     break;
-                case DirectionalPathDirection.DownstreamPath:
+                case DirectionalPathDirection.Successors:
                     AnalyzeButtonIconName = "LongArrowRight";
                     break;
-                case DirectionalPathDirection.RightAndLeftPaths:
+                case DirectionalPathDirection.Both:
                     AnalyzeButtonIconName = "ArrowsH";
                     break;
             }

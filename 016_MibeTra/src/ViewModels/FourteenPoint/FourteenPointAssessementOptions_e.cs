@@ -1,9 +1,7 @@
-using CyraVik.Common.Framework;
 using MibeTra.Models;
 using MibeTra.ViewModels.MultiProject;
 using System.Windows.Forms;
 using Newtonsoft.Json;
-using CyraVik.WPF.Extended.Components;
 using MSProjectUtilities;
 
 namespace MibeTra.ViewModels.FourteenPoint

@@ -1,6 +1,4 @@
 using Prism.Commands;
-using CyraVik.Common.Framework.ViewModels;
-using CyraVik.WPF.Extended.Components;
 using MibeTra.Models;
 using System.Collections.Specialized;
 using System.Windows;

@@ -12,7 +12,6 @@ using Prism.Events;
 using Prism.Services.Dialogs;
 using CyraVik.Common;
 using CyraVik.Common.Forms.ViewModels;
-using CyraVik.Common.Framework.Events;
 using CyraVik.Common.ProgressIndication;
 using TalteRo.MultiProject.Models;
 using TalteRo.MultiProject.Tools;
@@ -153,7 +152,7 @@ namespace MibeTra.ViewModels.MultiProject
 			var startFinishFields = Enum.GetValues(typeof(StartFinishFields)).Cast<StartFinishFields>().ToList();
 			// Baseline fields, CustomField and None are left out of the list of targets offered
 			// for copying dates.
-			StartFinishFields.AddRange(startFinishFields.Where(f => f != MSProjectUtilities.StartFinishFields.CustomField && f != MSProjectUtilities.StartFinishFields.None && f.ToString().Contains("Baseline") == false));
+			StartFinishFields.AddRange(startFinishFields.Where(f => f.ToString().Contains("Baseline") == false));
 
 			List<IMSPField> numberFields = _mspHelper.Fields.GetMSPFields(MSPFieldDataType.Number, PjFieldType.pjTask);
 			NumberFields.AddRange(numberFields);
@@ -317,7 +316,7 @@ namespace MibeTra.ViewModels.MultiProject
 				return;
 			}
 
-			if (SubprojectDistributor.DistributeSettings.CopyStartFinishDates && SubprojectDistributor.DistributeSettings.SelectedStartFinishField == MSProjectUtilities.StartFinishFields.None)
+			if (SubprojectDistributor.DistributeSettings.CopyStartFinishDates && !Enum.IsDefined(typeof(StartFinishFields), SubprojectDistributor.DistributeSettings.SelectedStartFinishField))
 			{
 				System.Windows.Forms.MessageBox.Show("Please select a Start/Finish field to copy dates into.", "BRASATEC Tools", MessageBoxButtons.OK, MessageBoxIcon.Error);
 				return;

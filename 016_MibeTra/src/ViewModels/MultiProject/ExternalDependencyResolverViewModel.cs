@@ -1,4 +1,4 @@
-using EnumMarkupExtention;
+using CyraVik.Common.TextServices;
 using EnumsNET;
 using MSProjectUtilities;
 using Prism.Commands;
@@ -7,8 +7,6 @@ using Prism.Mvvm;
 using CyraVik.Common.Extensions;
 using CyraVik.Common.Forms;
 using CyraVik.WPF.Extended;
-using TalteRo.CrossProjectDependencyMatrix;
-using TalteRo.MSPUtilities;
 using MibeTra.Models;
 using System.Collections.Concurrent;
 using System.ComponentModel;

@@ -1,6 +1,5 @@
 using FontAwesome.WPF;
 using Microsoft.WindowsAPICodePack.Dialogs;
-using Microsoft.WindowsAPICodePack.Shell;
 using MSProjectUtilities;
 using MSProjectUtilities.ProjectServer;
 using Prism.Commands;
@@ -11,15 +10,10 @@ using Prism.Services.Dialogs;
 using CyraVik.Common;
 using CyraVik.Common.FileServices;
 using CyraVik.Common.Forms.Utilities;
-using CyraVik.Common.Framework.Services.Interfaces;
 using CyraVik.Common.TextServices;
 using CyraVik.WPF.Extended.BRASATECListViewNS.Models;
-using TalteRo.ModelHelpers.Extensions;
-using TalteRo.MultiProject.Extensions;
 using TalteRo.MultiProject.Models;
 using TalteRo.MultiProject.Tools;
-using MibeTra.Commands;
-using MibeTra.ViewModels.SetupWorkspace;
 using MibeTra.Views;
 using System;
 using System.Collections.Generic;
@@ -104,7 +98,7 @@ namespace MibeTra.ViewModels.MultiProject
 
             // NA, Default and every Baseline field are excluded, so only fields the user may write
             // subproject dates into are offered.
-            this.StartFinishFields.AddRange(fields.Where(f => f != MSProjectUtilities.StartFinishFields.NA && f != MSProjectUtilities.StartFinishFields.Default && !f.ToString().Contains("Baseline")));
+            this.StartFinishFields.AddRange(fields.Where(f => !f.ToString().Contains("Baseline")));
         }
 
         private void IntegrateProjectsViewModel_PropertyChanged(object sender, PropertyChangedEventArgs e)
@@ -252,7 +246,7 @@ namespace MibeTra.ViewModels.MultiProject
                 {
                     // If the input box is cancelled the URL stays empty and is still passed to
                     // LoadRealPWAFiles.
-                    var result = BRASATECInputBox.Show("Server URL", "Please enter your PWA server URL");
+                    var result = SSIInputBox.Show("Server URL", "Please enter your PWA server URL");
 
                     if (result.OK)
                         serverURL = result.UserInput;
@@ -424,7 +418,7 @@ namespace MibeTra.ViewModels.MultiProject
             // Default is left out of the field picker by PopulateFields, so while it is still
             // selected the user has not chosen a target field; copying dates without one is
             // refused.
-            if (SubprojectIntegrator.IntegrateSettings.CopySubprojectDates && SubprojectIntegrator.IntegrateSettings.SelectedStartFinishField == MSProjectUtilities.StartFinishFields.Default)
+            if (SubprojectIntegrator.IntegrateSettings.CopySubprojectDates && !Enum.IsDefined(typeof(StartFinishFields), SubprojectIntegrator.IntegrateSettings.SelectedStartFinishField))
             {
                 System.Windows.Forms.MessageBox.Show("Please select a Start/Finish field to copy the subproject dates from.", "BRASATEC Tools", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning);
 

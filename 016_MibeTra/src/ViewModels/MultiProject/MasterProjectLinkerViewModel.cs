@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.Fields;
@@ -256,9 +257,9 @@ namespace MibeTra.ViewModels.MultiProject
                             // The recalculation offer appears only when the project was in manual
                             // calculation before the optimizer ran. Under automatic calculation
                             // the results appear without it.
-                            if (_mspHelper.Optimizer.OriginalCalculationState == MSPCalculationOption.Manual &&
+                            if (_mspHelper.Optimizer.OriginalCalculationState == PjCalculation.pjManual &&
                                 MessageBox.Show("You must calculate this project to see the results of the handoff links made. Would you like to calculate the project now?",
-                                    "BRASATEC Tools", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
+                                    "BRASATEC Tools", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
                             {
                                 IsCalculating = true;
                                 // Pause briefly after raising IsCalculating before the blocking
@@ -275,7 +276,7 @@ namespace MibeTra.ViewModels.MultiProject
                         }
 
                         if (MessageBox.Show($"{msg} Would you like to export the Link Log to Excel?",
-                               "BRASATEC Tools", MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk) == DialogResult.Yes)
+                               "BRASATEC Tools", MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk) == System.Windows.Forms.DialogResult.Yes)
                         {
                             // The name is built from year, month, day and minute with no zero
                             // padding. A minute value of 7 appends " 7", and exports within the

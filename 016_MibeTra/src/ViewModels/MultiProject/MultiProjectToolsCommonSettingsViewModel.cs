@@ -10,7 +10,6 @@ using Prism.Commands;
 using Prism.Events;
 using Prism.Mvvm;
 using Prism.Services.Dialogs;
-using CyraVik.Common.Extensions.System.Collections.ObjectModel;
 using TalteRo.MultiProject;
 
 namespace MibeTra.ViewModels.MultiProject
@@ -119,7 +118,7 @@ namespace MibeTra.ViewModels.MultiProject
             // Custom fields are refreshed before listing so renamed or newly defined task fields
             // appear in the choices.
             _mspHelper.Fields.RefreshCustomFields();
-            fields = _mspHelper.Fields.GetMSPFields(MSPFieldDataType.mspText, PjFieldType.pjTask);
+            fields = _mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text, PjFieldType.pjTask);
             // The collection starts empty and is filled only here, once per instance, so the lists
             // are not duplicated.
             TextFields.AddRange(fields);
@@ -127,7 +126,7 @@ namespace MibeTra.ViewModels.MultiProject
             // the task text fields. Save then dereferences it, so a user must pick a field first.
             SelectedGRCodeField = TextFields.Where(f => f.FieldConstant == _multiProjectBaseOptions.HandoffCodeField).FirstOrDefault();
 
-            fields = _mspHelper.Fields.GetMSPFields(MSPFieldDataType.mspFlag, PjFieldType.pjTask);
+            fields = _mspHelper.Fields.GetMSPFields(MSPFieldDataType.Flag, PjFieldType.pjTask);
 
             FlagFields.AddRange(fields);
             // Giver and receiver are matched independently, so both may resolve to the same flag

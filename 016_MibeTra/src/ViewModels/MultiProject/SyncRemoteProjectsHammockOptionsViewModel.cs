@@ -100,7 +100,7 @@ namespace MibeTra.ViewModels.MultiProject
 
         private void PopulateFields()
         {
-            TextFields = new ObservableCollection<IMSPField>(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.mspText,
+            TextFields = new ObservableCollection<IMSPField>(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text,
                 PjFieldType.pjTask));
             SelectedSummarizationCodeField = TextFields.Where(f => f.FieldConstant == Syncer.SummarizationOptions.CodeField).FirstOrDefault();
         }

@@ -262,17 +262,17 @@ namespace MibeTra.ViewModels.MultiProject
             // Custom fields are refreshed first, so the lists reflect fields added or renamed
             // since the last read.
             _mspHelper.Fields.RefreshCustomFields();
-            existingFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.MSP_StartDate, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask));
-            existingFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.MSP_FinishDate, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask));
-            existingFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.MSP_Date, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask));
-            existingFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.MSP_Text, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask));
-            existingFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.MSP_YesNo, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask));
+            existingFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Start, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask));
+            existingFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Finish, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask));
+            existingFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Date, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask));
+            existingFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Text, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask));
+            existingFields.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Flag, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask));
             
             //Populate Giver-Giver Fields
             GiverToGiverFields.Add(_mspHelper.Fields.GetMSPField(Microsoft.Office.Interop.MSProject.PjField.pjTaskDeadline));
             // Giver-to-giver choices are Deadline followed by custom finish and date fields.
             // Custom start fields are left out of this list.
-            GiverToGiverFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.MSP_FinishDate || f.DataType == MSPFieldDataType.MSP_Date));
+            GiverToGiverFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.Finish || f.DataType == MSPFieldDataType.Date));
 
             SelectedPostGiverToGiverField = GiverToGiverFields.Where(f => f.FieldConstant == SubprojectSyncer.HandoffOptions.PostingOptions.GiverToGiverDateField).FirstOrDefault();
             SelectedGetGiverToGiverField = GiverToGiverFields.Where(f => f.FieldConstant == SubprojectSyncer.HandoffOptions.GettingOptions.GiverToGiverDateField).FirstOrDefault();
@@ -283,10 +283,10 @@ namespace MibeTra.ViewModels.MultiProject
             // The order is Start, custom start fields, Finish, custom finish fields, then custom
             // date fields. Built-in Start and Finish each head the group of custom fields of the
             // same kind.
-            StartFinishDateFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.MSP_StartDate));
+            StartFinishDateFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.Start));
             StartFinishDateFields.Add(_mspHelper.Fields.GetMSPField(Microsoft.Office.Interop.MSProject.PjField.pjTaskFinish));
-            StartFinishDateFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.MSP_FinishDate));
-            StartFinishDateFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.MSP_Date));
+            StartFinishDateFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.Finish));
+            StartFinishDateFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.Date));
 
             // The four giver/receiver selections share one list, so they can all point at the same
             // field.
@@ -296,14 +296,14 @@ namespace MibeTra.ViewModels.MultiProject
             SelectedGetReceiverToReceiverField = StartFinishDateFields.Where(f => f.FieldConstant == SubprojectSyncer.HandoffOptions.GettingOptions.ReceiverToReceiverDateField).FirstOrDefault();
 
             //Populate text fields
-            TextFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.MSP_Text));
+            TextFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.Text));
 
             // The handoff code and the sync log both draw from the same text field list, so
             // nothing here keeps them from being set to the same field.
             SelectedGiverReceiverCodeField = TextFields.Where(f => f.FieldConstant == SubprojectSyncer.HandoffOptions.IdentificationOptions.HandoffCodeField).FirstOrDefault();
             SelectedLogField = TextFields.Where(f => f.FieldConstant == SubprojectSyncer.HandoffOptions.SyncLogField).FirstOrDefault();
 
-            FlagFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.MSP_YesNo));
+            FlagFields.AddRange(existingFields.Where(f => f.DataType == MSPFieldDataType.Flag));
 
             // The giver and receiver flags share the flag list, so they too can be set to the same
             // field.

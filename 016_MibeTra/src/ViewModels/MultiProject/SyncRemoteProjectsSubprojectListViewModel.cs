@@ -244,7 +244,7 @@ namespace MibeTra.ViewModels.MultiProject
 					// omitted.
 					var logName = $"Subproject Sync Log POST_{DateTime.Now.Year}-{DateTime.Now.Month}-{DateTime.Now.Day} {DateTime.Now.Minute}";
 
-					ExportDataToExcel(this, logName, BuildExportDictionary(syncResult));
+					ExportDataToExcel(BuildExportDictionary(syncResult), logName);
 				}
 			}
 		}
@@ -377,7 +377,7 @@ namespace MibeTra.ViewModels.MultiProject
 					// runs in the same minute of the same day get the same name.
 					var logName = $"Subproject Sync Log GET_{DateTime.Now.Year}-{DateTime.Now.Month}-{DateTime.Now.Day} {DateTime.Now.Minute}";
 
-					ExportDataToExcel(this, logName, BuildExportDictionary(syncResult));
+					ExportDataToExcel(BuildExportDictionary(syncResult), logName);
 				}
 			}
 		}
@@ -524,8 +524,8 @@ namespace MibeTra.ViewModels.MultiProject
 				{
 					optionChosen = true;
 
-					fieldsCanWrite &= CheckFieldCanWrite(activeProject, Syncer.SummarizationOptions.PostSummaryCustomDatesTo.GetStartField());
-					fieldsCanWrite &= CheckFieldCanWrite(activeProject, Syncer.SummarizationOptions.PostSummaryCustomDatesTo.GetFinishField());
+					fieldsCanWrite &= CheckFieldCanWrite(activeProject, MSPFieldHelper.GetStartField(Syncer.SummarizationOptions.PostSummaryCustomDatesTo));
+					fieldsCanWrite &= CheckFieldCanWrite(activeProject, MSPFieldHelper.GetFinishField(Syncer.SummarizationOptions.PostSummaryCustomDatesTo));
 				}
 
 				//Summary --> Summary (Actuals)
@@ -533,8 +533,8 @@ namespace MibeTra.ViewModels.MultiProject
 				{
 					optionChosen = true;
 
-					fieldsCanWrite &= CheckFieldCanWrite(activeProject, Syncer.SummarizationOptions.PostSummaryActualDatesTo.GetStartField());
-					fieldsCanWrite &= CheckFieldCanWrite(activeProject, Syncer.SummarizationOptions.PostSummaryActualDatesTo.GetFinishField());
+					fieldsCanWrite &= CheckFieldCanWrite(activeProject, MSPFieldHelper.GetStartField(Syncer.SummarizationOptions.PostSummaryActualDatesTo));
+					fieldsCanWrite &= CheckFieldCanWrite(activeProject, MSPFieldHelper.GetFinishField(Syncer.SummarizationOptions.PostSummaryActualDatesTo));
 				}
 
 				//Summary --> Summary (Baseline)
@@ -542,8 +542,8 @@ namespace MibeTra.ViewModels.MultiProject
 				{
 					optionChosen = true;
 
-					fieldsCanWrite &= CheckFieldCanWrite(activeProject, Syncer.SummarizationOptions.PostSummaryBaselineDatesTo.GetStartField());
-					fieldsCanWrite &= CheckFieldCanWrite(activeProject, Syncer.SummarizationOptions.PostSummaryBaselineDatesTo.GetFinishField());
+					fieldsCanWrite &= CheckFieldCanWrite(activeProject, MSPFieldHelper.GetStartField(Syncer.SummarizationOptions.PostSummaryBaselineDatesTo));
+					fieldsCanWrite &= CheckFieldCanWrite(activeProject, MSPFieldHelper.GetFinishField(Syncer.SummarizationOptions.PostSummaryBaselineDatesTo));
 				}
 			}
 

@@ -1,3 +1,4 @@
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 using Microsoft.WindowsAPICodePack.Dialogs;
 using MSProjectUtilities;
@@ -19,7 +20,6 @@ using CyraVik.Common.Forms.ViewModels;
 using CyraVik.Common.ProgressIndication;
 using CyraVik.WPF.Extended;
 using TalteRo.RiskAssessments;
-using MibeTra.Models.Commands;
 using MibeTra.Views;
 using System;
 using System.Collections.Generic;
@@ -453,8 +453,8 @@ namespace MibeTra.ViewModels.ScheduleRisk
             _pk = pk;
             _ea = ea;
 
-            _sraExportsDir = new DirectoryInfo(Path.Combine(_brasatecApp.BRASATECUserAppDataDirectory, "Exports", "SRA Results"));
-            _riskFactorsConfigsDir = new DirectoryInfo(Path.Combine(_brasatecApp.BRASATECUserAppDataDirectory, "Settings", "Risk Factor Configurations"));
+            _sraExportsDir = new DirectoryInfo(Path.Combine(_brasatecApp.SSIUserAppDataDirectory, "Exports", "SRA Results"));
+            _riskFactorsConfigsDir = new DirectoryInfo(Path.Combine(_brasatecApp.SSIUserAppDataDirectory, "Settings", "Risk Factor Configurations"));
 
             #region Observing Properties for DelegateCommands
             OpenDistributionModeMapDialog.ObservesProperty(() => IsBusy);
@@ -855,7 +855,7 @@ namespace MibeTra.ViewModels.ScheduleRisk
                 leftAxisMax = 100;
                 interval = 10;
             }
-            var yLeftAxis = BRASATECAxisDefinition.CreateYLeftAxisFromData(barsSeries, 0, leftAxisMax, step: interval);
+            var yLeftAxis = BRASATECAxisDefinition.CreateYLeftAxisFromData(barsSeries, 0, leftAxisMax, interval);
             var yRightAxis = BRASATECAxisDefinition.CreateYRightAxisFromData(lineSeries, 0, 100, 10);
 
             SRAGraphData = BRASATECChartDataSource.NewFromAxesDefinitions(xAxis, yLeftAxis, yRightAxis);
@@ -976,7 +976,7 @@ namespace MibeTra.ViewModels.ScheduleRisk
             {
                 defaultFileName = _mostRecentlyAppliedRiskFactorConfig.Name;
             }
-            var input = BRASATECInputBox.Show("Save Risk Factor Configuration", "Enter a name for this risk factor configuration",
+            var input = SSIInputBox.Show("Save Risk Factor Configuration", "Enter a name for this risk factor configuration",
                 defaultFileName, Path.GetInvalidPathChars(), false);
             if (!input.OK)
             {
@@ -1184,7 +1184,7 @@ namespace MibeTra.ViewModels.ScheduleRisk
             }
             IsBusy = true;
             _mspHelper.Optimizer.OptimizeStart();
-            var taskArray = MSPTaskUtilities.GetTaskArray(_mspHelper.Application.ActiveProject, ScheduleRiskTool.Settings.RiskFactorCalulationOption);
+            var taskArray = MSPTaskUtilities.GetTaskArray(_mspHelper.Application.ActiveProject, (OperationOption)ScheduleRiskTool.Settings.RiskFactorCalulationOption);
             try
             {
                 foreach (var task in taskArray)
@@ -1471,7 +1471,7 @@ namespace MibeTra.ViewModels.ScheduleRisk
                 PointGeometry = DefaultGeometries.Square
             };
 
-            var yAxis = BRASATECAxisDefinition.CreateTornadoChartYAxis(taskNames.ToArray());
+            var yAxis = BRASATECAxisDefinition.CreateTornadoChartYAxis(taskNames.ToArray(), string.Empty);
             var xAxis = BRASATECAxisDefinition.CreateTornadoChartXAxis(oppSeries, xMax);
             xAxis.Title = "";
             // Tick labels drop the sign so both sides read as positive days.
@@ -1600,6 +1600,21 @@ namespace MibeTra.ViewModels.ScheduleRisk
             return !IsBusy;
         }
         #endregion
+        /// <summary>
+        /// Loads the active project's fields and follows window switches while the tool is open.
+        /// </summary>
+        public void OnDialogOpened(IDialogParameters parameters)
+        {
+            ((_EProjectApp2_Event)_mspHelper.Application).WindowActivate += BRASATECScheduleRiskToolViewModel_WindowActivate;
+            BRASATECScheduleRiskToolViewModel_WindowActivate(_mspHelper.Application.ActiveWindow);
+        }
+
+        public void OnDialogClosed()
+        {
+            ((_EProjectApp2_Event)_mspHelper.Application).WindowActivate -= BRASATECScheduleRiskToolViewModel_WindowActivate;
+            PropertyChanged -= BRASATECScheduleRiskToolViewModel_PropertyChanged;
+        }
+
         public bool CanCloseDialog()
         {
             return true;

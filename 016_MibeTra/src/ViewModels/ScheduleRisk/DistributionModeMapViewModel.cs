@@ -87,26 +87,26 @@ namespace MibeTra.ViewModels.ScheduleRisk
                 // order used for the defaults.
                 DistributionModeMaps.Add(new DistributionModeMap
                 {
-                    Key = DMT.Elementary,
-                    Value = dModeMap[DMT.Elementary]
+                    Key = DMT.Triangular,
+                    Value = dModeMap[DMT.Triangular]
                 });
 
                 DistributionModeMaps.Add(new DistributionModeMap
                 {
-                    Key = DMT.Hard,
-                    Value = dModeMap[DMT.Hard]
+                    Key = DMT.BetaPERT,
+                    Value = dModeMap[DMT.BetaPERT]
                 });
 
                 DistributionModeMaps.Add(new DistributionModeMap
                 {
-                    Key = DMT.Soft,
-                    Value = dModeMap[DMT.Soft]
+                    Key = DMT.Normal,
+                    Value = dModeMap[DMT.Normal]
                 });
 
                 DistributionModeMaps.Add(new DistributionModeMap
                 {
-                    Key = DMT.Discrete,
-                    Value = dModeMap[DMT.Discrete]
+                    Key = DMT.Uniform,
+                    Value = dModeMap[DMT.Uniform]
                 });
 
                 // Returning here stops the defaults from replacing the caller's values.
@@ -125,10 +125,10 @@ namespace MibeTra.ViewModels.ScheduleRisk
         {
             DistributionModeMaps = new ObservableCollection<DistributionModeMap>
             {
-                DistributionModeMap.Create(DMT.Elementary),
-                DistributionModeMap.Create(DMT.Hard),
-                DistributionModeMap.Create(DMT.Soft),
-                DistributionModeMap.Create(DMT.Discrete)
+                DistributionModeMap.Create(DMT.Triangular),
+                DistributionModeMap.Create(DMT.BetaPERT),
+                DistributionModeMap.Create(DMT.Normal),
+                DistributionModeMap.Create(DMT.Uniform)
             };
         }
     } 

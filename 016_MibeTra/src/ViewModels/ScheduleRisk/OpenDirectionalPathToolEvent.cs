@@ -1,5 +1,4 @@
 using Prism.Events;
-using TalteRo.ProjDirectionalPathDefinitions;
 
 namespace MibeTra.ViewModels.ScheduleRisk
 {

@@ -1,20 +1,15 @@
 using Prism.Commands;
-using CyraVik.Common.Framework;
 using MibeTra.Models;
 using MibeTra.ViewModels.FourteenPoint;
 using MibeTra.ViewModels.MultiProject;
 using System.Windows.Forms;
 using Newtonsoft.Json;
-using CyraVik.WPF.Extended.Components;
-using TalteRo.MSPUtilities;
 using CyraVik.Common.Extensions;
 using System.Windows;
 using System.Windows.Forms.Integration;
 using MSProjectUtilities;
 using OfficeOpenXml;
 using CyraVik.Common.FileServices;
-using LiveCharts;
-using LiveCharts.Wpf;
 using CyraVik.WPF.Extended;
 
 namespace MibeTra.ViewModels.ScheduleRisk

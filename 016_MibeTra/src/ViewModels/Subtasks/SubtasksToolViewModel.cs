@@ -1,4 +1,5 @@
 #region Usings
+using Exception = System.Exception;
 using Microsoft.Office.Interop.MSProject;
 
 using MSProjectUtilities;
@@ -22,7 +23,7 @@ namespace MibeTra.ViewModels.Subtasks {
     /// Task-pane view model showing the selected task, its subtasks and their count; it reloads on
     /// selection change and refreshes the shown task on project change.
     /// </summary>
-    public class SubtasksToolViewModel : MSPExcelExportingViewModel, ITaskPaneViewModel, IDisposable {
+    public partial class SubtasksToolViewModel : MSPExcelExportingViewModel, ITaskPaneViewModel, IDisposable {
         #region Events
         public event EventHandler CloseRequested;
         #endregion
@@ -37,15 +38,15 @@ namespace MibeTra.ViewModels.Subtasks {
             set { SetProperty(ref _activelySelectedTaskOC, value); }
         }
         /// <summary>
-        /// This will ALWAYS contain 0 or more BRASATECSubtask objects
+        /// This will ALWAYS contain 0 or more SSISubtask objects
         /// </summary>
-        ObservableCollection<BRASATECSubtask> _activelySelectedTaskSubtasks;
-        public ObservableCollection<BRASATECSubtask> ActivelySelectedTaskSubtasks {
+        ObservableCollection<SSISubtask> _activelySelectedTaskSubtasks;
+        public ObservableCollection<SSISubtask> ActivelySelectedTaskSubtasks {
             get { return _activelySelectedTaskSubtasks; }
             set { SetProperty(ref _activelySelectedTaskSubtasks, value); }
         }
-        BRASATECSubtask _selectedSubtask;
-        public BRASATECSubtask SelectedSubtask {
+        SSISubtask _selectedSubtask;
+        public SSISubtask SelectedSubtask {
             get { return _selectedSubtask; }
             set { SetProperty(ref _selectedSubtask, value); }
         }
@@ -67,7 +68,7 @@ namespace MibeTra.ViewModels.Subtasks {
         /// <param name="xlHelper">An instance of <see cref="ISSIExcelHelper"/></param>
         public SubtasksToolViewModel(IMSPHelper mspHelper, ISSIExcelHelper xlHelper, IEventAggregator ea) : base(mspHelper, xlHelper) {
             _activelySelectedTaskOC = new ObservableCollection<SelectedSubtasksToolTask>();
-            _activelySelectedTaskSubtasks = new ObservableCollection<BRASATECSubtask>();
+            _activelySelectedTaskSubtasks = new ObservableCollection<SSISubtask>();
             _ea = ea;
         }
         #endregion

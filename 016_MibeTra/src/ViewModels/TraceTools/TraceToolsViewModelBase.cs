@@ -93,7 +93,7 @@ namespace MibeTra.ViewModels.TraceTools
                 _eventAggregator.GetEvent<Models.MultiPathEvent>().Publish(result.TracePaths);
                 if (!DisableAutoNav)
                 {
-                    _regionManager.RequestNavigate("TraceTools", nameof(Views.TraceTools.MultiPath));
+                    _regionManager.RequestNavigate("TraceTools", nameof(Views.MultiPath));
                 }
             }
             else

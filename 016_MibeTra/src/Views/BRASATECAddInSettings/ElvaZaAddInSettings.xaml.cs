@@ -13,7 +13,7 @@ namespace MibeTra.Views.BRASATECAddInSettings
     /// <summary>
     /// Interaction logic for ElvaZaAddInSettings.xaml
     /// </summary>
-    public partial class ElvaZaAddInSettings : BRASATECUserControl
+    public partial class ElvaZaAddInSettings : SSIUserControl
     {
         /// <summary>
         /// The settings view only loads its XAML. Any data context it uses has to come from its

@@ -7,7 +7,7 @@ namespace MibeTra.Views.ChangeTracking
     /// <summary>
     /// Interaction logic for ChangeImporterOptions.xaml
     /// </summary>
-    public partial class ChangeImporterOptions : BRASATECUserControl
+    public partial class ChangeImporterOptions : SSIUserControl
     {
         /// <summary>
         /// Code-behind only loads the XAML, which declares the save and accept buttons.

@@ -7,7 +7,7 @@ namespace MibeTra.Views.ChangeTracking
     /// <summary>
     /// Interaction logic for ChangeRecorderOptions.xaml
     /// </summary>
-    public partial class ChangeRecorderOptions : BRASATECUserControl
+    public partial class ChangeRecorderOptions : SSIUserControl
     {
         /// <summary>
         /// Code-behind only loads the XAML, which declares the save and accept buttons.

@@ -7,7 +7,7 @@ namespace MibeTra.Views.ChangeTracking
     /// <summary>
     /// Interaction logic for FieldMappingPage.xaml
     /// </summary>
-    public partial class FieldMappingPage : BRASATECUserControl
+    public partial class FieldMappingPage : SSIUserControl
     {
         /// <summary>
         /// Code-behind only loads the XAML; the layout is an empty grid.

@@ -9,7 +9,7 @@ namespace MibeTra.Views.ChangeTracking
     /// <summary>
     /// Interaction logic for FieldsToIgnorePage.xaml
     /// </summary>
-    public partial class FieldsToIgnorePage : CyraVik.WPF.Extended.BRASATECUserControl
+    public partial class FieldsToIgnorePage : CyraVik.WPF.Extended.SSIUserControl
     {
         public FieldsToIgnorePage()
         {

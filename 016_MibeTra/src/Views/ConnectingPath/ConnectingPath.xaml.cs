@@ -9,7 +9,7 @@ namespace MibeTra.Views.ConnectingPath
     /// <summary>
     /// Interaction logic for ConnectingPath.xaml
     /// </summary>
-    public partial class ConnectingPath : BRASATECUserControl
+    public partial class ConnectingPath : SSIUserControl
     {
         /// <summary>
         /// The tab control is named directionalPathTabControl but is registered as the

@@ -8,7 +8,7 @@ namespace MibeTra.Views.ConnectingPath
     /// <summary>
     /// Interaction logic for ConnectingPathAnalysis.xaml
     /// </summary>
-    public partial class ConnectingPathAnalysis : BRASATECUserControl
+    public partial class ConnectingPathAnalysis : SSIUserControl
     {
         /// <summary>
         /// Has pbar and lblProgressMessage but does not subscribe to progress events, so they are

@@ -7,7 +7,7 @@ namespace MibeTra.Views.ConnectingPath
     /// <summary>
     /// Interaction logic for ConnectingPathOptions.xaml
     /// </summary>
-    public partial class ConnectingPathOptions : BRASATECUserControl
+    public partial class ConnectingPathOptions : SSIUserControl
     {
         /// <summary>
         /// Code-behind only loads the XAML; the page content comes from the markup.

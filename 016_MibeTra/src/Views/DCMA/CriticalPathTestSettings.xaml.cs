@@ -8,7 +8,7 @@ namespace MibeTra.Views.DCMA
     /// <summary>
     /// Interaction logic for CriticalPathTestSettings.xaml
     /// </summary>
-    public partial class CriticalPathTestSettings : BRASATECUserControl
+    public partial class CriticalPathTestSettings : SSIUserControl
     {
         /// <summary>
         /// The radio button is defined in XAML; there is no code-behind logic here.

@@ -11,7 +11,7 @@ namespace MibeTra.Views.DirectionalPath
     /// <summary>
     /// Interaction logic for DirectionalPath.xaml
     /// </summary>
-    public partial class DirectionalPath : BRASATECUserControl
+    public partial class DirectionalPath : SSIUserControl
     {
         // remove dependency on Unity
         // https://stackoverflow.com/questions/46940872/best-practices-to-avoid-unity-container-in-the-app-for-prism

@@ -11,7 +11,7 @@ namespace MibeTra.Views.Enterprise
     /// <summary>
     /// Interaction logic for ServerFileDownloader.xaml
     /// </summary>
-    public partial class ServerFileDownloader : BRASATECUserControl
+    public partial class ServerFileDownloader : SSIUserControl
     {
         // remove dependency on Unity
         // https://stackoverflow.com/questions/46940872/best-practices-to-avoid-unity-container-in-the-app-for-prism

@@ -7,7 +7,7 @@ namespace MibeTra.Views.FourteenPoint
     /// <summary>
     /// Interaction logic for BRASATEC14PointAdditionalSettings.xaml
     /// </summary>
-    public partial class BRASATEC14PointAdditionalSettings : BRASATECUserControl
+    public partial class BRASATEC14PointAdditionalSettings : SSIUserControl
     {
         /// <summary>
         /// Has no logic beyond XAML setup; the list boxes are released on unload.

@@ -12,7 +12,7 @@ namespace MibeTra.Views.MultiProject
     /// <summary>
     /// Interaction logic for SyncRemoteProjects.xaml
     /// </summary>
-    public partial class SyncRemoteProjects : BRASATECUserControl
+    public partial class SyncRemoteProjects : SSIUserControl
     {
         // remove dependency on Unity
         // https://stackoverflow.com/questions/46940872/best-practices-to-avoid-unity-container-in-the-app-for-prism

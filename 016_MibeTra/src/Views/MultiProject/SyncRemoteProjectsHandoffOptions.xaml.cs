@@ -8,7 +8,7 @@ namespace MibeTra.Views.MultiProject
     /// <summary>
     /// Interaction logic for SyncRemoteProjectsHandoffOptions.xaml
     /// </summary>
-    public partial class SyncRemoteProjectsHandoffOptions : BRASATECUserControl
+    public partial class SyncRemoteProjectsHandoffOptions : SSIUserControl
     {
         /// <summary>
         /// The hand-off options have no code-behind logic; the check box is defined in XAML.

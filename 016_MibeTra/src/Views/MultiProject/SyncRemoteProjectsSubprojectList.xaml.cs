@@ -12,7 +12,7 @@ namespace MibeTra.Views.MultiProject
     /// <summary>
     /// Interaction logic for SyncRemoteProjectsSubprojectList.xaml
     /// </summary>
-    public partial class SyncRemoteProjectsSubprojectList : BRASATECUserControl
+    public partial class SyncRemoteProjectsSubprojectList : SSIUserControl
     {
         // remove dependency on Unity
         // https://stackoverflow.com/questions/46940872/best-practices-to-avoid-unity-container-in-the-app-for-prism

@@ -2,8 +2,6 @@ using Prism.Commands;
 using System.Windows;
 using System.Windows.Controls;
 using MibeTra.Views.Subtasks;
-using CyraVik.Common.FileServices.Framework;
-using CyraVik.Common.Framework;
 using Microsoft.Win32;
 
 using CyraVik.WPF.Extended;
@@ -13,7 +11,7 @@ namespace MibeTra.Views.ScheduleRisk
     /// <summary>
     /// Interaction logic for DistributionModeMap.xaml
     /// </summary>
-    public partial class DistributionModeMap : BRASATECUserControl
+    public partial class DistributionModeMap : SSIUserControl
     {
         /// <summary>
         /// The distribution map view only loads its XAML, so its behaviour lives in the markup and

@@ -9,7 +9,7 @@ namespace MibeTra.Views.Subtasks
     /// <summary>
     /// Interaction logic for SubtasksToolHorizontal.xaml
     /// </summary>
-    public partial class SubtasksToolHorizontal : BRASATECUserControl, ITaskPaneView
+    public partial class SubtasksToolHorizontal : SSIUserControl, ITaskPaneView
     {
         /// <summary>
         /// Horizontal subtask tool pane; it gets its view model from the container when it is

@@ -20,6 +20,7 @@ using Prism.Ioc;
 using Prism.Services.Dialogs;
 using TalteRo;
 using TalteRo.ChangeTracking;
+using TalteRo.ChangeTracking.Events;
 using TalteRo.ChangeTracking.Recording;
 using TalteRo.DependencyAnalysis;
 using TalteRo.DependencyAnalysis.ConnectingPath;
@@ -38,6 +39,7 @@ using CyraVik.Common.Events;
 using CyraVik.Common.Forms.Events;
 using CyraVik.Common.Forms.Utilities;
 using CyraVik.Common.TextServices;
+using Exception = System.Exception;
 
 namespace ElvaZa.CS.Ribbon
 {
@@ -48,6 +50,7 @@ namespace ElvaZa.CS.Ribbon
         private IRibbonUI _ribbon;
         private bool _enterLicenseKeyButtonIsVisible;
         private IEventAggregator _eventAggregator;
+        private IMSPHelper _mspHelper;
 
         private enum _ssiRibbonButtonNames
         {
@@ -241,7 +244,7 @@ namespace ElvaZa.CS.Ribbon
 
             if (buttonName == _ssiRibbonButtonNames.btnOpenSSIAddinSettings)
             {
-                OpenSSIDialogView(SSI_VSTO_Tool.ElvaZaAddInSettings, 0, true);
+                OpenSSIDialogView(BRASATEC_VSTO_Tool.AddinSettings, 0, true);
                 _ribbon.InvalidateControl("grpEnterprise");
                 return;
             }
@@ -306,10 +309,10 @@ namespace ElvaZa.CS.Ribbon
                     OnShowAllButtonClicked();
                     break;
                 case _ssiRibbonButtonNames.btnGetDrivingPath:
-                    OnGetDirectionalPathButtonClicked(DirectionalPathDirection.Driving);
+                    OnGetDirectionalPathButtonClicked(DirectionalPathDirection.Predecessors);
                     break;
                 case _ssiRibbonButtonNames.btnGetDrivenPath:
-                    OnGetDirectionalPathButtonClicked(DirectionalPathDirection.Driven);
+                    OnGetDirectionalPathButtonClicked(DirectionalPathDirection.Successors);
                     break;
                 case _ssiRibbonButtonNames.btnGetBothPaths:
                     OnGetDirectionalPathButtonClicked(DirectionalPathDirection.Both);
@@ -324,13 +327,13 @@ namespace ElvaZa.CS.Ribbon
                     OpenConnectingPathTool();
                     break;
                 case _ssiRibbonButtonNames.btnDependencyTracer:
-                    OnSSITaskPaneButtonClicked(SSITaskPaneType.DependencyTracer);
+                    OnSSITaskPaneButtonClicked(BRASATECTaskPaneType.DependencyTracer);
                     break;
                 case _ssiRibbonButtonNames.btnIntegrityAudits:
-                    Utilities.CyraVikVBA.OpenSSIIntegrityAudits();
+                    Utilities.CyraVikVBA.OpenBRASATECIntegrityAudits();
                     break;
                 case _ssiRibbonButtonNames.btn14PA:
-                    OnSSITaskPaneButtonClicked(SSITaskPaneType.FourteenPointAssessment);
+                    OnSSITaskPaneButtonClicked(BRASATECTaskPaneType.FourteenPointAssessment);
                     break;
                 case _ssiRibbonButtonNames.btnOpenDECMAudits:
                     Utilities.CyraVikVBA.OpenDECMAudits();
@@ -339,7 +342,7 @@ namespace ElvaZa.CS.Ribbon
                     Utilities.CyraVikVBA.OpenPostTaskStatusTools();
                     break;
                 case _ssiRibbonButtonNames.btnOpenWatchlistTool:
-                    OnSSITaskPaneButtonClicked(SSITaskPaneType.WatchList);
+                    OnSSITaskPaneButtonClicked(BRASATECTaskPaneType.WatchList);
                     break;
                 case _ssiRibbonButtonNames.btnAdjustTaskEndDate:
                     OnAdjustTaskEndDateButtonClicked();
@@ -354,7 +357,7 @@ namespace ElvaZa.CS.Ribbon
                     Utilities.CyraVikVBA.OpenToolbox();
                     break;
                 case _ssiRibbonButtonNames.btnGotoUniqueID:
-                    RunToolboxFunction(ToolboxFunction.ShowGotoUniqueID);
+                    RunToolboxFunction(ToolboxFunction.GotoUniqueID);
                     break;
                 case _ssiRibbonButtonNames.btnAddCommonPredecessor:
                     OnAddCommonDependencyButtonClicked(MSPDependencyDirection.Predecessor);
@@ -372,13 +375,13 @@ namespace ElvaZa.CS.Ribbon
                     Utilities.CyraVikVBA.OpenCopyPasteAssignmentTool();
                     break;
                 case _ssiRibbonButtonNames.btnRemoveRedundantLogicFromTheEntireProject:
-                    RunToolboxFunction(ToolboxFunction.RemoveRedundantDependenciesProject);
+                    RunToolboxFunction(ToolboxFunction.RemoveRedundantLogicFromEntireProject);
                     break;
                 case _ssiRibbonButtonNames.btnRemoveRedundantLogicFromSelectedTasks:
-                    RunToolboxFunction(ToolboxFunction.RemoveRedundantDependenciesSelected);
+                    RunToolboxFunction(ToolboxFunction.RemoveRedundantLogicFromSelectedTasks);
                     break;
                 case _ssiRibbonButtonNames.btnMakeTextProperCase:
-                    RunToolboxFunction(ToolboxFunction.MakeProperCase);
+                    RunToolboxFunction(ToolboxFunction.MakeTextProperCase);
                     break;
                 case _ssiRibbonButtonNames.btnReplaceText:
                     Utilities.CyraVikVBA.OpenFindAndReplaceTool();
@@ -393,7 +396,7 @@ namespace ElvaZa.CS.Ribbon
                     Utilities.CyraVikVBA.FilterExcelSheet();
                     break;
                 case _ssiRibbonButtonNames.btnOpenExportTableData:
-                    Utilities.CyraVikVBA.OpenSSIExportTableDataForm();
+                    Utilities.CyraVikVBA.OpenBRASATECExportTableDataForm();
                     break;
                 case _ssiRibbonButtonNames.btnToggleStatusBar:
                     Globals.ThisAddIn.ElvaZa.StatusBar.ToggleStatusBar();
@@ -405,13 +408,13 @@ namespace ElvaZa.CS.Ribbon
                     Utilities.CyraVikVBA.OpenMPMBridgeTools();
                     break;
                 case _ssiRibbonButtonNames.btnScheduleSanitizer:
-                    OpenSSIDialogView(SSI_VSTO_Tool.ScheduleSanitizer, 0, false);
+                    OpenSSIDialogView(BRASATEC_VSTO_Tool.ScheduleSanitizer, 0, false);
                     break;
                 case _ssiRibbonButtonNames.btnOpenUNCEFACT_XML_Tool:
                     Utilities.CyraVikVBA.OpenUNCEFACTXML();
                     break;
                 case _ssiRibbonButtonNames.btnOpenSPDTool:
-                    OpenSSIDialogView(SSI_VSTO_Tool.IPMDAR, 0, true);
+                    OpenSSIDialogView(BRASATEC_VSTO_Tool.SPDGenerator, 0, true);
                     break;
                 case _ssiRibbonButtonNames.btnEVPerformanceReports:
                     Utilities.CyraVikVBA.OpenEVPerformanceReportTools();
@@ -420,16 +423,16 @@ namespace ElvaZa.CS.Ribbon
                     Utilities.CyraVikVBA.OpenBaselinePerformanceReportTool();
                     break;
                 case _ssiRibbonButtonNames.btnGetQuickStats:
-                    Utilities.CyraVikVBA.OpenSSIQuickStatsForm();
+                    Utilities.CyraVikVBA.OpenBRASATECQuickStatsForm();
                     break;
                 case _ssiRibbonButtonNames.btnOpenSubtasksTool:
                     Utilities.CyraVikVBA.OpenQBDTools();
                     break;
                 case _ssiRibbonButtonNames.btnMultiProjectCommonSettings:
-                    OpenSSIDialogView(SSI_VSTO_Tool.MultiProjectCommonSettings, 0, true);
+                    OpenSSIDialogView(BRASATEC_VSTO_Tool.MultiProjectCommonSettings, 0, true);
                     break;
                 case _ssiRibbonButtonNames.btnIdentifyHandoffs:
-                    OpenSSIDialogView(SSI_VSTO_Tool.HandoffIdentifier, 0, true);
+                    OpenSSIDialogView(BRASATEC_VSTO_Tool.HandoffIdentifier, 0, true);
                     break;
                 case _ssiRibbonButtonNames.btnIntegrate:
                     Utilities.CyraVikVBA.OpenMultiProjectIntegrateTool();
@@ -450,10 +453,10 @@ namespace ElvaZa.CS.Ribbon
                     OnSaveMasterProjectToNewLocationButtonClicked();
                     break;
                 case _ssiRibbonButtonNames.btnLinkHandoffs:
-                    OpenSSIDialogView(SSI_VSTO_Tool.MasterProjectCreator, 0, true);
+                    OpenSSIDialogView(BRASATEC_VSTO_Tool.MasterProjectLinker, 0, true);
                     break;
                 case _ssiRibbonButtonNames.btnSyncRemoteProjects:
-                    OpenSSIDialogView(SSI_VSTO_Tool.RemoteProjectSynchronization, 0, true);
+                    OpenSSIDialogView(BRASATEC_VSTO_Tool.SubprojectSyncer, 0, true);
                     break;
                 case _ssiRibbonButtonNames.btnRecordChanges:
                     OnRecordChangesButtonClicked();
@@ -462,7 +465,7 @@ namespace ElvaZa.CS.Ribbon
                     OnOpenChangeRecorderSettingsClicked();
                     break;
                 case _ssiRibbonButtonNames.btnOpenChangeRecordingDetailsPane:
-                    OnSSITaskPaneButtonClicked(SSITaskPaneType.ChangeRecorder);
+                    OnSSITaskPaneButtonClicked(BRASATECTaskPaneType.ChangeRecorder);
                     break;
                 case _ssiRibbonButtonNames.btnMarkScheduleToRecordOnOpen:
                     MarkScheduleForRecording();
@@ -471,10 +474,10 @@ namespace ElvaZa.CS.Ribbon
                     OnOpenTCSFilesFolder();
                     break;
                 case _ssiRibbonButtonNames.btnImportChanges:
-                    OnSSITaskPaneButtonClicked(SSITaskPaneType.ChangeImporter);
+                    OnSSITaskPaneButtonClicked(BRASATECTaskPaneType.ChangeImporter);
                     break;
                 case _ssiRibbonButtonNames.btnSetupEnterpriseFields:
-                    OpenSSIDialogView(SSI_VSTO_Tool.SSIEnterpriseFields, 0, true);
+                    OpenSSIDialogView(BRASATEC_VSTO_Tool.EnterpriseFieldsPopulator, 0, true);
                     break;
                 case _ssiRibbonButtonNames.btnCopyTask:
                     OnCopyTaskButtonClicked();
@@ -486,7 +489,7 @@ namespace ElvaZa.CS.Ribbon
                     OnCheckForUpdatesButtonClicked();
                     break;
                 case _ssiRibbonButtonNames.btnOpenCasper:
-                    OnSSITaskPaneButtonClicked(SSITaskPaneType.CasperAI);
+                    OnSSITaskPaneButtonClicked(BRASATECTaskPaneType.CasperAI);
                     break;
             }
         }
@@ -540,7 +543,7 @@ namespace ElvaZa.CS.Ribbon
         {
             // A key is accepted if it is a GUID or three groups of four letters or digits joined
             // by hyphens, for example "AB12-CD34-EF56".
-            var app = Globals.ThisAddIn.SSIApp;
+            var app = Globals.ThisAddIn.BRASATECApp;
             if (Guid.TryParse(app.UserInfo.LicenseKey, out _) ||
                 Regex.IsMatch(app.UserInfo.LicenseKey, @"^[a-zA-Z0-9]{4}-[a-zA-Z0-9]{4}-[a-zA-Z0-9]{4}$"))
             {
@@ -593,7 +596,7 @@ namespace ElvaZa.CS.Ribbon
                 MessageBox.Show("This feature can only be used on Master Projects with inserted Subprojects linked to their source files.", "CyraVik", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 return;
             }
-            Globals.ThisAddIn.ElvaZa.AddToolUsed(SSI_VSTO_Tool.ExternalDependencyIdentifier);
+            Globals.ThisAddIn.ElvaZa.AddToolUsed(BRASATEC_VSTO_Tool.ExternalDependencyIdentifier);
             WinFrmExternalDependencyIdentifier.ShowForm(Globals.ThisAddIn.Application.ActiveWindow.Win32Window());
         }
 
@@ -652,14 +655,14 @@ namespace ElvaZa.CS.Ribbon
 
         private void OnSaveEnterpriseProjectsLocallyClicked()
         {
-            OpenSSIDialogView(SSI_VSTO_Tool.ServerFileDownloader, 0, true);
+            OpenSSIDialogView(BRASATEC_VSTO_Tool.SaveEnterpriseProjectsLocally, 0, true);
         }
 
         private void OnOpenTCSFilesFolder()
         {
             // The output folder is resolved from the application object each time, so it follows
             // any change to the configured location.
-            Process.Start(SSIChangeRecorder2.GetTCSFileOutputDirectory(Globals.ThisAddIn.SSIApp).FullName);
+            Process.Start(BRASATECChangeRecorder2.GetTCSFileOutputDirectory(Globals.ThisAddIn.BRASATECApp).FullName);
         }
 
         /// <summary>
@@ -694,7 +697,7 @@ namespace ElvaZa.CS.Ribbon
                 // "Plan_Invalid_External_Task_References_2024-03-05 1412.xlsx", keeps exports from
                 // overwriting each other unless run twice in one minute.
                 var filepath = $"{_mspHelper.Application.ActiveProject.NameWithoutExtension()}_Invalid_External_Task_References_{DateTime.Now:yyyy-MM-dd HHmm}.xlsx";
-                filepath = Path.Combine(Globals.ThisAddIn.SSIApp.SSIUserAppDataDirectory, "Exports", "Invalid External Task References", filepath);
+                filepath = Path.Combine(Globals.ThisAddIn.BRASATECApp.SSIUserAppDataDirectory, "Exports", "Invalid External Task References", filepath);
                 var info = new FileInfo(filepath);
                 // EPPlus does not create missing folders, so the export directory is created
                 // first.
@@ -720,7 +723,7 @@ namespace ElvaZa.CS.Ribbon
         
         private void OnOpenLogsFolderButtonClicked()
         {
-            Process.Start(Globals.ThisAddIn.SSIApp.Logger.LogDirectory.FullName);
+            Process.Start(Globals.ThisAddIn.BRASATECApp.Logger.LogDirectory.FullName);
         }
 
         /// <summary>
@@ -728,7 +731,7 @@ namespace ElvaZa.CS.Ribbon
         /// </summary>
         private static void OnScheduleRiskAnalysesButtonClicked()
         {
-            Globals.ThisAddIn.ElvaZa.AddToolUsed(SSI_VSTO_Tool.ScheduleRiskAnalyses);
+            Globals.ThisAddIn.ElvaZa.AddToolUsed(BRASATEC_VSTO_Tool.ScheduleRiskAnalysis);
             WinFrmSSIScheduleRiskTool.ShowForm(Globals.ThisAddIn.Application.ActiveWindow.Win32Window());
         }
         
@@ -759,7 +762,7 @@ namespace ElvaZa.CS.Ribbon
 
             var proj = Globals.ThisAddIn.Application.ActiveProject;
 
-            if(MessageBox.Show("Would you like to mark this schedule for recording? This will prompt change recording to begin immediately the next time this schedule is opened.", "CyraVik", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
+            if(MessageBox.Show("Would you like to mark this schedule for recording? This will prompt change recording to begin immediately the next time this schedule is opened.", "CyraVik", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
             {
                 // The property is added and then set so the value is true whether or not it
                 // already existed.
@@ -822,7 +825,7 @@ namespace ElvaZa.CS.Ribbon
                 MessageBox.Show("This feature can only be used in Master Projects with \"linked\" subprojects.", "CyraVik", MessageBoxButtons.OK, MessageBoxIcon.Information);
                 return;
             }
-            OpenSSIDialogView(SSI_VSTO_Tool.ExternalDependencyConverter, 0, true);
+            OpenSSIDialogView(BRASATEC_VSTO_Tool.ExternalDependencyConverter, 0, true);
         }
 
         #endregion
@@ -909,7 +912,7 @@ namespace ElvaZa.CS.Ribbon
         {
             var p = new DialogParameters();
             p.Add("DependencyCategory", direction);
-            OpenSSIDialogView(SSI_VSTO_Tool.GetCommonDependency, 0, false, p);
+            OpenSSIDialogView(BRASATEC_VSTO_Tool.AddCommonDependency, 0, false, p);
         }
         #endregion
 
@@ -927,7 +930,7 @@ namespace ElvaZa.CS.Ribbon
 
             // Redundant-logic removal and Go To Unique ID are left out of the undo transaction;
             // every other function is grouped into one undo step named after the function.
-            if (tbFunction != ToolboxFunction.RemoveRedundantDependenciesProject && tbFunction != ToolboxFunction.RemoveRedundantDependenciesSelected && tbFunction != ToolboxFunction.ShowGotoUniqueID)
+            if (tbFunction != ToolboxFunction.RemoveRedundantLogicFromEntireProject && tbFunction != ToolboxFunction.RemoveRedundantLogicFromSelectedTasks && tbFunction != ToolboxFunction.GotoUniqueID)
             {
                 _mspHelper.Application.OpenUndoTransaction(ExtentionMethods.DescriptionAttr(tbFunction));
             }
@@ -945,29 +948,29 @@ namespace ElvaZa.CS.Ribbon
                     case ToolboxFunction.TrimText:
                         toolbox.TrimText();
                         break;
-                    case ToolboxFunction.MakeProperCase:
+                    case ToolboxFunction.MakeTextProperCase:
                         toolbox.MakeTextProperCase();
                         break;
-                    case ToolboxFunction.ShowGotoUniqueID:
+                    case ToolboxFunction.GotoUniqueID:
                         toolbox.GotoUniqueID();
                         break;
-                    case ToolboxFunction.RemoveRedundantDependenciesProject:
-                    case ToolboxFunction.RemoveRedundantDependenciesSelected:
+                    case ToolboxFunction.RemoveRedundantLogicFromEntireProject:
+                    case ToolboxFunction.RemoveRedundantLogicFromSelectedTasks:
                         RemoveRedundantLogic(tbFunction, toolbox);
                         break;
                 }
             }
             catch (Exception ex)
             {
-                Globals.ThisAddIn.SSIApp.Logger.Log(ex.Message);
-                Globals.ThisAddIn.SSIApp.Logger.Log(ex.StackTrace);
+                Globals.ThisAddIn.BRASATECApp.Logger.Log(ex.Message);
+                Globals.ThisAddIn.BRASATECApp.Logger.Log(ex.StackTrace);
                 MessageBox.Show("An error occured while running the toolbox function. See the log for details", "CyraVik", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
 
 
             // This check must match the one above exactly so each opened undo transaction is
             // closed once and no unopened one is closed.
-            if (tbFunction != ToolboxFunction.RemoveRedundantDependenciesProject && tbFunction != ToolboxFunction.RemoveRedundantDependenciesSelected && tbFunction != ToolboxFunction.ShowGotoUniqueID)
+            if (tbFunction != ToolboxFunction.RemoveRedundantLogicFromEntireProject && tbFunction != ToolboxFunction.RemoveRedundantLogicFromSelectedTasks && tbFunction != ToolboxFunction.GotoUniqueID)
             {
                 _mspHelper.Application.CloseUndoTransaction();
             }
@@ -977,7 +980,7 @@ namespace ElvaZa.CS.Ribbon
         {
             
             // Anything other than Yes cancels the removal with nothing changed.
-            if (MessageBox.Show("You are about to remove redundant logic. This process could take several minutes, during which time you will not be able to access this project file. Would you like to continue?", "CyraVik", MessageBoxButtons.YesNo, MessageBoxIcon.Information) != DialogResult.Yes)
+            if (MessageBox.Show("You are about to remove redundant logic. This process could take several minutes, during which time you will not be able to access this project file. Would you like to continue?", "CyraVik", MessageBoxButtons.YesNo, MessageBoxIcon.Information) != System.Windows.Forms.DialogResult.Yes)
             {
                 return;
             }
@@ -986,7 +989,7 @@ namespace ElvaZa.CS.Ribbon
             CyraVik.Common.Forms.Views.ViewHelper.ShowDialogWindowCenter(Globals.ThisAddIn.Application.ActiveWindow.Handle(), FormRegionNames.FloatingProgressBar.ToString());
 
             Task[] tasks;
-            if (tbFunction == ToolboxFunction.RemoveRedundantDependenciesSelected)
+            if (tbFunction == ToolboxFunction.RemoveRedundantLogicFromSelectedTasks)
             {
                 // Selected mode only examines the selected tasks; the other mode takes every task
                 // in the active project.
@@ -1005,11 +1008,11 @@ namespace ElvaZa.CS.Ribbon
                 return;
             }
             
-            if (MessageBox.Show("Redundant logic has been removed. Would you like to download the log?", "CyraVik", MessageBoxButtons.YesNo, MessageBoxIcon.Information) == DialogResult.Yes)
+            if (MessageBox.Show("Redundant logic has been removed. Would you like to download the log?", "CyraVik", MessageBoxButtons.YesNo, MessageBoxIcon.Information) == System.Windows.Forms.DialogResult.Yes)
             {
                 // This export goes under the install directory, with the date and time parts
                 // unpadded, for example "_2024-3-5_9-7-2.xlsx".
-                var filepath = Path.Combine(Globals.ThisAddIn.SSIApp.InstallDirectory, "Exports", "Redundant Logic", $"{Globals.ThisAddIn.Application.ActiveProject.Name}_Removed Dependencies_{DateTime.Now.Year}-{DateTime.Now.Month}-{DateTime.Now.Day}_{DateTime.Now.Hour}-{DateTime.Now.Minute}-{DateTime.Now.Second}.xlsx");
+                var filepath = Path.Combine(Globals.ThisAddIn.BRASATECApp.InstallDirectory, "Exports", "Redundant Logic", $"{Globals.ThisAddIn.Application.ActiveProject.Name}_Removed Dependencies_{DateTime.Now.Year}-{DateTime.Now.Month}-{DateTime.Now.Day}_{DateTime.Now.Hour}-{DateTime.Now.Minute}-{DateTime.Now.Second}.xlsx");
                 var info = new FileInfo(filepath);
                 if (!info.Directory.Exists)
                 {
@@ -1083,8 +1086,8 @@ namespace ElvaZa.CS.Ribbon
             }
             catch (Exception ex)
             {
-                Globals.ThisAddIn.SSIApp.Logger.Log(ex.Message);
-                Globals.ThisAddIn.SSIApp.Logger.Log(ex.StackTrace);
+                Globals.ThisAddIn.BRASATECApp.Logger.Log(ex.Message);
+                Globals.ThisAddIn.BRASATECApp.Logger.Log(ex.StackTrace);
                 MessageBox.Show("An error occured while pasting task(s). See the log for details", "CyraVik", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
 
@@ -1128,7 +1131,7 @@ namespace ElvaZa.CS.Ribbon
         {
             // Item1 is true when a check is allowed now; otherwise Item2 carries the message
             // explaining why not.
-            var tooFast = Globals.ThisAddIn.SSIApp.CanUserCheckForUpdates();
+            var tooFast = Globals.ThisAddIn.BRASATECApp.CanUserCheckForUpdates();
             if (tooFast.Item1)
             {
                 var d = new DialogParameters();
@@ -1137,7 +1140,7 @@ namespace ElvaZa.CS.Ribbon
             }
             else
             {
-                MessageBox.Show(tooFast.Item2, Globals.ThisAddIn.SSIApp.Name.DescriptionAttr(),
+                MessageBox.Show(tooFast.Item2, Globals.ThisAddIn.BRASATECApp.Name.DescriptionAttr(),
                     MessageBoxButtons.OK, MessageBoxIcon.Warning);
             }
         }
@@ -1156,7 +1159,7 @@ namespace ElvaZa.CS.Ribbon
 
             ToggleChangeTracking();
 
-            Globals.ThisAddIn.ElvaZa.AddToolUsed(SSI_VSTO_Tool.ChangeRecorder);
+            Globals.ThisAddIn.ElvaZa.AddToolUsed(BRASATEC_VSTO_Tool.ChangeRecorder);
             _ribbon.InvalidateControl(_ssiRibbonButtonNames.btnRecordChanges.ToString());
         }
 
@@ -1249,7 +1252,7 @@ namespace ElvaZa.CS.Ribbon
             if (changeRecorder != null && changeRecorder.CurrentlyRecordingChanges)
             {
                 // Answering No leaves recording running and the settings view unopened.
-                if (MessageBox.Show("Settings cannot be adjusted while changes are currently being recorded. Would you Like to stop recording?", "CyraVik", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
+                if (MessageBox.Show("Settings cannot be adjusted while changes are currently being recorded. Would you Like to stop recording?", "CyraVik", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
                 {
                     changeRecorder.StopTrackingChanges();
                     OpenChangeRecorderSettingsView();
@@ -1268,7 +1271,7 @@ namespace ElvaZa.CS.Ribbon
         {
             var parameters = new DialogParameters();
             parameters.Add("CloseOnSave", false);
-            OpenSSIDialogView(SSI_VSTO_Tool.ChangeRecorderSettings, parameters:parameters);
+            OpenSSIDialogView(BRASATEC_VSTO_Tool.ChangeRecoderSettings, parameters:parameters);
         }
 
         #endregion
@@ -1279,11 +1282,11 @@ namespace ElvaZa.CS.Ribbon
         /// Event handler for opening a SSITaskPane
         /// </summary>
         /// <param name="tpType">The type of taskpane to open</param>
-        private void OnSSITaskPaneButtonClicked(SSITaskPaneType tpType)
+        private void OnSSITaskPaneButtonClicked(BRASATECTaskPaneType tpType)
         {
             // Only the change recorder and importer panes are blocked on projects with inserted
             // subprojects.
-            if (tpType == SSITaskPaneType.ChangeRecorder || tpType == SSITaskPaneType.ChangeImporter)
+            if (tpType == BRASATECTaskPaneType.ChangeRecorder || tpType == BRASATECTaskPaneType.ChangeImporter)
             {
                 if (!ProjectHasNoLinkedSubprojects())
                 {
@@ -1292,7 +1295,7 @@ namespace ElvaZa.CS.Ribbon
             }
 
             // The button toggles the pane, so a second click hides it.
-            SSITaskPane.GetSSITaskPane(tpType)?.ToggleVisibility();
+            BRASATECTaskPane.GetBRASATECTaskPane(tpType)?.ToggleVisibility();
             var vstoTool = SSITaskPaneToVstoTool(tpType);
             if (vstoTool != null)
             {
@@ -1301,30 +1304,30 @@ namespace ElvaZa.CS.Ribbon
         }
 
         /// <summary>
-        /// Converts the SSITaskPaneType to the SSI_VSTO_Tool type
+        /// Converts the BRASATECTaskPaneType to the BRASATEC_VSTO_Tool type
         /// </summary>
-        /// <param name="tpType">The SSITaskPaneType</param>
-        /// <returns>The SSI_VSTO_Tool type if it exists</returns>
-        private SSI_VSTO_Tool? SSITaskPaneToVstoTool(SSITaskPaneType tpType)
+        /// <param name="tpType">The BRASATECTaskPaneType</param>
+        /// <returns>The BRASATEC_VSTO_Tool type if it exists</returns>
+        private BRASATEC_VSTO_Tool? SSITaskPaneToVstoTool(BRASATECTaskPaneType tpType)
         {
             switch (tpType)
             {
-                case SSITaskPaneType.DependencyTracer:
-                    return SSI_VSTO_Tool.DependencyTracer;
-                case SSITaskPaneType.WatchList:
-                    return SSI_VSTO_Tool.WatchList;
-                case SSITaskPaneType.Toolbox:
-                    return SSI_VSTO_Tool.Toolbox;
-                case SSITaskPaneType.FourteenPointAssessment:
-                    return SSI_VSTO_Tool.FourteenPointAssessment;
-                case SSITaskPaneType.ChangeRecorder:
-                    return SSI_VSTO_Tool.ChangeRecorder;
-                case SSITaskPaneType.ChangeImporter:
-                    return SSI_VSTO_Tool.ChangeImporter;
-                case SSITaskPaneType.CasperAI:
-                    return SSI_VSTO_Tool.CasperAI;
-                case SSITaskPaneType.SubtasksTool:
-                    return SSI_VSTO_Tool.SubtasksTool;
+                case BRASATECTaskPaneType.DependencyTracer:
+                    return BRASATEC_VSTO_Tool.DependencyTracer;
+                case BRASATECTaskPaneType.WatchList:
+                    return BRASATEC_VSTO_Tool.Watchlist;
+                case BRASATECTaskPaneType.Toolbox:
+                    return BRASATEC_VSTO_Tool.Toolbox;
+                case BRASATECTaskPaneType.FourteenPointAssessment:
+                    return BRASATEC_VSTO_Tool.FourteenPointAssessment;
+                case BRASATECTaskPaneType.ChangeRecorder:
+                    return BRASATEC_VSTO_Tool.ChangeRecorder;
+                case BRASATECTaskPaneType.ChangeImporter:
+                    return BRASATEC_VSTO_Tool.ChangeImporter;
+                case BRASATECTaskPaneType.CasperAI:
+                    return BRASATEC_VSTO_Tool.CasperAI;
+                case BRASATECTaskPaneType.SubtasksTool:
+                    return BRASATEC_VSTO_Tool.Subtasks;
             }
 
             // Pane types without a matching tool are not counted as tools used.
@@ -1340,8 +1343,8 @@ namespace ElvaZa.CS.Ribbon
         /// </summary>
         private void OnGetConnectingPathButtonClicked()
         {
-            LaunchToolThatNeedsToWriteToField(SSI_VSTO_Tool.ConnectingPath, "CP_TraceLogField", GetConnectingPathQuick);
-            Globals.ThisAddIn.ElvaZa.AddToolUsed(SSI_VSTO_Tool.ConnectingPath);
+            LaunchToolThatNeedsToWriteToField(BRASATEC_VSTO_Tool.ConnectingPathTool, "CP_TraceLogField", GetConnectingPathQuick);
+            Globals.ThisAddIn.ElvaZa.AddToolUsed(BRASATEC_VSTO_Tool.ConnectingPathTool);
         }
 
         /// <summary>
@@ -1349,8 +1352,8 @@ namespace ElvaZa.CS.Ribbon
         /// </summary>
         private void OnGetDirectionalPathButtonClicked(DirectionalPathDirection dir)
         {
-            LaunchToolThatNeedsToWriteToField(SSI_VSTO_Tool.DirectionalPath, "DP_TraceLogField", () => RunBasicDirectionalPath(dir));
-            Globals.ThisAddIn.ElvaZa.AddToolUsed(SSI_VSTO_Tool.DirectionalPath);
+            LaunchToolThatNeedsToWriteToField(BRASATEC_VSTO_Tool.DirectionalPathTool, "DP_TraceLogField", () => RunBasicDirectionalPath(dir));
+            Globals.ThisAddIn.ElvaZa.AddToolUsed(BRASATEC_VSTO_Tool.DirectionalPathTool);
         }
 
         /// <summary>
@@ -1359,7 +1362,7 @@ namespace ElvaZa.CS.Ribbon
         /// <param name="tool">What tool we're opening to check for an already set trace field</param>
         /// <param name="customPropertyName">What the custom property holding our trace field is</param>
         /// <param name="afterFieldSetAction">What to do once we're sure we have a trace field set</param>
-        private void LaunchToolThatNeedsToWriteToField(SSI_VSTO_Tool tool, string customPropertyName, Action afterFieldSetAction)
+        private void LaunchToolThatNeedsToWriteToField(BRASATEC_VSTO_Tool tool, string customPropertyName, Action afterFieldSetAction)
         {
 
             var fieldHelper = Globals.ThisAddIn.Boostrapper.Container.Resolve<IMSPFieldHelper>();
@@ -1369,7 +1372,7 @@ namespace ElvaZa.CS.Ribbon
             var trace = Globals.ThisAddIn.Application.ActiveProject.GetCustomProperty<string>(customPropertyName, "");
             // Directional path also accepts the older "TraceTextLog" property when its own
             // property is not set.
-            if (tool == SSI_VSTO_Tool.DirectionalPath && string.IsNullOrWhiteSpace(trace))
+            if (tool == BRASATEC_VSTO_Tool.DirectionalPathTool && string.IsNullOrWhiteSpace(trace))
             {
                 //Some people don't have DirectionalPathLog set
                 trace = Globals.ThisAddIn.Application.ActiveProject.GetCustomProperty<string>("TraceTextLog", "");
@@ -1430,7 +1433,7 @@ namespace ElvaZa.CS.Ribbon
             // The current settings are saved so the basic configuration applied below can be
             // undone afterwards by SetSavedConfiguration.
             controller.Settings.SaveConfigurationInMemory();
-            Globals.ThisAddIn.ElvaZa.VSTOToolsUsed.Add(SSI_VSTO_Tool.DirectionalPath);
+            Globals.ThisAddIn.ElvaZa.VSTOToolsUsed.Add(BRASATEC_VSTO_Tool.DirectionalPathTool);
 
             var optimizer = Globals.ThisAddIn.Boostrapper.Container.Resolve<IMSPOptimizer>();
 
@@ -1469,8 +1472,8 @@ namespace ElvaZa.CS.Ribbon
             }
             catch (Exception ex)
             {
-                Globals.ThisAddIn.SSIApp.Logger.Log(ex.Message);
-                Globals.ThisAddIn.SSIApp.Logger.Log(ex.StackTrace);
+                Globals.ThisAddIn.BRASATECApp.Logger.Log(ex.Message);
+                Globals.ThisAddIn.BRASATECApp.Logger.Log(ex.StackTrace);
                 MessageBox.Show("An error occured while running the Directional Path Analysis", "CyraVik", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
             finally
@@ -1489,16 +1492,16 @@ namespace ElvaZa.CS.Ribbon
         {
             // The tool is tracked as open so clicking again while its window is open does nothing;
             // the close callback removes it.
-            if (Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Contains(SSI_VSTO_Tool.DirectionalPath))
+            if (Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Contains(BRASATEC_VSTO_Tool.DirectionalPathTool))
             {
                 return;
             }
 
-            Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Add(SSI_VSTO_Tool.DirectionalPath);
-            Globals.ThisAddIn.ElvaZa.VSTOToolsUsed.Add(SSI_VSTO_Tool.DirectionalPath);
+            Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Add(BRASATEC_VSTO_Tool.DirectionalPathTool);
+            Globals.ThisAddIn.ElvaZa.VSTOToolsUsed.Add(BRASATEC_VSTO_Tool.DirectionalPathTool);
             ViewHelper.ShowDialogWindowOffsetCenter(FormRegionNames.DirectionalPath.ToString(), .2, null, result =>
             {
-                Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Remove(SSI_VSTO_Tool.DirectionalPath);
+                Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Remove(BRASATEC_VSTO_Tool.DirectionalPathTool);
             }, false);
         }
 
@@ -1542,8 +1545,8 @@ namespace ElvaZa.CS.Ribbon
             }
             catch (Exception ex)
             {
-                Globals.ThisAddIn.SSIApp.Logger.Log(ex.Message);
-                Globals.ThisAddIn.SSIApp.Logger.Log(ex.StackTrace);
+                Globals.ThisAddIn.BRASATECApp.Logger.Log(ex.Message);
+                Globals.ThisAddIn.BRASATECApp.Logger.Log(ex.StackTrace);
                 MessageBox.Show("An error occured.", "CyraVik", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
 
@@ -1556,16 +1559,16 @@ namespace ElvaZa.CS.Ribbon
         /// </summary>
         private static void OpenConnectingPathTool()
         {
-            if (Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Contains(SSI_VSTO_Tool.ConnectingPath))
+            if (Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Contains(BRASATEC_VSTO_Tool.ConnectingPathTool))
             {
                 return;
             }
-            Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Add(SSI_VSTO_Tool.ConnectingPath);
-            Globals.ThisAddIn.ElvaZa.VSTOToolsUsed.Add(SSI_VSTO_Tool.ConnectingPath);
+            Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Add(BRASATEC_VSTO_Tool.ConnectingPathTool);
+            Globals.ThisAddIn.ElvaZa.VSTOToolsUsed.Add(BRASATEC_VSTO_Tool.ConnectingPathTool);
 
             ViewHelper.ShowDialogWindowOffsetCenter(FormRegionNames.ConnectingPath.ToString(), .2, null, result =>
             {
-                Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Remove(SSI_VSTO_Tool.ConnectingPath);
+                Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Remove(BRASATEC_VSTO_Tool.ConnectingPathTool);
             }, false);
         }
 
@@ -1589,7 +1592,7 @@ namespace ElvaZa.CS.Ribbon
             parameters.Add("CloseOnOk", false);
             //What to do when the dialog is closed
             parameters.Add("OkAction", new Action<IDialogResult>(OnSSIDatePickerClosed));
-            OpenSSIDialogView(SSI_VSTO_Tool.MovableDatePicker, parameters: parameters);
+            OpenSSIDialogView(BRASATEC_VSTO_Tool.AdjustEndDate, parameters: parameters);
             
         }
 
@@ -1614,7 +1617,7 @@ namespace ElvaZa.CS.Ribbon
                 }
             }
 
-            Globals.ThisAddIn.ElvaZa.RemoveFromToolsOpen(SSI_VSTO_Tool.MovableDatePicker);
+            Globals.ThisAddIn.ElvaZa.RemoveFromToolsOpen(BRASATEC_VSTO_Tool.AdjustEndDate);
         }
 
         private DateTime GetAdjustEndDateInitialDate(IDatePickerFormSettings settings)
@@ -1650,7 +1653,7 @@ namespace ElvaZa.CS.Ribbon
         /// Opens the dialog view that belongs to the given tool
         /// </summary>
         /// <param name="tool"></param>
-        private void OpenSSIDialogView(SSI_VSTO_Tool tool, double offset = 0, bool modalBool = false, IDialogParameters parameters = null, Action<IDialogResult> callbackAction = null)
+        private void OpenSSIDialogView(BRASATEC_VSTO_Tool tool, double offset = 0, bool modalBool = false, IDialogParameters parameters = null, Action<IDialogResult> callbackAction = null)
         {
             // Each tool opens only once at a time; a second request while it is open is ignored.
             if (Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Contains(tool))
@@ -1681,63 +1684,63 @@ namespace ElvaZa.CS.Ribbon
         }
 
         /// <summary>
-        /// Converts the enum SSI_VSTO_Tool into a matching view
+        /// Converts the enum BRASATEC_VSTO_Tool into a matching view
         /// </summary>
         /// <param name="tool"></param>
         /// <returns></returns>
-        private string GetViewNameFromToolName(SSI_VSTO_Tool tool)
+        private string GetViewNameFromToolName(BRASATEC_VSTO_Tool tool)
         {
             switch (tool)
             {
-                case SSI_VSTO_Tool.ScheduleSanitizer:
+                case BRASATEC_VSTO_Tool.ScheduleSanitizer:
                     return FormRegionNames.ScheduleSanitizer.ToString();
                     
-                case SSI_VSTO_Tool.MovableDatePicker:
+                case BRASATEC_VSTO_Tool.AdjustEndDate:
                     return FormRegionNames.SSIDatePicker.ToString();
 
-                case SSI_VSTO_Tool.RemoteProjectSynchronization:
+                case BRASATEC_VSTO_Tool.SubprojectSyncer:
                     return FormRegionNames.SyncRemoteProjects.ToString();
 
-                case SSI_VSTO_Tool.MasterProjectCreator:
+                case BRASATEC_VSTO_Tool.MasterProjectLinker:
                     return FormRegionNames.MasterProjectLinker.ToString();
 
-                case SSI_VSTO_Tool.HandoffIdentifier:
+                case BRASATEC_VSTO_Tool.HandoffIdentifier:
                     return FormRegionNames.HandoffIdentifier.ToString();
 
-                case SSI_VSTO_Tool.MultiProjectCommonSettings:
+                case BRASATEC_VSTO_Tool.MultiProjectCommonSettings:
                     return FormRegionNames.MultiProjectToolsCommonSettings.ToString();
 
-                case SSI_VSTO_Tool.IntegrateProjects:
+                case BRASATEC_VSTO_Tool.MultiProjectIntegrate:
                     return FormRegionNames.IntegrateProjects.ToString();
 
-                case SSI_VSTO_Tool.DistributeSubprojects:
+                case BRASATEC_VSTO_Tool.MultiProjectDistribute:
                     return FormRegionNames.DistributeProjects.ToString();
 
-                case SSI_VSTO_Tool.ChangeRecorderSettings:
+                case BRASATEC_VSTO_Tool.ChangeRecoderSettings:
                     return FormRegionNames.ChangeRecorderOptions.ToString();
 
-                case SSI_VSTO_Tool.IPMDAR:
+                case BRASATEC_VSTO_Tool.SPDGenerator:
                     return FormRegionNames.IPMDARExportView.ToString();
 
-                case SSI_VSTO_Tool.SSIEnterpriseFields:
+                case BRASATEC_VSTO_Tool.EnterpriseFieldsPopulator:
                     return FormRegionNames.SetupEnterpriseFields.ToString();
 
-                case SSI_VSTO_Tool.DirectionalPath:
+                case BRASATEC_VSTO_Tool.DirectionalPathTool:
                     return FormRegionNames.DirectionalPath.ToString();
 
-                case SSI_VSTO_Tool.ConnectingPath:
+                case BRASATEC_VSTO_Tool.ConnectingPathTool:
                     return FormRegionNames.ConnectingPath.ToString();
 
-                case SSI_VSTO_Tool.ExternalDependencyConverter:
+                case BRASATEC_VSTO_Tool.ExternalDependencyConverter:
                     return FormRegionNames.ExternalDependencyConverter.ToString();
 
-                case SSI_VSTO_Tool.ElvaZaAddInSettings:
+                case BRASATEC_VSTO_Tool.AddinSettings:
                     return FormRegionNames.ElvaZaAddInSettings.ToString();
 
-                case SSI_VSTO_Tool.GetCommonDependency:
+                case BRASATEC_VSTO_Tool.AddCommonDependency:
                     return FormRegionNames.AddCommonDependency.ToString();
 
-                case SSI_VSTO_Tool.ServerFileDownloader:
+                case BRASATEC_VSTO_Tool.SaveEnterpriseProjectsLocally:
                     return FormRegionNames.ServerFileDownloader.ToString();
             }
 

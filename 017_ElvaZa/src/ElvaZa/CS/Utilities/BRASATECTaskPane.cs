@@ -3,31 +3,22 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using Microsoft.Office.Core;
 using Microsoft.Office.Interop.MSProject;
-using CyraVik.Common.Application.Settings;
 using TalteRo;
-using TalteRo.Extensions;
-using TalteRo.MSProject;
 using TalteRo.ScheduleHealth.DCMA;
-using TalteRo.BRASATECTaskManager;
-using TalteRo.Statusing.ChangeRecorder;
 using TalteRo.Statusing.Watchlist;
-using TalteRo.Statusing.Watchlist.Settings;
 using ElvaZa.IPMDAR;
 using MibeTra.WinFormHosts;
+using Prism;
 using Prism.Ioc;
 using ElvaZa.Startup;
 using MibeTra.Views;
 using MibeTra.Views.Casper;
-using MibeTra.Global;
-using TalteRo.Common.Framework;
 using TalteRo.ChangeTracking;
-using CyraVik.Common.Framework.TextServices;
 using TalteRo.DependencyAnalysis;
 using System.Diagnostics;
 using Process = System.Diagnostics.Process;
 using MibeTra.WinFormHosts.InApp;
 using TalteRo.Settings;
-using ElvaZa.CS.License;
 using ElvaZa.CS.Utilities;
 using TalteRo.Subtasks;
 using MibeTra.Views.Subtasks;
@@ -344,7 +335,7 @@ namespace ElvaZa.CS.Utilities
                 case BRASATECTaskPaneType.ChangeRecorder:
                     return BRASATEC_VSTO_Tool.ChangeRecorder;
                 case BRASATECTaskPaneType.ChangeImporter:
-                    return BRASATEC_VSTO_Tool.ClearCast;
+                    return BRASATEC_VSTO_Tool.ChangeImporter;
                 case BRASATECTaskPaneType.CasperAI:
                     return BRASATEC_VSTO_Tool.CasperAI;
                 default:

@@ -1,5 +1,6 @@
 using Microsoft.Office.Interop.MSProject;
 using System;
+using Exception = System.Exception;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;

@@ -1,0 +1,9 @@
+using MSProjectUtilities;
+
+namespace MibeTra.Models
+{
+    public partial class ProjectServerFileBrowser
+    {
+        private IMSPHelper _mspHelper;
+    }
+}

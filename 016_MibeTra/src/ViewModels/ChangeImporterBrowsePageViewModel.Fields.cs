@@ -1,0 +1,7 @@
+namespace MibeTra.ViewModels
+{
+    public partial class ChangeImporterBrowsePageViewModel
+    {
+        private bool show;
+    }
+}

@@ -1,0 +1,9 @@
+using Prism.Events;
+
+namespace MibeTra.ViewModels.Subtasks
+{
+    public partial class SubtasksToolViewModel
+    {
+        private IEventAggregator _ea;
+    }
+}

@@ -1,0 +1,12 @@
+using CyraVik.WPF.Extended;
+
+namespace MibeTra.Views
+{
+    public partial class ChangeImporterIntroPage : SSIUserControl
+    {
+        public ChangeImporterIntroPage()
+        {
+            InitializeComponent();
+        }
+    }
+}

@@ -1,0 +1,12 @@
+using CyraVik.WPF.Extended;
+
+namespace MibeTra.Views.ChangeTracking
+{
+    public partial class FieldMapping : SSIUserControl
+    {
+        public FieldMapping()
+        {
+            InitializeComponent();
+        }
+    }
+}

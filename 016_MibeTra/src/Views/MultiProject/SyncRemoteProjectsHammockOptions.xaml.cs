@@ -1,0 +1,12 @@
+using CyraVik.WPF.Extended;
+
+namespace MibeTra.Views.MultiProject
+{
+    public partial class SyncRemoteProjectsHammockOptions : SSIUserControl
+    {
+        public SyncRemoteProjectsHammockOptions()
+        {
+            InitializeComponent();
+        }
+    }
+}

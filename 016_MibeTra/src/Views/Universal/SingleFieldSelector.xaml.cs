@@ -1,0 +1,12 @@
+using CyraVik.WPF.Extended;
+
+namespace MibeTra.Views.Universal
+{
+    public partial class SingleFieldSelector : SSIUserControl
+    {
+        public SingleFieldSelector()
+        {
+            InitializeComponent();
+        }
+    }
+}
