@@ -1,0 +1,65 @@
+using System.Linq;
+using System.Windows.Input;
+using Microsoft.Office.Interop.MSProject;
+using MibeTra.ViewModels;
+using Prism.Ioc;
+using Prism.Regions;
+using TalteRo.ChangeTracking;
+using Xunit;
+
+namespace MibeTra.Tests
+{
+    /// <summary>
+    /// The task panes' view models (14-point assessment, toolbox, change recorder) run over the sample schedule with no WPF window.
+    /// </summary>
+    public class PaneTests : TalteRo.Tests.AddIn
+    {
+        public PaneTests() => Container.RegisterSingleton<IRegionManager, RegionManager>();
+
+        [Fact]
+        public void FourteenPointPane_RunFillsTheAuditResultsOfTheActiveProject()
+        {
+            var vm = Resolve<BRASATEC14PointAssessmentViewModel>();
+            vm.Initialize();
+            try
+            {
+                ((ICommand)vm.RunCommand).Execute(null);
+
+                Assert.True(vm.FourteenPointRan);
+                Assert.False(vm.AuditResults.PositiveLag.Passed);
+                Assert.Equal(2, vm.AuditResults.SSorFFDependencies.Numerator);
+            }
+            finally { vm.Dispose(); }
+        }
+
+        [Fact]
+        public void ToolboxPane_TrimsAndProperCasesTheSelectedNames()
+        {
+            T("Backend").Name = "  backend work ";
+            App.SelectTaskField(7, "Name", false, null, 1);
+            var vm = Resolve<ToolboxViewModel>();
+
+            ((ICommand)vm.TrimTextCommand).Execute(null);
+            ((ICommand)vm.ProperCaseCommand).Execute(null);
+
+            Assert.Equal("Backend Work", Prj.Tasks[7].Name);
+            Assert.Equal("Frontend", Prj.Tasks[8].Name);
+        }
+
+        [Fact]
+        public void RecorderPane_ShowsARecordedFieldChangeUnderItsTask()
+        {
+            var recorder = Resolve<ISSIChangeRecorder>();
+            recorder.StartTrackingChanges();
+            Assert.True(ApplicationClass.RaiseProjectBeforeTaskChange(T("Backend"), PjField.pjTaskText2, "Slipped"));
+            T("Backend").Text2 = "Slipped";
+            var vm = Resolve<ChangeRecorderSummaryViewModel>();
+            vm.Initialize();
+            try
+            {
+                Assert.Equal("Tracked Changes|Changed Tasks|7|Changed Fields|Text2", string.Join("|", vm.TrackedChangeHieracrchicalItems.Select(i => i.Name)));
+            }
+            finally { vm.Dispose(); recorder.StopTrackingChanges(); }
+        }
+    }
+}
