@@ -1521,6 +1521,7 @@ namespace ElvaZa.CS.Ribbon
             }
 
             var controller = Globals.ThisAddIn.Boostrapper.Container.Resolve<ConnectingPathController>();
+            controller.Settings.SetProject(Globals.ThisAddIn.Application.ActiveProject);
             var optimizer = Globals.ThisAddIn.Boostrapper.Container.Resolve<IMSPOptimizer>();
             optimizer.OptimizeStart(false);
 
