@@ -100,7 +100,18 @@ namespace JalviLio.Tests
             Assert.Equal(expected, Finder().FindCurrentSelectionInProject());
         }
 
+        [Fact]
+        public void FilterProject_ShowsOnlyTheTasksNamedInTheSelectedCells()
+        {
+            TaskSheet().Range["A2:A4"].Select();
+            Assert.Equal(FindFilterResult.Success, Finder().FilterForCurrentSelectionInProject());
+            var uids = Project.ActiveProject.Tasks.Cast<MSP.Task>().Where(t => t.Name == "Design" || t.Name == "Backend").Select(t => t.UniqueID.ToString());
+            var filter = (object[])MSP.ApplicationClass.State.Single(k => k.Key.StartsWith("AutoFilter:")).Value;
+            Assert.Equal(string.Join("\t", uids), filter[2]);
+        }
+
         [Theory]
+        [InlineData("A4:A4", FindFilterResult.SelectionNotFoundError)]
         [InlineData("A5:A5", FindFilterResult.NullSelectionError)]
         [InlineData("B5:B5", FindFilterResult.FieldNotFoundError)]
         public void FilterProject_ReportsAnEmptySelectionOrUnknownHeader(string address, FindFilterResult expected)

@@ -55,7 +55,7 @@ namespace JalviLio.FindAndFilter
 
         public FindFilterResult FilterForCurrentSelectionInProject()
         {
-            // This result is kept unless the selection is empty or the header is unknown.
+            // This result is kept unless the selection is empty, the header is unknown or a task matches.
             var retVal = FindFilterResult.SelectionNotFoundError;
 
             Worksheet _xlActiveSheet = _xlApp.ActiveSheet;
@@ -91,7 +91,14 @@ namespace JalviLio.FindAndFilter
 
                      if (!string.IsNullOrWhiteSpace(rangeFilterVal.ToString()))
                      {
+                        tempTaskList.AddRange(_mspApp.Application.ActiveProject.Tasks.Cast<Microsoft.Office.Interop.MSProject.Task>().Where(t => t != null && t.GetField(f.Value) == rangeFilterVal.ToString()));
                      }
+                  }
+
+                  if (tempTaskList.Count > 0)
+                  {
+                     MSPViewUtilities.FilterTaskViewForUniqueValues(_mspApp.Application, Microsoft.Office.Interop.MSProject.PjField.pjTaskUniqueID, tempTaskList.Select(t => t.UniqueID.ToString()).ToList(), true);
+                     retVal = FindFilterResult.Success;
                   }
 
                }
