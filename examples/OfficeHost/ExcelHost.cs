@@ -44,7 +44,7 @@ namespace OfficeHost
             var ribbon = addIn.Ribbons.OfType<RibbonBase>().Single();
             var cells = Cells(excel);
             var state = MSP.ApplicationClass.State.ToDictionary(k => k.Key, k => Program.Show(k.Value));
-            PowerPointHost.Click(addIn.BRASATECApp, ribbon, clicks);
+            PowerPointHost.Click(ribbon, clicks);
 
             var after = Cells(excel);
             book.SaveAs(Path.GetFullPath(output ?? Path.ChangeExtension(args[0], ".out.xlsx")));

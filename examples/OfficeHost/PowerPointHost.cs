@@ -75,7 +75,7 @@ namespace OfficeHost
             using (var winproj = Process.Start(exe, "600"))
             {
                 Console.WriteLine($"started a stand-in process named WINPROJ (/bin/sleep, pid {winproj.Id}): MileVo checks MS Project runs by that name");
-                Click(addIn.BRASATECApp, ribbon, clicks);
+                Click(ribbon, clicks);
                 winproj.Kill();
             }
             Directory.Delete(Path.GetDirectoryName(exe), true);
@@ -88,11 +88,9 @@ namespace OfficeHost
             return 0;
         }
 
-        /// <summary>Prints the licence check's answer, then clicks each named control as a user would and prints how it ended.</summary>
-        internal static void Click(CyraVik.Common.IAldeTix product, RibbonBase ribbon, IEnumerable<string> names)
+        /// <summary>Clicks each named control as a user would and prints how it ended.</summary>
+        internal static void Click(RibbonBase ribbon, IEnumerable<string> names)
         {
-            var licence = product.IsSSIAppOkayToUse();
-            Console.WriteLine($"licence check {(licence.Item1 ? "passes" : "refuses (licensed controls end at it)")}: {licence.Item2}");
             foreach (var name in names)
             {
                 Console.WriteLine("click " + name);

@@ -119,7 +119,7 @@ namespace TalteRo.RiskAssessments
                 return false;
             }
 
-            // Only sensitivity analysis needs a most likely value inside the range.
+            // Only the schedule risk analysis needs a most likely value inside the range.
             if (analysisType == RiskAssessmentType.SRA)
             {
                 if (MostLikelyDuration == 0)

@@ -95,7 +95,7 @@ namespace TalteRo.ScheduleHealth
             var prj = prjApp.Application.ActiveProject;
             if (prj != null)
             {
-                var originalValue = GetOriginalSetting(OriginalSSIAuditRegistrySetting.ExclusionField, Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag10);
+                var originalValue = GetOriginalSetting(OriginalBRASATECAuditRegistrySetting.ExclusionField, Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag10);
 
                 // The legacy value is passed as the value to add; how an existing property is
                 // treated depends on AddCustomProperty.
@@ -113,7 +113,7 @@ namespace TalteRo.ScheduleHealth
             var prj = prjApp.Application.ActiveProject;
             if (prj != null)
             {
-                var originalValue = GetOriginalSetting(OriginalSSIAuditRegistrySetting.ExclusionField, Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag10);
+                var originalValue = GetOriginalSetting(OriginalBRASATECAuditRegistrySetting.ExclusionField, Microsoft.Office.Interop.MSProject.PjField.pjTaskFlag10);
 
                 // The legacy value is the fallback when the project has no stored property.
                 ExclusionFlagField = prj.GetCustomProperty($"{basePrefix}ExclusionFlagField", originalValue);
@@ -124,26 +124,26 @@ namespace TalteRo.ScheduleHealth
         /// Reads a setting from the legacy registry keys and project properties and returns
         /// defaultValue when it cannot be resolved. T must be convertible from the stored type.
         /// </summary>
-        protected T GetOriginalSetting<T>(OriginalSSIAuditRegistrySetting originalSetting, T defaultValue)
+        protected T GetOriginalSetting<T>(OriginalBRASATECAuditRegistrySetting originalSetting, T defaultValue)
         {
             string path = @"HKEY_CURRENT_USER\SOFTWARE\VB and VBA Program Settings\SSI_Audits\Settings";
             var returnValue = defaultValue;
 
             switch(originalSetting)
             {
-                case OriginalSSIAuditRegistrySetting.IncludeInactiveTasks:
+                case OriginalBRASATECAuditRegistrySetting.IncludeInactiveTasks:
                     returnValue = RegistryHelper.GetRegistryKeyValue<T>(path, "ckIncludeInactive", defaultValue);
                     break;
-                case OriginalSSIAuditRegistrySetting.ObserveExclusionFlag:
+                case OriginalBRASATECAuditRegistrySetting.ObserveExclusionFlag:
                     returnValue = RegistryHelper.GetRegistryKeyValue<T>(path, "ExcludeFlag", defaultValue);
                     break;
-                case OriginalSSIAuditRegistrySetting.IncludeMilestones:
+                case OriginalBRASATECAuditRegistrySetting.IncludeMilestones:
                     returnValue = RegistryHelper.GetRegistryKeyValue<T>(path, "UseMilestones", defaultValue);
                     break;
-                case OriginalSSIAuditRegistrySetting.IncludeTasksNotBaselined:
+                case OriginalBRASATECAuditRegistrySetting.IncludeTasksNotBaselined:
                     returnValue = RegistryHelper.GetRegistryKeyValue<T>(path, "UseNoBaseline", defaultValue);
                     break;
-                case OriginalSSIAuditRegistrySetting.RunFor:
+                case OriginalBRASATECAuditRegistrySetting.RunFor:
                     // The legacy key is a bool, so it maps only to SelectedTasks; false keeps the
                     // caller's default.
                     var useSelectedTasks = RegistryHelper.GetRegistryKeyValue<bool>(path, "UseSelected", false);
@@ -159,20 +159,20 @@ namespace TalteRo.ScheduleHealth
                         returnValue = defaultValue;
                     }
                     break;
-                case OriginalSSIAuditRegistrySetting.ErrorLogField:
-                case OriginalSSIAuditRegistrySetting.ExclusionField:
+                case OriginalBRASATECAuditRegistrySetting.ErrorLogField:
+                case OriginalBRASATECAuditRegistrySetting.ExclusionField:
                     // The default field constant is turned into a name so the legacy project
                     // property, which stores a field name, can override it.
                     var fldName = prjApp.Application.FieldConstantToFieldName((Microsoft.Office.Interop.MSProject.PjField)Convert.ChangeType(defaultValue, typeof(Microsoft.Office.Interop.MSProject.PjField)));
 
-                    if(originalSetting == OriginalSSIAuditRegistrySetting.ErrorLogField)
+                    if(originalSetting == OriginalBRASATECAuditRegistrySetting.ErrorLogField)
                     {
                         // ActiveProject is used without a null check, so this case needs an open
                         // project.
                         fldName = prjApp.Application.ActiveProject.GetCustomProperty("ErrorLog", fldName);
                     }
 
-                    if (originalSetting == OriginalSSIAuditRegistrySetting.ExclusionField)
+                    if (originalSetting == OriginalBRASATECAuditRegistrySetting.ExclusionField)
                     {
                         fldName = prjApp.Application.ActiveProject.GetCustomProperty("ExcludeFlag", fldName);
                     }
@@ -188,7 +188,7 @@ namespace TalteRo.ScheduleHealth
                         returnValue = defaultValue;
                     }
                     break;
-                case OriginalSSIAuditRegistrySetting.UseMSPCriticalPath:
+                case OriginalBRASATECAuditRegistrySetting.UseMSPCriticalPath:
                     // This setting lives under a different legacy key from the other settings.
                     path = @"HKEY_CURRENT_USER\SOFTWARE\VB and VBA Program Settings\SSITraceTools\AuditSettings";
                     returnValue = RegistryHelper.GetRegistryKeyValue<T>(path, "optMSPCPID", defaultValue);

@@ -585,7 +585,7 @@ namespace MibeTra.ViewModels
                 IsAnalyzing = true;
                 // OptimizeEnd is called after the try/catch, so screen updating is always
                 // restored, even when the run throws.
-                _mspHelper.Optimizer.OptimizeStart();
+                _mspHelper.Optimizer.OptimizeStart(true);
                 try
                 {
                     AuditResults = fourteenPointRunner.Run(_mspHelper.Application.ActiveProject);
@@ -860,7 +860,7 @@ namespace MibeTra.ViewModels
             }
             else
             {
-                _mspHelper.Optimizer.OptimizeStart();
+                _mspHelper.Optimizer.OptimizeStart(false);
                 _mspHelper.Application.SetAutoFilter("Critical", MSProject.PjAutoFilterType.pjAutoFilterCustom, "Equals", "Yes");
 
                 // Only the last two arguments are set; the others are Type.Missing so those

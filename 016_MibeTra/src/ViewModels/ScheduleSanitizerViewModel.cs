@@ -440,7 +440,7 @@ namespace MibeTra.ViewModels
                 _mspHelper.Optimizer.OptimizeStart(true);
 
                 // The result carries Result, Message and ChangedTasks; only ChangedTasks is used,
-                // and only for the optional spreadsheet export on Success.
+                // and only for the optional spreadsheet export on Warning.
                 var result = _scheduleSanitizer.SanitizeSchedule();
 
                 // OptimizeEnd and TurnEventsOn must run in the reverse order of their start calls,
@@ -454,13 +454,13 @@ namespace MibeTra.ViewModels
 
                 switch (result.Result)
                 {
-                    case SanitizationResult.Warning:
+                    case SanitizationResult.Success:
                         System.Windows.Forms.MessageBox.Show(result.Message, "BRASATEC Tools for Microsoft Project", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information);
                         break;
 
-                    case SanitizationResult.Success:
-                        // On success the message is shown as a Yes/No question; Yes exports the
-                        // changed tasks to a workbook.
+                    case SanitizationResult.Warning:
+                        // When tasks changed the message is shown as a Yes/No question; Yes exports
+                        // the changed tasks to a workbook.
                         newResult = System.Windows.Forms.MessageBox.Show(result.Message, "BRASATEC Tools for Microsoft Project", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Warning);
                         if (newResult == System.Windows.Forms.DialogResult.Yes)
                         {

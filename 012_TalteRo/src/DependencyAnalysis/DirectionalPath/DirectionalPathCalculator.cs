@@ -676,7 +676,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
 
                 if (needsLooking)
                 {
-                    if (_settings.NearPathsDefinition == NearDirectionalPathDefinition.AnythingWithinXDays)
+                    if (_settings.NearPathsDefinition == NearDirectionalPathDefinition.NextClosestPath)
                         _drivingSlackUpperLimit = (double)upt.PathDrivingSlack / upt.PathTask.TaskCalendar().MinutesPerDay();
 
                     GetDrivingSlackPathTasksRecursive(upt, nextSDP, currentPathTasksPlusDepTasks);
@@ -731,7 +731,7 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
                 return new List<DirectionalPathDependency>();
 
             var depToFollow = new List<DirectionalPathDependency>();
-            if (_settings.NearPathsDefinition == NearDirectionalPathDefinition.AnythingWithinXDays)
+            if (_settings.NearPathsDefinition == NearDirectionalPathDefinition.NextClosestPath)
             {
                 int minDS;
                 if (_tempDepDir == MSPDependencyDirection.Predecessor)

@@ -238,7 +238,7 @@ namespace TalteRo.ScheduleHealth.DCMA
 
 
                 // try to derive setting from app SSISettings
-                bool useMSPCritical = base.GetOriginalSetting(OriginalSSIAuditRegistrySetting.UseMSPCriticalPath, true);
+                bool useMSPCritical = base.GetOriginalSetting(OriginalBRASATECAuditRegistrySetting.UseMSPCriticalPath, true);
 
                 if (useMSPCritical)
                 {

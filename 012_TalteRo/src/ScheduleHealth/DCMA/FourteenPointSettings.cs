@@ -344,12 +344,12 @@ namespace TalteRo.ScheduleHealth.DCMA {
                 // an "exclude" default. With no older value, include=false gives
                 // ExcludeInactiveTasks=true, which matches the fallback in
                 // GetProjectLevelSettings.
-                project.AddCustomProperty($"{settingsPrefix}ExcludeInactiveTasks", !GetOriginalSetting(OriginalSSIAuditRegistrySetting.IncludeInactiveTasks, false));
-                project.AddCustomProperty($"{settingsPrefix}ObserveExclusionFlag", GetOriginalSetting(OriginalSSIAuditRegistrySetting.ObserveExclusionFlag, false));
-                project.AddCustomProperty($"{settingsPrefix}RunFor", GetOriginalSetting(OriginalSSIAuditRegistrySetting.RunFor, OperationOption.AllTasks));
+                project.AddCustomProperty($"{settingsPrefix}ExcludeInactiveTasks", !GetOriginalSetting(OriginalBRASATECAuditRegistrySetting.IncludeInactiveTasks, false));
+                project.AddCustomProperty($"{settingsPrefix}ObserveExclusionFlag", GetOriginalSetting(OriginalBRASATECAuditRegistrySetting.ObserveExclusionFlag, false));
+                project.AddCustomProperty($"{settingsPrefix}RunFor", GetOriginalSetting(OriginalBRASATECAuditRegistrySetting.RunFor, OperationOption.AllTasks));
                 // Same inversion as above: with no older value, ExcludeMilestones defaults to
                 // true.
-                project.AddCustomProperty($"{settingsPrefix}ExcludeMilestones", !GetOriginalSetting(OriginalSSIAuditRegistrySetting.IncludeMilestones, false));
+                project.AddCustomProperty($"{settingsPrefix}ExcludeMilestones", !GetOriginalSetting(OriginalBRASATECAuditRegistrySetting.IncludeMilestones, false));
 
                 project.AddCustomProperty($"{settingsPrefix}ExcludeLOEs", false);
                 project.AddCustomProperty($"{settingsPrefix}ExcludePlanningPackages", false);
