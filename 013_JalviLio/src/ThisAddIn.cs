@@ -1,4 +1,7 @@
+using System;
+using System.IO;
 using CyraVik.Common;
+using CyraVik.Common.Application;
 using JalviLio.Utilities;
 
 namespace JalviLio
@@ -13,10 +16,32 @@ namespace JalviLio
 
         private void ThisAddIn_Startup(object sender, System.EventArgs e)
         {
-            // The bootstrapper sets BRASATECApp, whose install directory the macro runner reads.
+            // As the PowerPoint add-in starts: the WPF application and its resources come first, then the
+            // bootstrapper, which sets BRASATECApp, whose install directory the macro runner reads.
+            RunWhereWPFIsPresent(() =>
+            {
+                BRASATECBoostrapper.StartupBRASATEC_WPFApplication();
+                BRASATECBoostrapper.LoadResourceDictionaries();
+            });
             Boostrapper = new XlBootstrapper();
             Boostrapper.Run();
             VBAMacros = new BRASATECExcelVBA();
+            // Welcome form when there is no key, update check when one is due.
+            RunWhereWPFIsPresent(() => Boostrapper.PerformFirstTimeOpeningOperations(new IntPtr(Application.Hwnd)));
+        }
+
+        private void ThisAddIn_Shutdown(object sender, System.EventArgs e)
+        {
+            RunWhereWPFIsPresent(() => Boostrapper?.ShutdownBRASATEC_WPFApplication());
+        }
+
+        /// <summary>
+        /// Where PresentationFramework is missing (Mono) the add-in runs without its WPF windows.
+        /// </summary>
+        private static void RunWhereWPFIsPresent(Action step)
+        {
+            try { step(); }
+            catch (Exception e) when (e is FileNotFoundException || e is TypeLoadException) { }
         }
 
         #region VSTO generated code
@@ -24,6 +49,7 @@ namespace JalviLio
         private void InternalStartup()
         {
             this.Startup += new System.EventHandler(ThisAddIn_Startup);
+            this.Shutdown += new System.EventHandler(ThisAddIn_Shutdown);
         }
 
         #endregion

@@ -13,6 +13,7 @@ namespace JalviLio.Ribbon
     {
         private void Ribbon_Load(object sender, RibbonUIEventArgs e)
         {
+            CheckForLicenseKey();
         }
 
         public bool CheckForLicenseKey()

@@ -5,6 +5,7 @@ using Microsoft.Office.Core;
 using Prism.Ioc;
 using CyraVik.Common;
 using CyraVik.Common.Application;
+using MSProjectUtilities;
 using TalteRo;
 using ElvaZa.CS.Ribbon;
 using ElvaZa.Startup;
@@ -30,6 +31,8 @@ namespace ElvaZa
             Boostrapper = new ElvaZaBootstrapper();
             Boostrapper.Run();
             ElvaZa = Boostrapper.Container.Resolve<ElvaZaApplication>();
+            // As PowerPoint's add-in does: welcome form when no key, update check when due.
+            RunWhereWPFIsPresent(() => Boostrapper.PerformFirstTimeOpeningOperations(Application.ActiveWindow.Handle()));
             BRASATECApp.Logger.Log("Add-in startup complete.");
         }
 
