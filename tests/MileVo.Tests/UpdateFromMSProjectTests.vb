@@ -1,21 +1,18 @@
+Imports System.Reflection
 Imports Xunit
 
 ''' <summary>Job 20: the ribbon's update button, after the sample schedule changed in MS Project.</summary>
 Public Class UpdateFromMSProjectTests
 
+    ''' <summary>From just behind the button's checks (licence, old-version shapes, timeline, no categories): the ribbon's own update.</summary>
     <Fact>
     Public Sub RedrawsAShapeWhoseTaskFinishMovedInTheSchedule()
         Dim slide = AddIn.Start() : AddIn.Import(slide)
-        Dim before = AddIn.Named(slide, "Backend")
-        Dim left = before.Left
+        Dim left = AddIn.Named(slide, "Backend").Left
         AddIn.Project.ActiveProject.Tasks.UniqueID(7).Finish = #2/5/2025 5:00PM#
 
-        AddIn.WithMSProject(Sub()
-                                Dim updater As New MileVo.MSPUpdater
-                                MileVo.Task.CleanTaskShapes(slide.Presentation, slide.SlideID)
-                                updater.UpdateAllShapesDatesToMSP(slide.Presentation, slide.SlideID)
-                                MileVo.Task.CheckTimelineAndAdjustShapes(updater.Pres, updater.SlideID, updater.MinStart, updater.MaxFinish)
-                            End Sub)
+        Dim update = GetType(MileVo.PresentationProRibbon).GetMethod("CreateUpdaterAndUpdate", BindingFlags.NonPublic Or BindingFlags.Instance)
+        AddIn.WithMSProject(Sub() update.Invoke(New MileVo.PresentationProRibbon(), Nothing))
 
         Dim after = AddIn.Named(slide, "Backend")
         Assert.Equal(#2/5/2025 5:00PM#, MileVo.Task.GetTaskShapeFinish(after))
