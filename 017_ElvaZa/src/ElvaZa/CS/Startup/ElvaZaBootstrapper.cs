@@ -39,6 +39,7 @@ namespace ElvaZa.Startup
             containerRegistry.RegisterInstance(Globals.ThisAddIn.Application);
             containerRegistry.RegisterInstance<IMSPApp>(new MSPApp(Globals.ThisAddIn.Application));
             containerRegistry.RegisterSingleton<ISSIStatusBar, BRASATECStatusBar>();
+            containerRegistry.RegisterSingleton<TalteRo.Settings.ElvaZaRibbonSettings>();
         }
 
         protected override void ConfigureModuleCatalog(IModuleCatalog moduleCatalog)
