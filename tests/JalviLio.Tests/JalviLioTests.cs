@@ -23,7 +23,7 @@ namespace JalviLio.Tests
     /// install folder, and examples/Sample.xml open in the MS Project stand-in. The jobs are run from just behind the
     /// ribbon's licence check.
     /// </summary>
-    public class JalviLioTests
+    public partial class JalviLioTests
     {
         static readonly ApplicationClass Excel = new ApplicationClass();
         static readonly ThisAddIn AddIn = StartAddIn();
