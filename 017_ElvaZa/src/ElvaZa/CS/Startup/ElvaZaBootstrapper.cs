@@ -40,6 +40,7 @@ namespace ElvaZa.Startup
             containerRegistry.RegisterInstance<IMSPApp>(new MSPApp(Globals.ThisAddIn.Application));
             containerRegistry.RegisterSingleton<ISSIStatusBar, BRASATECStatusBar>();
             containerRegistry.RegisterSingleton<TalteRo.Settings.ElvaZaRibbonSettings>();
+            containerRegistry.Register<MibeTra.Models.IProjectServerFileBrowser, MibeTra.Models.ProjectServerFileBrowser>();
         }
 
         protected override void ConfigureModuleCatalog(IModuleCatalog moduleCatalog)
