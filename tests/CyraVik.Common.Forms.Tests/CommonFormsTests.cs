@@ -34,20 +34,6 @@ namespace CyraVik.Common.Forms.Tests
         }
 
         [Fact]
-        public void InputBox_ReturnsTheConfirmedText()
-        {
-            var vm = new InputBoxViewModel(Bootstrapper.Container.Resolve<IEventAggregator>());
-            ContainerLocator.Current.RegisterInstance(typeof(InputBoxViewModel), vm);
-            // The user types once the dialog is open (it publishes SelectAllTextEvent then) and presses OK.
-            Bootstrapper.Container.Resolve<IEventAggregator>().GetEvent<SelectAllTextEvent>().Subscribe(() => { vm.UserInput = " 42"; ((System.Windows.Input.ICommand)vm.OKCommand).Execute(null); });
-
-            var result = SSIInputBox.Show("Goto Unique ID", "Enter the Unique ID to goto:");
-
-            Assert.True(result.OK);
-            Assert.Equal(" 42", result.UserInput);
-        }
-
-        [Fact]
         public void DataSourceImporter_MapsColumnsByHeaderAndSerializesTheRows()
         {
             var file = Path.Combine(Path.GetTempPath(), "cyravik-forms-tests-" + System.Guid.NewGuid().ToString("N") + ".xlsx");

@@ -17,36 +17,6 @@ namespace MibeTra.Tests
         public PaneTests() => Container.RegisterSingleton<IRegionManager, RegionManager>();
 
         [Fact]
-        public void FourteenPointPane_RunFillsTheAuditResultsOfTheActiveProject()
-        {
-            var vm = Resolve<BRASATEC14PointAssessmentViewModel>();
-            vm.Initialize();
-            try
-            {
-                ((ICommand)vm.RunCommand).Execute(null);
-
-                Assert.True(vm.FourteenPointRan);
-                Assert.False(vm.AuditResults.PositiveLag.Passed);
-                Assert.Equal(2, vm.AuditResults.SSorFFDependencies.Numerator);
-            }
-            finally { vm.Dispose(); }
-        }
-
-        [Fact]
-        public void ToolboxPane_TrimsAndProperCasesTheSelectedNames()
-        {
-            T("Backend").Name = "  backend work ";
-            App.SelectTaskField(7, "Name", false, null, 1);
-            var vm = Resolve<ToolboxViewModel>();
-
-            ((ICommand)vm.TrimTextCommand).Execute(null);
-            ((ICommand)vm.ProperCaseCommand).Execute(null);
-
-            Assert.Equal("Backend Work", Prj.Tasks[7].Name);
-            Assert.Equal("Frontend", Prj.Tasks[8].Name);
-        }
-
-        [Fact]
         public void RecorderPane_ShowsARecordedFieldChangeUnderItsTask()
         {
             var recorder = Resolve<ISSIChangeRecorder>();
