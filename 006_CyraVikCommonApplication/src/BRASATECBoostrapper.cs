@@ -151,6 +151,15 @@ namespace CyraVik.Common.Application
             regionAdapterMappings.RegisterMapping(typeof(BRASATECTabControl), Container.Resolve<BRASATECTabControlRegionAdapter>());
         }
 
+        /// <summary>
+        /// Where PresentationFramework is missing (Mono) the add-in runs without its WPF windows.
+        /// </summary>
+        public static void RunWhereWPFIsPresent(Action step)
+        {
+            try { step(); }
+            catch (Exception e) when (e is FileNotFoundException || e is TypeLoadException) { }
+        }
+
         public static void StartupBRASATEC_WPFApplication()
         {
             var app = Application.Current;

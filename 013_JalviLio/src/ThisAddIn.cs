@@ -1,5 +1,4 @@
 using System;
-using System.IO;
 using CyraVik.Common;
 using CyraVik.Common.Application;
 using JalviLio.Utilities;
@@ -18,7 +17,7 @@ namespace JalviLio
         {
             // As the PowerPoint add-in starts: the WPF application and its resources come first, then the
             // bootstrapper, which sets BRASATECApp, whose install directory the macro runner reads.
-            RunWhereWPFIsPresent(() =>
+            BRASATECBoostrapper.RunWhereWPFIsPresent(() =>
             {
                 BRASATECBoostrapper.StartupBRASATEC_WPFApplication();
                 BRASATECBoostrapper.LoadResourceDictionaries();
@@ -27,21 +26,12 @@ namespace JalviLio
             Boostrapper.Run();
             VBAMacros = new BRASATECExcelVBA();
             // Welcome form when there is no key, update check when one is due.
-            RunWhereWPFIsPresent(() => Boostrapper.PerformFirstTimeOpeningOperations(new IntPtr(Application.Hwnd)));
+            BRASATECBoostrapper.RunWhereWPFIsPresent(() => Boostrapper.PerformFirstTimeOpeningOperations(new IntPtr(Application.Hwnd)));
         }
 
         private void ThisAddIn_Shutdown(object sender, System.EventArgs e)
         {
-            RunWhereWPFIsPresent(() => Boostrapper?.ShutdownBRASATEC_WPFApplication());
-        }
-
-        /// <summary>
-        /// Where PresentationFramework is missing (Mono) the add-in runs without its WPF windows.
-        /// </summary>
-        private static void RunWhereWPFIsPresent(Action step)
-        {
-            try { step(); }
-            catch (Exception e) when (e is FileNotFoundException || e is TypeLoadException) { }
+            BRASATECBoostrapper.RunWhereWPFIsPresent(() => Boostrapper?.ShutdownBRASATEC_WPFApplication());
         }
 
         #region VSTO generated code

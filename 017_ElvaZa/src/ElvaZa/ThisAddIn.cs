@@ -23,7 +23,7 @@ namespace ElvaZa
         private void ThisAddIn_Startup(object sender, System.EventArgs e)
         {
             // The WPF application comes first, then the bootstrapper, which sets BRASATECApp.
-            RunWhereWPFIsPresent(() =>
+            BRASATECBoostrapper.RunWhereWPFIsPresent(() =>
             {
                 BRASATECBoostrapper.StartupBRASATEC_WPFApplication();
                 BRASATECBoostrapper.LoadResourceDictionaries();
@@ -32,23 +32,14 @@ namespace ElvaZa
             Boostrapper.Run();
             ElvaZa = Boostrapper.Container.Resolve<ElvaZaApplication>();
             // As PowerPoint's add-in does: welcome form when no key, update check when due.
-            RunWhereWPFIsPresent(() => Boostrapper.PerformFirstTimeOpeningOperations(Application.ActiveWindow.Handle()));
+            BRASATECBoostrapper.RunWhereWPFIsPresent(() => Boostrapper.PerformFirstTimeOpeningOperations(Application.ActiveWindow.Handle()));
             BRASATECApp.Logger.Log("Add-in startup complete.");
         }
 
         private void ThisAddIn_Shutdown(object sender, System.EventArgs e)
         {
             ElvaZa?.Dispose();
-            RunWhereWPFIsPresent(() => Boostrapper?.ShutdownBRASATEC_WPFApplication());
-        }
-
-        /// <summary>
-        /// Where PresentationFramework is missing (Mono) the add-in runs without its WPF windows.
-        /// </summary>
-        private static void RunWhereWPFIsPresent(Action step)
-        {
-            try { step(); }
-            catch (Exception e) when (e is FileNotFoundException || e is TypeLoadException) { }
+            BRASATECBoostrapper.RunWhereWPFIsPresent(() => Boostrapper?.ShutdownBRASATEC_WPFApplication());
         }
 
         /// <summary>
