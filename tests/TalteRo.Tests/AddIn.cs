@@ -47,10 +47,11 @@ namespace TalteRo.Tests
             Container.Resolve<IAldeTix>().Initialize(AldeTixName.SSI_Tools_For_MSProject, DateTime.Today, "1.0.0", () => { });
         }
 
-        public Project Open()
+        /// <summary>Opens a fresh copy of examples/Sample.xml, or of the named schedule in tests/data.</summary>
+        public Project Open(string testData = null)
         {
             var copy = Path.Combine(Path.GetTempPath(), "talte-" + Guid.NewGuid().ToString("N") + ".xml");
-            File.Copy(Path.Combine(Path.GetDirectoryName(SourceFile()), "..", "..", "examples", "Sample.xml"), copy);
+            File.Copy(testData == null ? Path.Combine(Path.GetDirectoryName(SourceFile()), "..", "..", "examples", "Sample.xml") : Path.Combine(Path.GetDirectoryName(SourceFile()), "..", "data", testData), copy);
             Assert.True(App.FileOpen(copy));
             return App.ActiveProject;
         }
