@@ -106,7 +106,7 @@ namespace MSProjectUtilities
             if (prj != null)
                 try
                 {
-                    Task t = prj.Tasks[uid];
+                    Task t = prj.Tasks.UniqueID[uid];
 
                     return true;
                 }

@@ -40,13 +40,31 @@ namespace Microsoft.Office.Interop.MSProject
         internal static ProjectClass Active => active;
         internal static ViewClass CurrentView() => ViewList.FirstOrDefault(v => v.Name == (string)State["View"]) ?? ViewList[0];
 
-        /// <summary>The open project of that path, else the project read from that Microsoft Project XML file (null if none).</summary>
+        /// <summary>The open project of that path, else the project read from that Microsoft Project XML file, or for an
+        /// enterprise project (&lt;&gt;\Name) from its server (null if none).</summary>
         public static ProjectClass Open(string path, bool activate)
         {
             if (string.IsNullOrEmpty(path)) return null;
-            var p = projects.FirstOrDefault(x => string.Equals(x.FullName, Path.GetFullPath(path), StringComparison.OrdinalIgnoreCase) || string.Equals(x.Name, path, StringComparison.OrdinalIgnoreCase));
-            if (p == null && File.Exists(path)) projects.Add(p = Mspdi.Read(path));
+            var enterprise = path.StartsWith("<>\\");
+            var p = projects.FirstOrDefault(x => string.Equals(x.FullName, enterprise ? path : Path.GetFullPath(path), StringComparison.OrdinalIgnoreCase) || string.Equals(x.Name, path, StringComparison.OrdinalIgnoreCase));
+            if (p == null && enterprise) { if ((p = Published(path)) != null) projects.Add(p); }
+            else if (p == null && File.Exists(path)) projects.Add(p = Mspdi.Read(path));
             if (p != null && activate) Activate(p);
+            return p;
+        }
+
+        /// <summary>A published project of the active profile's Project Server, read where the Project Server client stand-in reads
+        /// the published projects (a folder, a file: URL or a server on this machine), as the Microsoft Project XML file Projects/Name.xml.</summary>
+        static ProjectClass Published(string path)
+        {
+            var server = Current.Profiles.ActiveProfile.Server;
+            if (string.IsNullOrEmpty(server)) return null;
+            var name = path.Substring(3);
+            var file = server.StartsWith("http", StringComparison.OrdinalIgnoreCase) ? server.TrimEnd('/') + "/_api/ProjectServer/Projects/" + Uri.EscapeDataString(name) + ".xml"
+                : Path.Combine(server.StartsWith("file:", StringComparison.OrdinalIgnoreCase) ? new Uri(server).LocalPath : server, "Projects", name + ".xml");
+            if (!file.StartsWith("http", StringComparison.OrdinalIgnoreCase) && !File.Exists(file)) return null;
+            var p = Mspdi.Read(file);
+            p.FullName = path; p.Name = name;
             return p;
         }
 
@@ -55,7 +73,7 @@ namespace Microsoft.Office.Interop.MSProject
             active = p;
             window.Caption = p?.Name;
             selection.Tasks.Clear();
-            windowActivate?.Invoke(window);
+            if (p != null) windowActivate?.Invoke(window);
         }
 
         public Application Application { get => this; set { } }
@@ -158,7 +176,8 @@ namespace Microsoft.Office.Interop.MSProject
             return true;
         }
 
-        /// <summary>Selects the next task (after the selected one when Next) whose field passes the test.</summary>
+        /// <summary>Selects the next row of the view whose field passes the test: from the row below the selected task (above it,
+        /// going up, when Next is false) round to that task again; rows hidden by filters are not searched.</summary>
         public bool FindEx(object Field, object Test, object Value, object Next, object MatchCase, object FieldID, object TestID)
         {
             if (active == null) return false;
@@ -166,16 +185,15 @@ namespace Microsoft.Office.Interop.MSProject
             var test = (Convert.ToString(Test) ?? "equals").ToLowerInvariant();
             var value = Convert.ToString(Value) ?? "";
             var cmp = MatchCase is true ? StringComparison.Ordinal : StringComparison.OrdinalIgnoreCase;
-            var start = Next is false || selection.Tasks.Count == 0 ? 0 : active.TaskList.IndexOf(selection.Tasks[0]) + 1;
-            var hit = active.TaskList.Skip(start).FirstOrDefault(t =>
+            var rows = VisibleTasks().ToList();
+            if (Next is false) rows.Reverse();
+            var start = selection.Tasks.Count == 0 ? 0 : rows.IndexOf(selection.Tasks[0]) + 1;
+            var hit = rows.Skip(start).Concat(rows.Take(start)).FirstOrDefault(t =>
             {
                 var s = t.GetField(f);
                 return test.Contains("contain") ? s.IndexOf(value, cmp) >= 0 == !test.Contains("not") : string.Equals(s, value, cmp) == !test.Contains("not");
             });
-            if (hit == null) return false;
-            selection.Tasks.Clear();
-            selection.Tasks.Add(hit);
-            return true;
+            return hit != null && Select(new[] { hit });
         }
         public bool Find(object Field, object Test, object Value, object Next, object MatchCase, object FieldID, object TestID) => FindEx(Field, Test, Value, Next, MatchCase, FieldID, TestID);
 
@@ -183,6 +201,7 @@ namespace Microsoft.Office.Interop.MSProject
         {
             if (!add) selection.Tasks.Clear();
             selection.Tasks.AddRange(tasks.Where(t => t != null && !selection.Tasks.Contains(t)));
+            windowSelectionChange?.Invoke(window, selection, PjItemType.pjTaskItem);
             return true;
         }
         int Row => selection.Tasks.Count == 0 ? 0 : active.TaskList.IndexOf(selection.Tasks[0]) + 1;

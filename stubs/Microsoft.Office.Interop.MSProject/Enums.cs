@@ -1602,7 +1602,7 @@ namespace Microsoft.Office.Interop.MSProject
     public enum PjItemType
     {
         pjResourceItem = 1,
-        pjTask = 2,
+        pjTask = 0,
         pjTaskItem = 0,
     }
     public enum PjOrganizer

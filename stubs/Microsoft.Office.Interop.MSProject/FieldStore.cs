@@ -24,10 +24,10 @@ namespace Microsoft.Office.Interop.MSProject
         protected double D([CallerMemberName] string n = null) => G<double>(n);
         protected void S(object v, [CallerMemberName] string n = null) => Values[n] = Field.Store(v, n);
 
-        /// <summary>Field text by field constant: the member named after it (pjTaskText1 -> Text1), else text kept by field id.</summary>
+        /// <summary>Field text by field constant: the member named after it (pjTaskText1 -> Text1, pjTaskSheetNotes -> Notes), else text kept by field id.</summary>
         internal string GetText(Enum field, string prefix)
         {
-            var n = field.ToString().Substring(prefix.Length);
+            var n = field.ToString().Substring(prefix.Length).Replace("SheetNotes", "Notes");
             var p = Field.Prop(GetType(), n);
             if (p == null) return Values.TryGetValue(n, out var v) || Values.TryGetValue("#" + Convert.ToInt32(field), out v) ? Field.Format(v, n, P?.MinutesPerDay ?? 480) : "";
             return Field.Format(p.GetValue(this), p.Name, P?.MinutesPerDay ?? 480);
@@ -35,7 +35,7 @@ namespace Microsoft.Office.Interop.MSProject
 
         internal void SetText(Enum field, string prefix, string value)
         {
-            var p = Field.Prop(GetType(), field.ToString().Substring(prefix.Length));
+            var p = Field.Prop(GetType(), field.ToString().Substring(prefix.Length).Replace("SheetNotes", "Notes"));
             if (p == null || !p.CanWrite) Values["#" + Convert.ToInt32(field)] = value;
             else p.SetValue(this, Field.Parse(value, p.PropertyType, p.Name, P?.MinutesPerDay ?? 480));
         }

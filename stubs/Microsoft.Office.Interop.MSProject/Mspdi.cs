@@ -1,5 +1,6 @@
 // Stands in for MS Project's Microsoft Project XML (MSPDI) open and save: project data, calendars,
-// tasks (fields, baselines, extended attributes, predecessor links), resources and assignments.
+// tasks (fields, baselines, extended attributes, predecessor links, external tasks of cross-project links), resources,
+// assignments and the custom document properties (in a CustomProperties element of the stand-in's own).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -15,7 +16,7 @@ namespace Microsoft.Office.Interop.MSProject
         static readonly XNamespace ns = "http://schemas.microsoft.com/project";
         /// <summary>Task elements kept as fields, in schema order; durations are ISO, slack in tenths of minutes.</summary>
         static readonly string[] taskFields = { "Name", "Active", "Manual", "Type", "Contact", "WBS", "OutlineNumber", "OutlineLevel", "Priority", "Start", "Finish", "Duration", "Work",
-            "Estimated", "Milestone", "Summary", "Critical", "ExternalTask", "EarlyStart", "EarlyFinish", "LateStart", "LateFinish", "FreeSlack", "TotalSlack",
+            "Estimated", "Milestone", "Summary", "Critical", "ExternalTask", "ExternalTaskProject", "EarlyStart", "EarlyFinish", "LateStart", "LateFinish", "FreeSlack", "TotalSlack",
             "FixedCost", "PercentComplete", "PercentWorkComplete", "Cost", "ActualStart", "ActualDuration", "ActualFinish", "ActualWork", "ActualCost", "RemainingDuration",
             "ConstraintType", "ConstraintDate", "Deadline", "Notes" };
         static readonly string[] resourceFields = { "Name", "Type", "Initials", "Group", "Code", "MaxUnits", "StandardRate", "OvertimeRate", "CostPerUse", "Notes" };
@@ -37,6 +38,13 @@ namespace Microsoft.Office.Interop.MSProject
             if (V(x, "Title") is string title) ((Microsoft.Office.Core.DocumentProperties)p.BuiltinDocumentProperties)["Title"].Value = title;
             foreach (var a in x.Element(ns + "ExtendedAttributes")?.Elements() ?? Enumerable.Empty<XElement>())
                 if (V(a, "Alias") is string alias) p.Aliases[int.Parse(V(a, "FieldID"))] = alias;
+            foreach (var c in x.Element(ns + "CustomProperties")?.Elements() ?? Enumerable.Empty<XElement>())
+            {
+                // MsoDocProperties: 1 number, 2 boolean, 3 date, 4 string, 5 float
+                var type = int.Parse(V(c, "Type")); var s = V(c, "Value");
+                var v = type == 1 ? int.Parse(s) : type == 2 ? s == "1" : type == 3 ? DateTime.Parse(s, CultureInfo.InvariantCulture) : type == 5 ? double.Parse(s, CultureInfo.InvariantCulture) : (object)s;
+                ((Microsoft.Office.Core.DocumentProperties)p.CustomDocumentProperties).Add(V(c, "Name"), false, (Microsoft.Office.Core.MsoDocProperties)type, v);
+            }
 
             var cals = x.Element(ns + "Calendars")?.Elements().ToList() ?? new List<XElement>();
             if (cals.Count > 0) p.CalendarList.Clear();
@@ -90,6 +98,7 @@ namespace Microsoft.Office.Interop.MSProject
                     {
                         var link = p.Link(from, to, int.Parse(V(l, "Type") ?? "1"), (int)Math.Round(double.Parse(V(l, "LinkLag") ?? "0", CultureInfo.InvariantCulture) / 10));
                         if (V(l, "LagFormat") is string lf) link.LagType = (PjFormatUnit)int.Parse(lf);
+                        if (V(l, "CrossProject") == "1" && V(l, "CrossProjectName") is string cross) (from.ExternalTask is true ? from : to).Values["ExternalTaskProject"] = cross;
                     }
 
             foreach (var e in x.Element(ns + "Resources")?.Elements() ?? Enumerable.Empty<XElement>())
@@ -179,7 +188,7 @@ namespace Microsoft.Office.Interop.MSProject
                     .Concat(c.ExceptionList.Select(e => Day(0, e, new XElement(ns + "TimePeriod", E("FromDate", D(e.Start)), E("ToDate", D(e.Finish)))))))));
             var tasks = new[] { p.Summary }.Concat(p.TaskList).Select(t => new XElement(ns + "Task", E("UID", t.UniqueID), E("ID", t.ID), Fields(t, taskFields),
                 E("SubprojectName", t.Values.TryGetValue("Subproject", out var sub) ? sub : null), E("CalendarUID", p.CalendarList.FirstOrDefault(c => c.Name == t.Calendar)?.UID),
-                p.Links.Where(l => l.To == t).Select(l => new XElement(ns + "PredecessorLink", E("PredecessorUID", l.From.UniqueID), E("Type", (int)l.Type), E("CrossProject", 0), E("LinkLag", l.LagMinutes * 10), E("LagFormat", (int)l.LagType))),
+                p.Links.Where(l => l.To == t).Select(l => new XElement(ns + "PredecessorLink", E("PredecessorUID", l.From.UniqueID), E("Type", (int)l.Type), E("CrossProject", Cross(l) == null ? 0 : 1), E("CrossProjectName", Cross(l)), E("LinkLag", l.LagMinutes * 10), E("LagFormat", (int)l.LagType))),
                 Attributes(t, "pjTask"),
                 new[] { "" }.Concat(Enumerable.Range(1, 10).Select(i => i.ToString())).Where(n => new[] { "Start", "Finish" }.Any(f => t.Values.TryGetValue("Baseline" + n + f, out var v) && v != null))
                     .Select(n => new XElement(ns + "Baseline", E("Number", n == "" ? "0" : n), new[] { "Start", "Finish", "Duration", "Work", "Cost" }.Select(f => E(f, t.Values.TryGetValue("Baseline" + n + f, out var v) ? Text(v, f) : null))))));
@@ -189,9 +198,14 @@ namespace Microsoft.Office.Interop.MSProject
                 new XElement(ns + "ExtendedAttributes", p.Aliases.Select(a => new XElement(ns + "ExtendedAttribute", E("FieldID", a.Key), E("FieldName", ((PjField)a.Key).ToString().Substring(6)), E("Alias", a.Value)))),
                 new XElement(ns + "Calendars", cals), new XElement(ns + "Tasks", tasks),
                 new XElement(ns + "Resources", p.ResourceList.Select(r => new XElement(ns + "Resource", E("UID", r.UniqueID), E("ID", r.ID), Fields(r, resourceFields), E("CalendarUID", p.CalendarList.FirstOrDefault(c => c.Name == r.BaseCalendar)?.UID), Attributes(r, "pjResource")))),
-                new XElement(ns + "Assignments", p.AssignmentList.Select(a => new XElement(ns + "Assignment", E("UID", a.UniqueID), E("TaskUID", a.TaskObj.UniqueID), E("ResourceUID", a.ResourceObj.UniqueID), Fields(a, assignmentFields)))));
+                new XElement(ns + "Assignments", p.AssignmentList.Select(a => new XElement(ns + "Assignment", E("UID", a.UniqueID), E("TaskUID", a.TaskObj.UniqueID), E("ResourceUID", a.ResourceObj.UniqueID), Fields(a, assignmentFields)))),
+                new XElement(ns + "CustomProperties", ((System.Collections.IEnumerable)p.CustomDocumentProperties).Cast<Microsoft.Office.Core.DocumentProperty>()
+                    .Select(c => new XElement(ns + "CustomProperty", E("Name", c.Name), E("Type", (int)c.Type), E("Value", Text(c.Value, "Value"))))));
             new XDocument(new XDeclaration("1.0", "UTF-8", "yes"), doc).Save(path);
         }
+
+        /// <summary>The other file's path and Unique ID of a cross-project link's external task.</summary>
+        static string Cross(LinkClass l) => ((TaskClass)l.From).External ?? ((TaskClass)l.To).External;
 
         static XElement Day(int type, DayClass d, XElement period) => new XElement(ns + "WeekDay", new XElement(ns + "DayType", type), new XElement(ns + "DayWorking", d.Working ? 1 : 0), period,
             d.Working ? new XElement(ns + "WorkingTimes", d.Shifts.Select(s => new XElement(ns + "WorkingTime", new XElement(ns + "FromTime", s.From.ToString(@"hh\:mm\:ss")), new XElement(ns + "ToTime", (s.To.TotalDays >= 1 ? TimeSpan.Zero : s.To).ToString(@"hh\:mm\:ss"))))) : null);

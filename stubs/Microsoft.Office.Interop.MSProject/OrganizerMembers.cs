@@ -126,6 +126,7 @@ namespace Microsoft.Office.Interop.MSProject
         {
             var text = t.GetField(FieldNameToFieldConstant(field, PjFieldType.pjTask));
             if ((PjAutoFilterType)filter[0] == PjAutoFilterType.pjAutoFilterFlagYes) return text == "Yes";
+            if ((PjAutoFilterType)filter[0] == PjAutoFilterType.pjAutoFilterIn) return Convert.ToString(filter[2]).Split('\t').Contains(text);
             if ((PjAutoFilterType)filter[0] != PjAutoFilterType.pjAutoFilterCustom) return true;
             var test = Convert.ToString(filter[1]).ToLowerInvariant();
             var criteria = Convert.ToString(filter[2]);

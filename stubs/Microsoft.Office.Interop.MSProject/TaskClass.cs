@@ -16,7 +16,9 @@ namespace Microsoft.Office.Interop.MSProject
         public int UniqueID { get => G<int>(); set => S(value); }
         public object Finish { get => O(); set => S(value); }
         public int ID { get => P == null || this == P.Summary ? 0 : P.TaskList.IndexOf(this) + 1; set { } }
-        public string Project { get => P?.Name ?? ""; set { } }
+        /// <summary>An external task stands for a task of another file: that file's path, a backslash and the task's Unique ID there, as MS Project writes it.</summary>
+        internal string External => ExternalTask is true && Values.TryGetValue("ExternalTaskProject", out var x) ? x as string : null;
+        public string Project { get => External is string x ? Regex.Replace(x, @"\\\d+$", "") : P?.Name ?? ""; set { } }
         public string GetField(PjField FieldID) => GetText(FieldID, "pjTask");
         public void SetField(PjField FieldID, string Value) => SetText(FieldID, "pjTask", Value);
 
@@ -68,24 +70,25 @@ namespace Microsoft.Office.Interop.MSProject
         {
             var t = (TaskClass)(pred ? l.From : l.To);
             var lag = l.LagMinutes;
-            var s = (uid ? t.UniqueID : t.ID).ToString();
+            var s = t.External ?? (uid ? t.UniqueID : t.ID).ToString();
             if (l.Type != PjTaskLinkType.pjFinishToStart || lag != 0) s += LinkClass.Abbrev(l.Type);
             return lag == 0 ? s : s + (lag > 0 ? "+" : "-") + Field.FormatDuration(Math.Abs(lag), P.MinutesPerDay);
         }));
 
-        /// <summary>Replaces the links with those of a text like "3,5SS+2 days,7FF-1d" (IDs or unique IDs).</summary>
+        /// <summary>Replaces the links with those of a text like "3,5SS+2 days,7FF-1d" (IDs or unique IDs; path\UID for an external task of the project).</summary>
         void SetLinks(string text, bool pred, bool uid)
         {
             P.Links.RemoveAll(l => (pred ? l.To : l.From) == this);
             foreach (var part in (text ?? "").Split(','))
             {
-                var m = Regex.Match(part.Trim(), @"^(\d+)\s*(FS|SS|FF|SF)?\s*([-+].*)?$", RegexOptions.IgnoreCase);
+                var m = Regex.Match(part.Trim(), @"^(.*\\)?(\d+)\s*(FS|SS|FF|SF)?\s*([-+].*)?$", RegexOptions.IgnoreCase);
                 if (!m.Success) continue;
-                var id = int.Parse(m.Groups[1].Value);
-                var other = uid ? P.TaskList.FirstOrDefault(t => t.UniqueID == id) : P.TaskByID(id);
+                var id = int.Parse(m.Groups[2].Value);
+                var other = m.Groups[1].Success ? P.TaskList.FirstOrDefault(t => string.Equals(t.External, m.Groups[1].Value + id, StringComparison.OrdinalIgnoreCase))
+                    : uid ? P.TaskList.FirstOrDefault(t => t.UniqueID == id) : P.TaskByID(id);
                 if (other == null) continue;
-                var type = m.Groups[2].Success ? LinkClass.FromAbbrev(m.Groups[2].Value) : PjTaskLinkType.pjFinishToStart;
-                var lag = m.Groups[3].Success ? m.Groups[3].Value.Replace("+", "").Replace(" ", "") : null;
+                var type = m.Groups[3].Success ? LinkClass.FromAbbrev(m.Groups[3].Value) : PjTaskLinkType.pjFinishToStart;
+                var lag = m.Groups[4].Success ? m.Groups[4].Value.Replace("+", "").Replace(" ", "") : null;
                 if (pred) P.Link(other, this, type, lag); else P.Link(this, other, type, lag);
             }
         }
@@ -155,7 +158,7 @@ namespace Microsoft.Office.Interop.MSProject
         public UniqueIDIndex<Task> UniqueID => this;
         /// <summary>Task 0 is the project summary task, as in MS Project.</summary>
         public new Task this[object Index] => Index is int i && i == 0 ? p.ProjectSummaryTask : base[Index];
-        Task UniqueIDIndex<Task>.this[object UniqueID] => List.FirstOrDefault(t => t.UniqueID == Convert.ToInt32(UniqueID)) ?? throw new ArgumentException("No task with unique ID " + UniqueID);
+        Task UniqueIDIndex<Task>.this[object UniqueID] => List.FirstOrDefault(t => t.UniqueID == Convert.ToInt32(UniqueID)) ?? throw new System.Runtime.InteropServices.COMException("The argument value is not valid.");
         /// <summary>Adds a task to the project, before the task of ID Before or at the end.</summary>
         public Task Add(object Name = null, object Before = null)
         {

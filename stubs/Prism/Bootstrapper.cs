@@ -39,7 +39,7 @@ namespace Prism
             {
                 var module = (IModule)Container.Resolve(type);
                 WithoutWpf(() => module.RegisterTypes(_containerExtension));
-                module.OnInitialized(_containerExtension);
+                WithoutWpf(() => module.OnInitialized(_containerExtension));
             }
             OnInitialized();
         }
@@ -60,6 +60,7 @@ namespace Prism
             containerRegistry.RegisterSingleton<IRegionManager, RegionManager>();
             containerRegistry.RegisterSingleton<IDialogService, DialogService>();
             containerRegistry.RegisterSingleton<RegionAdapterMappings>();
+            containerRegistry.RegisterSingleton<RegionViewRegistry>();
             containerRegistry.RegisterSingleton<IRegionBehaviorFactory, RegionBehaviorFactory>();
         }
 
@@ -67,7 +68,7 @@ namespace Prism
 
         protected virtual void ConfigureModuleCatalog(IModuleCatalog moduleCatalog) { }
 
-        protected virtual void ConfigureRegionAdapterMappings(RegionAdapterMappings regionAdapterMappings) { }
+        protected virtual void ConfigureRegionAdapterMappings(RegionAdapterMappings regionAdapterMappings) => regionAdapterMappings.RegisterMapping(typeof(System.Windows.Controls.ContentControl), Container.Resolve<ContentControlRegionAdapter>());
 
         protected abstract DependencyObject CreateShell();
 

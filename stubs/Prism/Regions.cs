@@ -1,9 +1,10 @@
-// Stands in for Prism (Prism.Wpf regions): named regions on elements, view navigation by name, region adapters.
+// Stands in for Prism (Prism.Wpf regions): named regions on elements, view navigation by name, views registered with a region, region adapters.
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Linq;
 using System.Windows;
+using System.Windows.Controls;
 using Prism.Common;
 using Prism.Ioc;
 
@@ -63,6 +64,8 @@ namespace Prism.Regions
         IRegionNavigationService NavigationService { get; }
         void RequestNavigate(string source);
         void RequestNavigate(string source, NavigationParameters navigationParameters);
+        void Add(object view);
+        void Activate(object view);
     }
 
     // All views added stay active; SingleActiveRegion keeps one.
@@ -91,7 +94,9 @@ namespace Prism.Regions
             Navigated?.Invoke(this, new RegionNavigationEventArgs(context));
         }
 
-        protected virtual void Activate(object view) { if (!_active.Contains(view)) _active.Add(view); }
+        public void Add(object view) => _views.Add(view);
+
+        public virtual void Activate(object view) { if (!_active.Contains(view)) _active.Add(view); }
 
         protected void Deactivate(object view) => _active.Remove(view);
 
@@ -105,7 +110,7 @@ namespace Prism.Regions
 
     public class SingleActiveRegion : Region
     {
-        protected override void Activate(object view)
+        public override void Activate(object view)
         {
             foreach (var v in ActiveViews.Where(v => v != view).ToList()) Deactivate(v);
             base.Activate(view);
@@ -168,6 +173,26 @@ namespace Prism.Regions
             var region = adapter?.Initialize(d, name) ?? new Region { Name = name };
             manager.Regions.Add(region);
             d.SetValue(RegionProperty, region);
+            foreach (var view in ContainerLocator.Container?.Resolve<RegionViewRegistry>().GetContents(name) ?? Enumerable.Empty<object>()) region.Add(view);
+        }
+    }
+
+    // The views registered by region name (RegisterViewWithRegion); each is built by the container when a region of that name appears.
+    public class RegionViewRegistry
+    {
+        readonly List<(string RegionName, Type ViewType)> _views = new List<(string RegionName, Type ViewType)>();
+
+        public void RegisterViewWithRegion(string regionName, Type viewType) => _views.Add((regionName, viewType));
+
+        public IEnumerable<object> GetContents(string regionName) => _views.Where(v => v.RegionName == regionName).Select(v => ContainerLocator.Container.Resolve(v.ViewType)).ToList();
+    }
+
+    public static class RegionManagerExtensions
+    {
+        public static IRegionManager RegisterViewWithRegion(this IRegionManager regionManager, string regionName, Type viewType)
+        {
+            ContainerLocator.Container.Resolve<RegionViewRegistry>().RegisterViewWithRegion(regionName, viewType);
+            return regionManager;
         }
     }
 
@@ -193,6 +218,20 @@ namespace Prism.Regions
         protected abstract void Adapt(IRegion region, T regionTarget);
 
         protected abstract IRegion CreateRegion();
+    }
+
+    // A ContentControl shows the region's active view; the first view added is activated while none is.
+    public class ContentControlRegionAdapter : RegionAdapterBase<ContentControl>
+    {
+        public ContentControlRegionAdapter(IRegionBehaviorFactory regionBehaviorFactory) : base(regionBehaviorFactory) { }
+
+        protected override void Adapt(IRegion region, ContentControl regionTarget)
+        {
+            region.ActiveViews.CollectionChanged += (s, e) => regionTarget.Content = region.ActiveViews.FirstOrDefault();
+            region.Views.CollectionChanged += (s, e) => { if (e.NewItems != null && !region.ActiveViews.Any()) region.Activate(e.NewItems[0]); };
+        }
+
+        protected override IRegion CreateRegion() => new SingleActiveRegion();
     }
 
     public class RegionAdapterMappings

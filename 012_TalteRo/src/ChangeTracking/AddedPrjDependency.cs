@@ -43,12 +43,12 @@ namespace TalteRo.ChangeTracking
 		}
 
 		/// <summary>
-		/// Resolves the linked task through the project's Tasks collection by depInfo.UID, then
+		/// Resolves the linked task by its unique ID, depInfo.UID, then
 		/// reads its tracking ID from trackingUIDField.
 		/// </summary>
 		internal static AddedPrjDependency FromDependencyInfo(DependencyInfo depInfo, PJ.Project prj, PJ.PjField trackingUIDField, Tasks.IEditablePrjTask parent, MSPDependencyDirection depDir)
 		{
-			string depTrackingUID = Recording.BRASATECChangeRecorder2.GetTrackingUniqueID(prj.Tasks[depInfo.UID], trackingUIDField);
+			string depTrackingUID = Recording.BRASATECChangeRecorder2.GetTrackingUniqueID(prj.Tasks.UniqueID[depInfo.UID], trackingUIDField);
 
 			return FromDependencyInfo(depInfo, depTrackingUID, parent, depDir);
 		}

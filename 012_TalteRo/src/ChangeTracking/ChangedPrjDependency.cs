@@ -98,7 +98,7 @@ namespace TalteRo.ChangeTracking
         /// </summary>
         internal static ChangedPrjDependency FromDependencyInfo(DependencyInfo oldDepInfo, DependencyInfo newDepInfo, IEditablePrjTask parent, Microsoft.Office.Interop.MSProject.Project prj, Microsoft.Office.Interop.MSProject.PjField trackingUIDField, MSPDependencyDirection depDir)
         {
-            var tr_uid = Recording.BRASATECChangeRecorder2.GetTrackingUniqueID(prj.Tasks[newDepInfo.UID], trackingUIDField);
+            var tr_uid = Recording.BRASATECChangeRecorder2.GetTrackingUniqueID(prj.Tasks.UniqueID[newDepInfo.UID], trackingUIDField);
             return FromDependencyInfo(oldDepInfo, newDepInfo, parent, tr_uid, depDir);
         }
 

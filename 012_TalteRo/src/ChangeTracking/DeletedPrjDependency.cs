@@ -45,7 +45,7 @@ namespace TalteRo.ChangeTracking
 		/// </summary>
 		internal static DeletedPrjDependency FromDependencyInfo(DependencyInfo depInfo, PJ.Project prj, PJ.PjField trackingUIDField, Tasks.IEditablePrjTask parent, MSPDependencyDirection depDir)
 		{
-			string depTrackingUID = Recording.BRASATECChangeRecorder2.GetTrackingUniqueID(prj.Tasks[depInfo.UID], trackingUIDField);
+			string depTrackingUID = Recording.BRASATECChangeRecorder2.GetTrackingUniqueID(prj.Tasks.UniqueID[depInfo.UID], trackingUIDField);
 
 			return FromDependencyInfo(depInfo.UID, depTrackingUID, parent, depDir);
 		}

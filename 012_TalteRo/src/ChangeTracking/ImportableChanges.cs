@@ -236,7 +236,7 @@ namespace TalteRo.ChangeTracking
 			{	
 				// If the task's tracking UID is not in the map, or the project lookup fails, the
 				// task is treated as having no assignments.
-				task = _prj.Tasks[prjUidDictionary[editableTask.TrackingUniqueID]];
+				task = _prj.Tasks.UniqueID[prjUidDictionary[editableTask.TrackingUniqueID]];
 			}
 			catch (System.Exception)
 			{

@@ -359,7 +359,7 @@ namespace TalteRo.ChangeTracking
                 {
                     // The lookup throws when the unique ID no longer exists. The exception is what
                     // marks the task as really deleted, so the record is kept in that case.
-                    var t = Project.Tasks[int.Parse(kvp.Key)];
+                    var t = Project.Tasks.UniqueID[int.Parse(kvp.Key)];
 
                     uidsToRemove.Add(kvp.Key);
                 }
@@ -453,7 +453,7 @@ namespace TalteRo.ChangeTracking
                 {
                     // The lookup throws when the unique ID no longer exists. That exception is how
                     // a vanished task is detected.
-                    var t = Project.Tasks[int.Parse(kvp.Key)];
+                    var t = Project.Tasks.UniqueID[int.Parse(kvp.Key)];
                 }
                 catch (Exception)
                 {
@@ -542,7 +542,7 @@ namespace TalteRo.ChangeTracking
                 {
                     // The lookup throws when the unique ID no longer exists, and that failure is
                     // what triggers the removal below.
-                    var t = Project.Tasks[int.Parse(uid)];
+                    var t = Project.Tasks.UniqueID[int.Parse(uid)];
                 }
                 catch (Exception)
                 {
@@ -621,7 +621,7 @@ namespace TalteRo.ChangeTracking
 
         private void CleanAddedTaskChangedFields(AddedPrjTask addedTask, IEnumerable<MSProject.PjField> fields)
         {
-            var t = Project.Tasks[addedTask.NativeUniqueID];
+            var t = Project.Tasks.UniqueID[addedTask.NativeUniqueID];
 
             var changedFieldConstants = new HashSet<int>(addedTask.ChangedFieldValues.Keys);
             
@@ -684,7 +684,7 @@ namespace TalteRo.ChangeTracking
         /// </summary>
         private void CheckAddedTaskDependencies(AddedPrjTask addedTask, MSPDependencyDirection depDir, MSProject.PjField trackingUIDField)
         {
-            var t = Project.Tasks[addedTask.NativeUniqueID];
+            var t = Project.Tasks.UniqueID[addedTask.NativeUniqueID];
 
             var addedUIDsForTask = new HashSet<string>();
 
@@ -786,7 +786,7 @@ namespace TalteRo.ChangeTracking
         /// </summary>
         private void CleanAboveTaskInfo(MSProject.PjField trackingUIDField, AddedPrjTask trackedAddedTask)
         {
-            var t = Project.Tasks[trackedAddedTask.NativeUniqueID];
+            var t = Project.Tasks.UniqueID[trackedAddedTask.NativeUniqueID];
             
             // The task above is found by row ID, not by unique ID. For the first row, ID - 1 is 0
             // and the lookup can throw, in which case nothing is recorded.
@@ -935,7 +935,7 @@ namespace TalteRo.ChangeTracking
         /// </summary>
         private void CleanTrackedAssignments(IEditablePrjTask editableTask)
         {
-            var t = Project.Tasks[editableTask.NativeUniqueID];
+            var t = Project.Tasks.UniqueID[editableTask.NativeUniqueID];
 
             if (t == null) { return; }
 
@@ -1114,7 +1114,7 @@ namespace TalteRo.ChangeTracking
         {
             if (trackedDepCollection.Count == 0) { return; }
 
-            var prjTaskForUID = Project.Tasks[trackedTask.NativeUniqueID];
+            var prjTaskForUID = Project.Tasks.UniqueID[trackedTask.NativeUniqueID];
 
             if (prjTaskForUID == null) { return; }
 
@@ -1260,7 +1260,7 @@ namespace TalteRo.ChangeTracking
         /// </summary>
         private void CleanTrackedFields(IEditablePrjTask changedTask)
         {
-            var t = Project.Tasks[changedTask.NativeUniqueID];
+            var t = Project.Tasks.UniqueID[changedTask.NativeUniqueID];
 
             var uidsToRemove = new List<int>();
 

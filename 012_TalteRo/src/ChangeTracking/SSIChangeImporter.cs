@@ -867,8 +867,8 @@ namespace TalteRo.ChangeTracking
 			}
 			try
 			{
-				// Tasks is indexed here by the UniqueID stored in the map.
-				return _importingProject.Tasks[taskUniqueId];
+				// The task is found by the UniqueID stored in the map.
+				return _importingProject.Tasks.UniqueID[taskUniqueId];
 			}
 			catch (Exception e)
 			{

@@ -137,9 +137,7 @@ namespace TalteRo.DependencyAnalysis
             {
                 try
                 {
-                    // The stored value is a UID, but it is used directly as an index into the
-                    // active project's Tasks collection.
-                    var task = _mspHelper.Application.ActiveProject.Tasks[_traceToolsSettings.LastRanTaskUID];
+                    var task = _mspHelper.Application.ActiveProject.Tasks.UniqueID[_traceToolsSettings.LastRanTaskUID];
                     tList.Add(task);
                 }
                 catch (Exception)

@@ -64,8 +64,7 @@ namespace TalteRo.Toolbox
 
                         foreach (var predUID in predUIDs)
                         {
-                            // The Tasks collection is indexed with the UID here.
-                            var predTask = prj.Tasks[predUID];
+                            var predTask = prj.Tasks.UniqueID[predUID];
 
                             //If the dependency can't be removed without losing dependencies, pass.
                             if (CheckIfDependencyCouldBeRemoved(taskUID, predUID, predTask, predUIDDepsDictionary))

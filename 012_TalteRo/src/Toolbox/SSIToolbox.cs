@@ -39,11 +39,11 @@ namespace TalteRo.Toolbox
             var result = SSIInputBox.Show("Goto Unique ID", "Enter the Unique ID to goto:").UserInput;
             if (int.TryParse(result, out int uid))
             {
-                // The lookup is only there to see whether the ID exists: Tasks[uid] throws a
-                // COMException when it does not.
+                // The lookup is only there to see whether the Unique ID exists: Tasks.UniqueID[uid]
+                // throws a COMException when it does not.
                 try
                 {
-                    Task tsk = _mspHelper.Application.ActiveProject.Tasks[uid];
+                    Task tsk = _mspHelper.Application.ActiveProject.Tasks.UniqueID[uid];
                 }
                 catch (System.Runtime.InteropServices.COMException ex)
                 {

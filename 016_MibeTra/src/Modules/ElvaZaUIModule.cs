@@ -11,8 +11,8 @@ namespace MibeTra.Modules
         private readonly IRegionManager RegionManager;
 
         /// <summary>
-        /// The region manager is only stored; OnInitialized registers nothing, so this module adds
-        /// no views by itself.
+        /// The region manager is kept for OnInitialized, which registers with it the pages each
+        /// region shows when it appears.
         /// </summary>
         public ElvaZaUIModule(IRegionManager regionManager)
         {
@@ -23,8 +23,17 @@ namespace MibeTra.Modules
         {
             // No UI logic should execute here.
             // This method may be empty
-
-
+            this.RegionManager.RegisterViewWithRegion("DirectionalPath", typeof(Views.DirectionalPath.DirectionalPathOptions));
+            this.RegionManager.RegisterViewWithRegion("DirectionalPath", typeof(Views.DirectionalPath.DirectionalPathAnalysis));
+            this.RegionManager.RegisterViewWithRegion("ConnectingPath", typeof(Views.ConnectingPath.ConnectingPathOptions));
+            this.RegionManager.RegisterViewWithRegion("ConnectingPath", typeof(Views.ConnectingPath.ConnectingPathAnalysis));
+            this.RegionManager.RegisterViewWithRegion("TraceTools", typeof(Views.DrivingPathAnalysis));
+            this.RegionManager.RegisterViewWithRegion("TraceTools", typeof(Views.MultiPath));
+            this.RegionManager.RegisterViewWithRegion("SyncRemoteProjects", typeof(Views.MultiProject.SyncRemoteProjectsSubprojectList));
+            this.RegionManager.RegisterViewWithRegion("SyncRemoteProjects", typeof(Views.MultiProject.SyncRemoteProjectsHandoffOptions));
+            this.RegionManager.RegisterViewWithRegion("SyncRemoteProjects", typeof(Views.MultiProject.SyncRemoteProjectsHammockOptions));
+            this.RegionManager.RegisterViewWithRegion("SyncRemoteProjects", typeof(Views.MultiProject.SyncRemoteProjectsOneToOneOptions));
+            this.RegionManager.RegisterViewWithRegion("BRASATECChangeImporter", typeof(Views.ChangeImporterIntroPage));
         }
     }
 }

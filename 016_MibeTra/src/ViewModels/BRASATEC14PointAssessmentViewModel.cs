@@ -393,7 +393,7 @@ namespace MibeTra.ViewModels
             //if the Task UID is -1, that means there is no task that fit the crit path method. Most likely currently selected.
             if(project.TaskUniqueIDExists(Settings.CriticalPathSettings.PathFocusTaskUniqueID))
             {
-                task = project.Tasks[Settings.CriticalPathSettings.PathFocusTaskUniqueID];
+                task = project.Tasks.UniqueID[Settings.CriticalPathSettings.PathFocusTaskUniqueID];
             }
             else
             {
@@ -529,11 +529,11 @@ namespace MibeTra.ViewModels
             {
                 if (Settings.CriticalPathSettings.CriticalPathMethod == CriticalPathIdentificationMethod.ExplicitItem)
                 {
-                    // The Tasks collection is indexed by the int in UID mode and by the value
-                    // boxed as object otherwise; the two calls are kept apart on purpose.
+                    // The task is found by Unique ID in UID mode and by ID (the value boxed as
+                    // object) otherwise; the two calls are kept apart on purpose.
                     if (Settings.CriticalPathSettings.TaskIdentificationMode == MSPIdentifier.UID)
                     {
-                        task = _mspHelper.Application.ActiveProject.Tasks[CriticalPathTaskID];
+                        task = _mspHelper.Application.ActiveProject.Tasks.UniqueID[CriticalPathTaskID];
                     }
                     else
                     {
@@ -691,7 +691,7 @@ namespace MibeTra.ViewModels
                    
                     // In TaskIdentifier mode a lookup that fails throws, and the catch below turns
                     // it into isOK = false.
-                    t = _mspHelper.Application.ActiveProject.Tasks[CriticalPathTaskInfo.UniqueID];
+                    t = _mspHelper.Application.ActiveProject.Tasks.UniqueID[CriticalPathTaskInfo.UniqueID];
                     if (t.Summary == false)
                     {
                         Settings.CriticalPathSettings.PathFocusTaskUniqueID = _mspHelper.MultiProject.GetTaskUID(t);
@@ -840,7 +840,7 @@ namespace MibeTra.ViewModels
 
         private MSProject.Task GetTaskByUniqueID(int uid)
         {
-            return _mspHelper.Application.ActiveProject.Tasks[uid];
+            return _mspHelper.Application.ActiveProject.Tasks.UniqueID[uid];
         }
 
         private bool CanExecuteFilterForFailedTasksCommand(IEnumerable<FailedItemModel> parameter)

@@ -49,6 +49,7 @@ namespace ElvaZa
         {
             using (var player = new SoundPlayer(Path.Combine(BRASATECApp.InstallDirectory, "Sounds", soundName + ".wav")))
             {
+                player.Load();
                 player.Play();
             }
         }

@@ -201,7 +201,7 @@ namespace MSProjectUtilities.MultiProject
                     // whole refresh.
                     try
                     {
-                        tempTask = MasterProject.Tasks[summaryUID];
+                        tempTask = MasterProject.Tasks.UniqueID[summaryUID];
                     }
                     catch (Exception e) { }
                     if (tempTask != null && tempTask.Select())
@@ -314,7 +314,7 @@ namespace MSProjectUtilities.MultiProject
                 {
                     // A UID that is missing in the project throws COMException, which is swallowed
                     // so the next candidate is tried.
-                    var tempT = tempPrj.Tasks[tempUID];
+                    var tempT = tempPrj.Tasks.UniqueID[tempUID];
 
                     // A candidate counts only if one of its own links has an external task on the
                     // matching side and is the same dependency as tDep.
@@ -399,7 +399,7 @@ namespace MSProjectUtilities.MultiProject
             {
                 try
                 {
-                    var tempT = externalProj.Tasks[tempUID];
+                    var tempT = externalProj.Tasks.UniqueID[tempUID];
 
                     if (tempT == null) { continue; }
                         // foundT records that at least one candidate UID resolved to a task, even
@@ -577,7 +577,7 @@ namespace MSProjectUtilities.MultiProject
                     {
                         // The lookup throws when the UID does not exist, and the catch below
                         // records it as an invalid reference. A UID that exists produces nothing.
-                        var tempT = extPrj.Tasks[nonExistantUID];
+                        var tempT = extPrj.Tasks.UniqueID[nonExistantUID];
                     }
                     catch (Exception e)
                     {

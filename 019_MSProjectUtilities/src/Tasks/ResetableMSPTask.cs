@@ -460,7 +460,7 @@ namespace MSProjectUtilities.Tasks
             {
                 bool retVal = true;
 
-                if (this.MSPTask.Duration != this.SavedDuration)
+                if (!Equals(this.MSPTask.Duration, this.SavedDuration))
                 {
                     retVal = false;
                 }
@@ -478,7 +478,7 @@ namespace MSProjectUtilities.Tasks
                 // A change in either the resume date or percent complete makes the task differ
                 // from the snapshot.
                 string taskResumeDate = this.MSPTask.Resume.ToString();
-                if (taskResumeDate != this.SavedResumeDate || this.MSPTask.PercentComplete != this.SavedPctComplete)
+                if (taskResumeDate != this.SavedResumeDate || !Equals(this.MSPTask.PercentComplete, this.SavedPctComplete))
                 {
                     retVal = false;
                 }

@@ -21,7 +21,7 @@ namespace TalteRo.ChangeTracking.Recording
             _pk = pk;
             _trackingUidsCopiedToClipboard = new List<string>();
             AllProjectChanges = new List<RecordedChanges>();
-            Settings = new ChangeRecorderSettings(ssiApp, mspHelper.Application.ActiveProject);
+            Settings = new ChangeRecorderSettings(ssiApp, mspHelper.Application.ActiveProject) { ExportDirectory = GetTCSFileOutputDirectory(ssiApp).FullName };
             PropertyChanged += BRASATECChangeRecorder2_PropertyChanged;
             _prjEvents = mspHelper.Application;
             _prjEvents.WindowActivate += _prjEvents_WindowActivate;

@@ -625,8 +625,7 @@ namespace TalteRo.MultiProject.Tools
 
             foreach (int externTaskID in externalTaskIDs)
             {
-                // This assumes indexing Tasks by an external task's UniqueID finds it in prj.
-                prj.Tasks[externTaskID].Delete();
+                prj.Tasks.UniqueID[externTaskID].Delete();
             }
         }
         /// <summary>
@@ -758,7 +757,7 @@ namespace TalteRo.MultiProject.Tools
                     {
                         // A target that cannot be found in the combined project is skipped without
                         // being recorded.
-                        externalTask = prj.Tasks[externalUID];
+                        externalTask = prj.Tasks.UniqueID[externalUID];
                     }
                     catch (Exception)
                     {

@@ -220,7 +220,7 @@ namespace TalteRo.ScheduleHealth.DCMA
                 {
                     // A UniqueID that no longer resolves throws or returns null. Either way the
                     // task is left out of the dictionary instead of aborting the export.
-                    Task tsk = prj.Tasks[failedItem.UniqueID];
+                    Task tsk = prj.Tasks.UniqueID[failedItem.UniqueID];
                     if (tsk != null) failedTasks[failedItem.UniqueID] = tsk;
                 }
                 catch {

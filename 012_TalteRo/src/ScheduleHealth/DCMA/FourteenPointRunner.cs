@@ -389,9 +389,7 @@ namespace TalteRo.ScheduleHealth.DCMA
                     break;
 
                 case CriticalPathIdentificationMethod.ExplicitItem:
-                    // The settings value is used directly as the index into prj.Tasks, so it must
-                    // be valid for that collection.
-                    criticalPathFocusTask = prj.Tasks[Settings.CriticalPathSettings.PathFocusTaskUniqueID];
+                    criticalPathFocusTask = prj.Tasks.UniqueID[Settings.CriticalPathSettings.PathFocusTaskUniqueID];
                     break;
 
                 case CriticalPathIdentificationMethod.SelectedItem:

@@ -115,7 +115,7 @@ namespace TalteRo.Statusing.Watchlist
 
       try
       {
-        this.MSPTask = proj.Tasks[uid];
+        this.MSPTask = proj.Tasks.UniqueID[uid];
         this.Name = this.MSPTask.Name;
       }
       catch(Exception)

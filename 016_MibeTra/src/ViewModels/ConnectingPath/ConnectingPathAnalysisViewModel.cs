@@ -210,12 +210,12 @@ namespace MibeTra.ViewModels.ConnectingPath
         {
             var activeProject = _mspHelper.Application.ActiveProject;
             Microsoft.Office.Interop.MSProject.Task startTask, endTask;
-            // Tasks are indexed here by the parsed Unique ID; a COMException means at least one
+            // Tasks are found here by the parsed Unique ID; a COMException means at least one
             // task no longer resolves, and the command stops before IsBusy is set.
             try
             {
-                startTask = activeProject.Tasks[int.Parse(StartTaskUID)];
-                endTask = activeProject.Tasks[int.Parse(EndTaskUID)];
+                startTask = activeProject.Tasks.UniqueID[int.Parse(StartTaskUID)];
+                endTask = activeProject.Tasks.UniqueID[int.Parse(EndTaskUID)];
             }
             catch (COMException)
             {

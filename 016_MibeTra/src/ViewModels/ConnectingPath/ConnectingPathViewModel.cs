@@ -121,14 +121,14 @@ namespace MibeTra.ViewModels.ConnectingPath
         }
 
         /// <summary>
-        /// The Tasks indexer throws COMException for an ID that is not in the active project; here
+        /// The Tasks.UniqueID indexer throws COMException for a Unique ID that is not in the active project; here
         /// that becomes null so callers can branch on it.
         /// </summary>
         private MSP.Task TryGetTask(int uniqueId)
         {
             try
             {
-                return _activePrj.Tasks[uniqueId];
+                return _activePrj.Tasks.UniqueID[uniqueId];
             }
             catch (System.Runtime.InteropServices.COMException)
             {
@@ -214,8 +214,8 @@ namespace MibeTra.ViewModels.ConnectingPath
             MSP.Task currentTask1, currentTask2;
             try
             {
-                currentTask1 = currentPrj.Tasks[umi];
-                currentTask2 = currentPrj.Tasks[umi2];
+                currentTask1 = currentPrj.Tasks.UniqueID[umi];
+                currentTask2 = currentPrj.Tasks.UniqueID[umi2];
             }
             catch (System.Runtime.InteropServices.COMException)
             {
@@ -309,8 +309,8 @@ namespace MibeTra.ViewModels.ConnectingPath
         {
             try
             {
-                MSP.Task tsk = _mspHelper.Application.ActiveProject.Tasks[int.Parse(Task1Info.UniqueID)];
-                MSP.Task tsk2 = _mspHelper.Application.ActiveProject.Tasks[int.Parse(Task2Info.UniqueID)];
+                MSP.Task tsk = _mspHelper.Application.ActiveProject.Tasks.UniqueID[int.Parse(Task1Info.UniqueID)];
+                MSP.Task tsk2 = _mspHelper.Application.ActiveProject.Tasks.UniqueID[int.Parse(Task2Info.UniqueID)];
 
                 CanConnectingPathBeRan = true;
             }

@@ -68,7 +68,7 @@ namespace MibeTra.ViewModels.DependencyAnalysis
             {
                 // The lookup throws when nothing is selected or the task no longer exists in the
                 // active project; either case is swallowed and nothing happens.
-                task = _mspHelper.Application.ActiveProject.Tasks[SelectedDependencyPathTask.UniqueID];
+                task = _mspHelper.Application.ActiveProject.Tasks.UniqueID[SelectedDependencyPathTask.UniqueID];
                 
             }
             catch (Exception)
