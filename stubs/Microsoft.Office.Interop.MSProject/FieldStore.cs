@@ -13,7 +13,7 @@ namespace Microsoft.Office.Interop.MSProject
 {
     public abstract class FieldItem
     {
-        internal readonly Dictionary<string, object> Values = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+        internal Dictionary<string, object> Values = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
         internal ProjectClass P;
         public Application Application => ApplicationClass.Current;
 

@@ -1,6 +1,7 @@
 // Stands in for MS Project: an open project of the stand-in, with its tasks, links, resources,
 // assignments, calendars, views, groups and document properties, read from and written to
-// Microsoft Project XML (see Mspdi.cs). It keeps what it is told; it does not schedule.
+// Microsoft Project XML (see Mspdi.cs); a master also shows the tasks of its expanded inserted
+// projects. It keeps what it is told; it does not schedule.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -43,7 +44,7 @@ namespace Microsoft.Office.Interop.MSProject
         public string Name { get; set; }
         public string FullName { get; internal set; }
         public Task ProjectSummaryTask => Summary;
-        public Tasks Tasks => new TasksClass(this, TaskList.Cast<Task>());
+        public Tasks Tasks => new TasksClass(this, TaskList.SelectMany(Shown).Cast<Task>());
         public Resources Resources => new ResourcesClass(ResourceList.Cast<Resource>());
         public Calendars BaseCalendars => new CalendarsClass(CalendarList.Cast<Calendar>());
         public Calendar Calendar => Cal;
@@ -95,6 +96,15 @@ namespace Microsoft.Office.Interop.MSProject
             if (Name is string path && path.Length > 0) { FullName = Path.GetFullPath(path); this.Name = Path.GetFileName(path); }
             Mspdi.Write(this, FullName);
         }
+
+        /// <summary>A task, and after an inserted project's summary, once expanded (OutlineShowSubTasks), that project's tasks as the
+        /// master shows them: with Unique IDs of the master, the subproject's place shifted by 22 bits plus the Unique ID in its file.</summary>
+        IEnumerable<TaskClass> Shown(TaskClass t) => new[] { t }.Concat(Expanded(t) ? ApplicationClass.Open(t.Subproject, false)?.TaskList
+            .Select(x => x.InMaster(this, (TaskList.Where(s => s.Subproject != "").ToList().IndexOf(t) + 1) << 22)) ?? new TaskClass[0] : new TaskClass[0]);
+
+        /// <summary>The summaries of the inserted projects that are expanded.</summary>
+        internal IEnumerable<TaskClass> Inserted => TaskList.Where(Expanded);
+        static bool Expanded(TaskClass t) => t.Subproject != "" && t.Values.TryGetValue("OutlineShowing", out var shown) && shown is true;
 
         internal TaskClass TaskByID(object id) { var i = Convert.ToInt32(id); return i == 0 ? Summary : i > 0 && i <= TaskList.Count ? TaskList[i - 1] : null; }
 

@@ -13,7 +13,11 @@ namespace Microsoft.Office.Interop.MSProject
     {
         internal List<SplitPart> Parts;
         internal readonly DateTime Made = DateTime.Now;
-        public int UniqueID { get => G<int>(); set => S(value); }
+        /// <summary>A task of an inserted project as its master shows it: the task of the file (Src) and its fields under the master's Unique ID.</summary>
+        internal TaskClass Src, InMasterView; internal ProjectClass Master; internal int Seed;
+        internal TaskClass InMaster(ProjectClass m, int seed) => InMasterView?.Master == m && InMasterView.Seed == seed ? InMasterView
+            : InMasterView = new TaskClass { P = P, Values = Values, Src = this, Master = m, Seed = seed };
+        public int UniqueID { get => G<int>() + Seed; set => S(value - Seed); }
         public object Finish { get => O(); set => S(value); }
         public int ID { get => P == null || this == P.Summary ? 0 : P.TaskList.IndexOf(this) + 1; set { } }
         /// <summary>An external task stands for a task of another file: that file's path, a backslash and the task's Unique ID there, as MS Project writes it.</summary>
@@ -22,8 +26,11 @@ namespace Microsoft.Office.Interop.MSProject
         public string GetField(PjField FieldID) => GetText(FieldID, "pjTask");
         public void SetField(PjField FieldID, string Value) => SetText(FieldID, "pjTask", Value);
 
-        IEnumerable<LinkClass> Preds => P.Links.Where(l => l.To == this);
-        IEnumerable<LinkClass> Succs => P.Links.Where(l => l.From == this);
+        IEnumerable<LinkClass> Preds => P.Links.Where(l => l.To == (Src ?? this));
+        IEnumerable<LinkClass> Succs => P.Links.Where(l => l.From == (Src ?? this));
+        /// <summary>In a master, the cross-project links that another expanded inserted project keeps with this task (its task shows as its file's path and Unique ID).</summary>
+        IEnumerable<LinkClass> Joined(bool pred) => Master == null ? Enumerable.Empty<LinkClass>() : Master.Inserted.Select(s => ApplicationClass.Open(s.Subproject, false)).Where(s => s != null && s != P)
+            .SelectMany(s => s.Links).Where(l => string.Equals(((TaskClass)(pred ? l.To : l.From)).External, P.FullName + "\\" + Src.UniqueID, StringComparison.OrdinalIgnoreCase));
         public TaskDependencies TaskDependencies => new TaskDependenciesClass(Preds.Concat(Succs).Cast<TaskDependency>());
         public Tasks PredecessorTasks => new TasksClass(P, Preds.Select(l => l.From));
         public Tasks SuccessorTasks => new TasksClass(P, Succs.Select(l => l.To));
@@ -66,14 +73,14 @@ namespace Microsoft.Office.Interop.MSProject
         public TimeScaleValues TimeScaleData(object StartDate, object EndDate, PjTaskTimescaledData Type = PjTaskTimescaledData.pjTaskTimescaledActualWork, PjTimescaleUnit TimeScaleUnit = PjTimescaleUnit.pjTimescaleDays, int Count = 1)
             => new TimeScaleValuesClass(this, StartDate, EndDate, Type, TimeScaleUnit, Count);
 
-        string LinkText(IEnumerable<LinkClass> links, bool pred, bool uid) => string.Join(",", links.Select(l =>
+        string LinkText(IEnumerable<LinkClass> links, bool pred, bool uid) => string.Join(",", links.Concat(Joined(pred)).Select(l =>
         {
             var t = (TaskClass)(pred ? l.From : l.To);
             var lag = l.LagMinutes;
-            var s = t.External ?? (uid ? t.UniqueID : t.ID).ToString();
+            var s = t.External ?? (l.P != P ? l.P.FullName + "\\" + t.UniqueID : (uid ? t.UniqueID : t.ID).ToString());
             if (l.Type != PjTaskLinkType.pjFinishToStart || lag != 0) s += LinkClass.Abbrev(l.Type);
             return lag == 0 ? s : s + (lag > 0 ? "+" : "-") + Field.FormatDuration(Math.Abs(lag), P.MinutesPerDay);
-        }));
+        }).Distinct());
 
         /// <summary>Replaces the links with those of a text like "3,5SS+2 days,7FF-1d" (IDs or unique IDs; path\UID for an external task of the project).</summary>
         void SetLinks(string text, bool pred, bool uid)
