@@ -16,8 +16,6 @@ namespace ElvaZa.Tests
 {
     public partial class ElvaZaTests
     {
-        static string Data(string name) => Path.Combine(Path.GetDirectoryName(SourceFile()), "..", "data", name);
-
         /// <summary>The master of tests/data and its two inserted subprojects (Alpha, and Renumbered whose tasks Alpha links to), saved
         /// in C:\Plans and moved to a folder of their own.</summary>
         static string Plans()
