@@ -152,6 +152,9 @@ namespace Microsoft.Office.Interop.MSProject
     {
         readonly TaskClass task;
         public AssignmentsClass(IEnumerable<Assignment> a, TaskClass t = null) : base(a) { task = t; }
+        /// <summary>The assignment of that Unique ID, given with or without the offset that MS Project adds to assignment Unique IDs.</summary>
+        public new Assignment this[object Index] => List.FirstOrDefault(a => a.UniqueID == Convert.ToInt32(Index) || a.UniqueID == Convert.ToInt32(Index) + AssignmentClass.Offset)
+            ?? throw new System.Runtime.InteropServices.COMException("The argument value is not valid.");
         public Assignment Add(object TaskID, object ResourceID, object Units) => (task?.P ?? ApplicationClass.Active).AddAssignment(task ?? ApplicationClass.Active.TaskByID(TaskID), ResourceID, Units);
     }
     public class CalendarsClass : Items<Calendar>, Calendars { public CalendarsClass(IEnumerable<Calendar> i) : base(i) { } }
@@ -210,7 +213,12 @@ namespace Microsoft.Office.Interop.MSProject
         public Profile DefaultProfile { get; }
     }
     public class ProjectsClass : Items<Project>, Projects { public ProjectsClass(IEnumerable<Project> i) : base(i) { } }
-    public class ResourcesClass : Items<Resource>, Resources { public ResourcesClass(IEnumerable<Resource> i) : base(i) { } }
+    public class ResourcesClass : Items<Resource>, Resources, UniqueIDIndex<Resource>
+    {
+        public ResourcesClass(IEnumerable<Resource> i) : base(i) { }
+        public UniqueIDIndex<Resource> UniqueID => this;
+        Resource UniqueIDIndex<Resource>.this[object UniqueID] => List.FirstOrDefault(r => r.UniqueID == Convert.ToInt32(UniqueID)) ?? throw new System.Runtime.InteropServices.COMException("The argument value is not valid.");
+    }
     public class SplitPartClass : SplitPart
     {
         internal TaskClass Task;

@@ -599,6 +599,7 @@ namespace Microsoft.Office.Interop.MSProject
     {
         int Count { get; }
         Resource this[object Index] { get; }
+        UniqueIDIndex<Resource> UniqueID { get; }
     }
     public interface Shift
     {

@@ -1,6 +1,6 @@
 // Stands in for MS Project's Microsoft Project XML (MSPDI) open and save: project data, calendars,
 // tasks (fields, baselines, extended attributes, predecessor links, external tasks of cross-project links), resources,
-// assignments and the custom document properties (in a CustomProperties element of the stand-in's own).
+// assignments (their Unique IDs with MS Project's offset of 2097152 while open) and the custom document properties (in a CustomProperties element of the stand-in's own).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -115,7 +115,7 @@ namespace Microsoft.Office.Interop.MSProject
                 var t = p.TaskList.FirstOrDefault(k => k.UniqueID.ToString() == V(e, "TaskUID"));
                 var r = p.ResourceList.FirstOrDefault(k => k.UniqueID.ToString() == V(e, "ResourceUID"));
                 if (t == null || r == null) continue;
-                var a = new AssignmentClass { P = p, TaskObj = t, ResourceObj = r, UniqueID = int.Parse(V(e, "UID")) };
+                var a = new AssignmentClass { P = p, TaskObj = t, ResourceObj = r, UniqueID = int.Parse(V(e, "UID")) + AssignmentClass.Offset };
                 ReadFields(e, a, assignmentFields, p.MinutesPerDay);
                 p.AssignmentList.Add(a);
             }
@@ -198,7 +198,7 @@ namespace Microsoft.Office.Interop.MSProject
                 new XElement(ns + "ExtendedAttributes", p.Aliases.Select(a => new XElement(ns + "ExtendedAttribute", E("FieldID", a.Key), E("FieldName", ((PjField)a.Key).ToString().Substring(6)), E("Alias", a.Value)))),
                 new XElement(ns + "Calendars", cals), new XElement(ns + "Tasks", tasks),
                 new XElement(ns + "Resources", p.ResourceList.Select(r => new XElement(ns + "Resource", E("UID", r.UniqueID), E("ID", r.ID), Fields(r, resourceFields), E("CalendarUID", p.CalendarList.FirstOrDefault(c => c.Name == r.BaseCalendar)?.UID), Attributes(r, "pjResource")))),
-                new XElement(ns + "Assignments", p.AssignmentList.Select(a => new XElement(ns + "Assignment", E("UID", a.UniqueID), E("TaskUID", a.TaskObj.UniqueID), E("ResourceUID", a.ResourceObj.UniqueID), Fields(a, assignmentFields)))),
+                new XElement(ns + "Assignments", p.AssignmentList.Select(a => new XElement(ns + "Assignment", E("UID", a.UniqueID - AssignmentClass.Offset), E("TaskUID", a.TaskObj.UniqueID), E("ResourceUID", a.ResourceObj.UniqueID), Fields(a, assignmentFields)))),
                 new XElement(ns + "CustomProperties", ((System.Collections.IEnumerable)p.CustomDocumentProperties).Cast<Microsoft.Office.Core.DocumentProperty>()
                     .Select(c => new XElement(ns + "CustomProperty", E("Name", c.Name), E("Type", (int)c.Type), E("Value", Text(c.Value, "Value"))))));
             new XDocument(new XDeclaration("1.0", "UTF-8", "yes"), doc).Save(path);

@@ -161,7 +161,7 @@ namespace Microsoft.Office.Interop.MSProject
 
         internal Assignment AddAssignment(TaskClass t, object resourceId, object units)
         {
-            var a = new AssignmentClass { P = this, TaskObj = t, ResourceObj = ResourceList[Convert.ToInt32(resourceId) - 1], UniqueID = AssignmentList.Select(x => x.UniqueID).DefaultIfEmpty(0).Max() + 1 };
+            var a = new AssignmentClass { P = this, TaskObj = t, ResourceObj = ResourceList[Convert.ToInt32(resourceId) - 1], UniqueID = AssignmentList.Select(x => x.UniqueID).DefaultIfEmpty(AssignmentClass.Offset).Max() + 1 };
             a.Values["Units"] = units == null || units == Type.Missing ? 1d : Convert.ToDouble(units);
             AssignmentList.Add(a);
             return a;

@@ -141,6 +141,8 @@ namespace Microsoft.Office.Interop.MSProject
 
     public partial class AssignmentClass : FieldItem, Assignment
     {
+        /// <summary>MS Project gives assignment Unique IDs with this added to the number that the file keeps.</summary>
+        internal const int Offset = 2097152;
         internal TaskClass TaskObj;
         internal ResourceClass ResourceObj;
         public Task Task => TaskObj;
