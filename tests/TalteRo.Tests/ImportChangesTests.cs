@@ -4,6 +4,7 @@ using System.Linq;
 using System.Reflection;
 using Microsoft.Office.Interop.MSProject;
 using TalteRo.ChangeTracking;
+using TalteRo.ChangeTracking.Assignments;
 using TalteRo.ChangeTracking.Dependnecies;
 using TalteRo.ChangeTracking.Tasks;
 using Xunit;
@@ -13,14 +14,45 @@ namespace TalteRo.Tests
     /// <summary>Record changes in one copy of a schedule whose Unique IDs are not its IDs, download the log, import it into another copy.</summary>
     public class ImportChangesTests : AddIn
     {
-        /// <summary>What MS Project raises once the user has inserted a new task.</summary>
-        static void RaiseProjectTaskNew(Project pj, int id) =>
-            ((_EProjectApp2_ProjectTaskNewEventHandler)typeof(ApplicationClass).GetField("projectTaskNew", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null))?.Invoke(pj, id);
+        /// <summary>What MS Project raises on a user's edit: the stand-in's handlers of that event (its field name), given the event's arguments.</summary>
+        static void Raise(string handlers, params object[] args) =>
+            ((Delegate)typeof(ApplicationClass).GetField(handlers, BindingFlags.NonPublic | BindingFlags.Static).GetValue(null))?.DynamicInvoke(args);
 
         static void Edit(Task t, PjField field, string value)
         {
             Assert.True(ApplicationClass.RaiseProjectBeforeTaskChange(t, field, value));
             t.SetField(field, value);
+        }
+
+        /// <summary>Stops recording, writes the cleaned change log and reads it back as the importer's browse page does.</summary>
+        static ImportableChanges Download(ISSIChangeRecorder recorder)
+        {
+            recorder.StopTrackingChanges();
+            var dir = new DirectoryInfo(Path.Combine(Path.GetTempPath(), "talte-tcs-" + Guid.NewGuid().ToString("N")));
+            recorder.CurrentProjectChanges.CleanChanges(recorder.Settings);
+            recorder.CurrentProjectChanges.ConvertChangesToJson(dir);
+            var changes = TrackedChanges.DeSerialize<ImportableChanges>(File.ReadAllText(dir.GetFiles("*.tcs").Single().FullName));
+            dir.Delete(true);
+            return changes;
+        }
+
+        /// <summary>Accepts every change of the log in the copy, in change-number order, as the summary page's Accept All does.</summary>
+        void ImportAll(ImportableChanges changes, Project copy)
+        {
+            var importer = Resolve<ISSIChangeImporter>();
+            importer.ImportingProject = copy;
+            importer.LoadUidDictionary();
+            changes.CleanChangesForImport(copy, importer.GetUidDictionary(), importer.Settings, null);
+            foreach (var change in changes.GetListOfAcceptableChanges().OrderBy(c => c.ChangeNumber))
+            {
+                var result = change is AddedPrjTask added ? importer.AcceptAddedTask(added)
+                    : change is AddedPrjDependency dep ? importer.AcceptAddedDependency(dep)
+                    : change is AddedPrjAssignment asg ? importer.AcceptAddedAssignment(asg)
+                    : change is DeletedPrjAssignment gone ? importer.AcceptDeletedAssignment(gone)
+                    : change is ChangedFieldValue<IEditablePrjAssignment> field ? importer.AcceptChangedAssignmentField(field)
+                    : importer.AcceptChangedTaskField((ChangedFieldValue<IEditablePrjTask>)change);
+                Assert.True(result.Success, result.Message);
+            }
         }
 
         [Fact]
@@ -30,35 +62,42 @@ namespace TalteRo.Tests
             var recorder = Resolve<ISSIChangeRecorder>();
             recorder.StartTrackingChanges();
             var snag = recorded.Tasks.Add("", T("Release", recorded).ID);
-            RaiseProjectTaskNew(recorded, snag.ID);
+            Raise("projectTaskNew", recorded, snag.ID);
             Edit(snag, PjField.pjTaskName, "Snag inspection");
             Edit(T("Frontend", recorded), PjField.pjTaskName, "Frontend UI");
             Edit(T("Integration", recorded), PjField.pjTaskPredecessors, T("Integration", recorded).Predecessors + ",3");
-            recorder.StopTrackingChanges();
-            var dir = new DirectoryInfo(Path.Combine(Path.GetTempPath(), "talte-tcs-" + Guid.NewGuid().ToString("N")));
-            recorder.CurrentProjectChanges.CleanChanges(recorder.Settings);
-            recorder.CurrentProjectChanges.ConvertChangesToJson(dir);
-            var changes = TrackedChanges.DeSerialize<ImportableChanges>(File.ReadAllText(dir.GetFiles("*.tcs").Single().FullName));
+            var changes = Download(recorder);
 
             var copy = Open("Renumbered.xml");
             T("Project Start", copy).Delete();
-            var importer = Resolve<ISSIChangeImporter>();
-            importer.ImportingProject = copy;
-            importer.LoadUidDictionary();
-            changes.CleanChangesForImport(copy, importer.GetUidDictionary(), importer.Settings, null);
-            foreach (var change in changes.GetListOfAcceptableChanges().OrderBy(c => c.ChangeNumber))
-            {
-                var result = change is AddedPrjTask added ? importer.AcceptAddedTask(added)
-                    : change is AddedPrjDependency dep ? importer.AcceptAddedDependency(dep)
-                    : importer.AcceptChangedTaskField((ChangedFieldValue<IEditablePrjTask>)change);
-                Assert.True(result.Success, result.Message);
-            }
+            ImportAll(changes, copy);
 
             Assert.Equal("Design|Requirements|Architecture|Design Review|Build|Backend|Frontend UI|Integration|Test|System Test|Snag inspection|Release",
                 string.Join("|", copy.Tasks.Cast<Task>().Select(t => t.Name)));
             Assert.Equal(11, T("Frontend UI", copy).UniqueID);
             Assert.Equal("10,11FF,6", T("Integration", copy).UniqueIDPredecessors);
-            dir.Delete(true);
+        }
+
+        [Fact]
+        public void WorkChangeAndNewAssignment_OnResourcesWhoseUniqueIDsAreNotTheirIDs_ImportAsChangeAndAddition()
+        {
+            var recorded = Open("Crew.xml");
+            var recorder = Resolve<ISSIChangeRecorder>();
+            recorder.StartTrackingChanges();
+            var crewA = T("Frame walls", recorded).Assignments.Cast<Assignment>().Single();
+            Raise("projectBeforeAssignmentChange", crewA, PjAssignmentField.pjAssignmentWork, "40h", false);
+            crewA.Work = "40h";
+            var crane = T("Strip out", recorded).Assignments.Add(ResourceID: 2);
+            Raise("projectAssignmentNew", recorded, crane.UniqueID);
+            Raise("projectBeforeAssignmentChange", crane, PjAssignmentField.pjAssignmentWork, "16h", false);
+            crane.Work = "16h";
+            var changes = Download(recorder);
+
+            var copy = Open("Crew.xml");
+            ImportAll(changes, copy);
+
+            var assigned = copy.Tasks.Cast<Task>().SelectMany(t => t.Assignments.Cast<Assignment>()).Select(a => $"{a.Task.Name}:{a.Resource.Name}:{a.GetField(PjAssignmentField.pjAssignmentWork)}");
+            Assert.Equal("Strip out:Crane:16 hrs|Frame walls:Crew A:40 hrs", string.Join("|", assigned));
         }
     }
 }

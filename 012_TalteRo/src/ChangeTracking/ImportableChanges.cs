@@ -312,7 +312,7 @@ namespace TalteRo.ChangeTracking
 						// SelectedReplacement must be set for every mismatch that is not ignored.
 						// The NoResourcesWithTheSameName and MultipleResourcesWithTheSameName
 						// cases leave it for the callback to choose.
-						trackedA.ChangeResourceInfo(_prj.Resources[mm.SelectedReplacement.NativeUniqueID],
+						trackedA.ChangeResourceInfo(_prj.Resources.UniqueID[mm.SelectedReplacement.NativeUniqueID],
 						                            _settings.ResourceTrackingUniqueIDField);
 					}
 				}
@@ -390,7 +390,7 @@ namespace TalteRo.ChangeTracking
 				{
 					mr.MismatchReason = MismatchedResourceReason.NoResourceWithTheSameTrackingUID;
 					
-					ReplacementResource pr = ReplacementResource.FromResource(_prj.Resources[existingResourceWithSameName.NativeUniqueID],
+					ReplacementResource pr = ReplacementResource.FromResource(_prj.Resources.UniqueID[existingResourceWithSameName.NativeUniqueID],
 					                                                          _settings.ResourceTrackingUniqueIDField);
 					mr.PossibleReplacements.Add(pr);
 					
@@ -404,7 +404,7 @@ namespace TalteRo.ChangeTracking
 				mr.MismatchReason = MismatchedResourceReason.MultipleResourcesWithTheSameName;
 				foreach (ResourceInfo resourceInfo in resourcesWithSameName)
 				{
-					ReplacementResource pr = ReplacementResource.FromResource(_prj.Resources[resourceInfo.NativeUniqueID],
+					ReplacementResource pr = ReplacementResource.FromResource(_prj.Resources.UniqueID[resourceInfo.NativeUniqueID],
 					                                                          _settings.ResourceTrackingUniqueIDField);
 					mr.PossibleReplacements.Add(pr);
 				}

@@ -652,7 +652,7 @@ namespace TalteRo.ChangeTracking
 			Resource resourceToAssign;
 			try
 			{
-				resourceToAssign = ImportingProject.Resources[trackedAddedAssignment.ResourceNativeUniqueID];
+				resourceToAssign = ImportingProject.Resources.UniqueID[trackedAddedAssignment.ResourceNativeUniqueID];
 			}
 			catch
 			{
