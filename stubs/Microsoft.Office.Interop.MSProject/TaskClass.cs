@@ -152,7 +152,7 @@ namespace Microsoft.Office.Interop.MSProject
         public int TaskID { get => TaskObj.ID; set => TaskObj = P.TaskByID(value); }
         public int ResourceID { get => ResourceObj.ID; set => ResourceObj = P.ResourceList[value - 1]; }
         public string TaskName { get => TaskObj.Name; set => TaskObj.Name = value; }
-        public string ResourceName { get => ResourceObj.Name; set => ResourceObj.Name = value; }
+        public string ResourceName { get => ResourceObj.Name; set => ResourceObj = P.ResourceList.First(r => r.Name == value); }
         public string GetField(PjAssignmentField FieldID) => GetText(FieldID, "pjAssignment");
         public void Delete() => P.AssignmentList.Remove(this);
         public TimeScaleValues TimeScaleData(object StartDate, object EndDate, PjAssignmentTimescaledData Type = PjAssignmentTimescaledData.pjAssignmentTimescaledActualWork, PjTimescaleUnit TimeScaleUnit = PjTimescaleUnit.pjTimescaleDays, int Count = 1)

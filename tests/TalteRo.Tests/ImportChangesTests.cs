@@ -24,6 +24,34 @@ namespace TalteRo.Tests
             t.SetField(field, value);
         }
 
+        /// <summary>Runs the action, closing each message box that it shows; returns their texts.</summary>
+        static string MessagesShown(Action action)
+        {
+            var shown = "";
+            using (var timer = new System.Windows.Forms.Timer { Interval = 100 })
+            {
+                timer.Tick += (s, e) =>
+                {
+                    foreach (var f in System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Where(f => f.Modal).ToList())
+                    {
+                        shown += f.Text + ": " + f.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance)?.GetValue(f) + "\n";
+                        f.Close();
+                    }
+                };
+                timer.Start();
+                action();
+            }
+            return shown;
+        }
+
+        /// <summary>A copy of Crew.xml where Frame walls is Crane's (resource ID 2, Unique ID 3).</summary>
+        Project CraneOnFrameWalls()
+        {
+            var p = Open("Crew.xml");
+            T("Frame walls", p).Assignments.Cast<Assignment>().Single().ResourceUniqueID = 3;
+            return p;
+        }
+
         /// <summary>Stops recording, writes the cleaned change log and reads it back as the importer's browse page does.</summary>
         static ImportableChanges Download(ISSIChangeRecorder recorder)
         {
@@ -98,6 +126,31 @@ namespace TalteRo.Tests
 
             var assigned = copy.Tasks.Cast<Task>().SelectMany(t => t.Assignments.Cast<Assignment>()).Select(a => $"{a.Task.Name}:{a.Resource.Name}:{a.GetField(PjAssignmentField.pjAssignmentWork)}");
             Assert.Equal("Strip out:Crane:16 hrs|Frame walls:Crew A:40 hrs", string.Join("|", assigned));
+        }
+
+        [Fact]
+        public void ResourceChangeOnAnExistingAssignment_RecordsTheFirstResourceAndReassignsTheCopy()
+        {
+            var recorded = CraneOnFrameWalls();
+            var recorder = Resolve<ISSIChangeRecorder>();
+            recorder.StartTrackingChanges();
+            var asg = T("Frame walls", recorded).Assignments.Cast<Assignment>().Single();
+            Assert.Equal("", MessagesShown(() =>
+            {
+                Raise("projectBeforeAssignmentChange", asg, PjAssignmentField.pjAssignmentResourceName, "Crew A", false);
+                asg.ResourceName = "Crew A";
+                Raise("projectBeforeAssignmentChange", asg, PjAssignmentField.pjAssignmentResourceID, 1, false);
+                asg.ResourceID = 1;
+            }));
+            var changes = Download(recorder);
+            var name = changes.GetListOfAcceptableChanges().OfType<ChangedFieldValue<IEditablePrjAssignment>>().Single(c => c.WriteToField == (int)PjAssignmentField.pjAssignmentResourceName);
+            Assert.Equal("Crane -> Crew A", name.OriginalValue + " -> " + name.CurrentValue);
+
+            var copy = CraneOnFrameWalls();
+            ImportAll(changes, copy);
+
+            Assert.Equal("Crew A:32 hrs", T("Frame walls", copy).Assignments.Cast<Assignment>().Select(a => $"{a.Resource.Name}:{a.GetField(PjAssignmentField.pjAssignmentWork)}").Single());
+            Assert.Equal("Crew A|Crane", string.Join("|", copy.Resources.Cast<Resource>().Select(r => r.Name)));
         }
     }
 }

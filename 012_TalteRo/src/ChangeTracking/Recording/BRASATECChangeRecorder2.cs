@@ -817,11 +817,11 @@ namespace TalteRo.ChangeTracking.Recording
                             // resource the assignment was first recorded with, because
                             // asg.GetField would already reflect the resource that is being
                             // changed.
-                            origValue = _currentProject.Resources[changedAssignment.ResourceNativeUniqueID].ID.ToString();
+                            origValue = _currentProject.Resources.UniqueID[changedAssignment.ResourceNativeUniqueID].ID.ToString();
                         }
                         else if (Field == Microsoft.Office.Interop.MSProject.PjAssignmentField.pjAssignmentResourceName)
                         {
-                            origValue = _currentProject.Resources[changedAssignment.ResourceNativeUniqueID].Name;
+                            origValue = _currentProject.Resources.UniqueID[changedAssignment.ResourceNativeUniqueID].Name;
                         }
                         else
                         {
