@@ -19,10 +19,10 @@ namespace CyraVik.Common.Extensions
             // Prepare the display position
             Form.StartPosition = System.Windows.Forms.FormStartPosition.Manual;
             var Scale = GetGraphicsScale(parent.Handle);
-            // Parent bounds are divided by the scale, then half the form size is subtracted.
-            // Example: parent 0..1920 wide at 144 DPI gives scale 1.5, centre 640, so a 400-wide
-            // form lands at x 440.
-            Form.Location = new System.Drawing.Point((int)((Rect.Left / Scale + Rect.Right / Scale) * 0.5 - Form.Width * 0.5), (int)((Rect.Top / Scale + Rect.Bottom / Scale) * 0.5 - Form.Height * 0.5));
+            // Parent bounds share the form location's pixel units, so half the form size is subtracted.
+            // Example: parent 0..1920 wide at 144 DPI gives centre 960, so a 400-wide
+            // form lands at x 760.
+            Form.Location = new System.Drawing.Point((int)((Rect.Left + Rect.Right) * 0.5 - Form.Width * 0.5), (int)((Rect.Top + Rect.Bottom) * 0.5 - Form.Height * 0.5));
 
             // Show it
             if (modal)
