@@ -736,6 +736,7 @@ namespace CyraVik.WPF.Extended
             string[] subProperties = bindingPropertyName.Split('.');
             SSIDataGrid brasatecDataGridOwner = DataGridOwner as SSIDataGrid;
             object currentItemSource = dataItem;
+            PropertyInfo previousProp = null;
 
             foreach (string subProperty in subProperties)
             {
@@ -751,7 +752,7 @@ namespace CyraVik.WPF.Extended
                 }
                 else
                 {
-                    Type type = currentItemSource.GetType();
+                    Type type = currentItemSource != null ? currentItemSource.GetType() : previousProp.PropertyType;
                     theProp = type.GetProperties().FirstOrDefault(x => x.Name == subProperty);
                 }
 
@@ -764,12 +765,13 @@ namespace CyraVik.WPF.Extended
                     }
                     else
                     {
+                        previousProp = theProp;
                         //NamedObject type of object is not handling the nested structure, that is why this check is here.
                         if(dataItem.GetType().Name != "NamedObject")
                         {
-                            // The value is always read from dataItem, not from currentItemSource.
-                            // So only a path with two segments is resolved correctly.
-                            currentItemSource = theProp.GetValue(dataItem);
+                            // The value is read from the object reached so far. A null object
+                            // stays null for the remaining segments.
+                            currentItemSource = currentItemSource == null ? null : theProp.GetValue(currentItemSource);
                         }
                     }
                 }
