@@ -237,6 +237,16 @@ namespace CyraVik.WPF.Extended
                                     ViewModelPropertyBinding.StringFormat = dtf.YearMonthPattern;
                                     break;
                                 }
+                            case DateTimeFormat.ShortTime:
+                                {
+                                    ViewModelPropertyBinding.StringFormat = dtf.ShortTimePattern;
+                                    break;
+                                }
+                            case DateTimeFormat.LongTime:
+                                {
+                                    ViewModelPropertyBinding.StringFormat = dtf.LongTimePattern;
+                                    break;
+                                }
                         }
                         // The binding is passed in after StringFormat is set, so the text block
                         // picks up the chosen pattern.
