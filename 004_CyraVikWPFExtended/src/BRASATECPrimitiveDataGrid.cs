@@ -178,9 +178,8 @@ namespace CyraVik.WPF.Extended
         public static readonly DependencyProperty IsBusyProperty = DependencyProperty.Register("IsBusy", typeof(Boolean), typeof(BRASATECPrimitiveDataGrid), new PropertyMetadata(false));
 
         /// <summary>
-        /// This default collection instance lives in shared metadata, so every grid that never sets
-        /// DataSourceColumns uses the same collection, and rows added through one show up in all of
-        /// them.
+        /// This default collection instance lives in shared metadata; each grid gets its own
+        /// collection at construction, so rows added through one grid stay in that grid.
         /// </summary>
         public static readonly DependencyProperty DataSourceColumnsProperty = DependencyProperty.Register("DataSourceColumns", typeof(BRASATECPrimitiveDataGridObservableCollection<IDataSourceColumn>), typeof(BRASATECPrimitiveDataGrid), new PropertyMetadata(new BRASATECPrimitiveDataGridObservableCollection<IDataSourceColumn>(), new PropertyChangedCallback(onDataSourceColumnsPropertyChanged)));
 
@@ -289,6 +288,7 @@ namespace CyraVik.WPF.Extended
         /// </summary>
         public BRASATECPrimitiveDataGrid()
         {
+            SetCurrentValue(DataSourceColumnsProperty, new BRASATECPrimitiveDataGridObservableCollection<IDataSourceColumn>());
             var found = (Application.Current.TryFindResource(this.GetType().Name + ".Light") as Style);
 
             this.Style = found;
