@@ -100,9 +100,9 @@ namespace CyraVik.WPF.Extended
         {
             if (sender is BRASATECTabControl tc)
             {
-                // Cast throws InvalidCastException if any item is not a BRASATECTabItem, for
-                // example when ItemsSource supplies plain data objects.
-                List<BRASATECTabItem> tabs = tc.Items.Cast<BRASATECTabItem>().ToList();
+                // Items that are not a BRASATECTabItem, for example plain data objects supplied
+                // by ItemsSource, are skipped.
+                List<BRASATECTabItem> tabs = tc.Items.OfType<BRASATECTabItem>().ToList();
                 if (tabs != null && tabs.Any())
                 {
                     if (tc.TabStripPlacement == Dock.Top)
