@@ -19,9 +19,9 @@ namespace CyraVik.WPF.Extended
             if (obj is Enum)
             {
                 // GetField returns null for an enum value with no named member (such as combined
-                // flags), and GetCustomAttributes would then throw.
-                var attributes = obj.GetType().GetField(obj.ToString()).GetCustomAttributes(typeof(DescriptionAttribute), false);
-                var attribute = attributes.FirstOrDefault() as DescriptionAttribute;
+                // flags), and ToString is then used instead.
+                var attributes = obj.GetType().GetField(obj.ToString())?.GetCustomAttributes(typeof(DescriptionAttribute), false);
+                var attribute = attributes?.FirstOrDefault() as DescriptionAttribute;
                 if (attribute != null)
                 {
                     return attribute.Description;
