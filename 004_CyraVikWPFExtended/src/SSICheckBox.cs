@@ -89,6 +89,10 @@ namespace CyraVik.WPF.Extended
             {
                 Theme = theme;
             }
+            else
+            {
+                OnThemePropertyChanged(this, new DependencyPropertyChangedEventArgs(ThemeProperty, theme, theme));
+            }
         }
 
         /// <summary>
@@ -108,7 +112,7 @@ namespace CyraVik.WPF.Extended
             {
                 control.Style = light;
             }
-            else if (control.Theme == Theme_e.MacDark || control.Theme == Theme_e.MacBlack)
+            else if (control.Theme == Theme_e.Dark || control.Theme == Theme_e.MacDark || control.Theme == Theme_e.Black || control.Theme == Theme_e.MacBlack)
             {
                 if (dark != null)
                 {
@@ -119,7 +123,7 @@ namespace CyraVik.WPF.Extended
                 // resource sets Style to null and the control falls back to its default look.
                 if (control.Windows11Style)
                 {
-                    if (control.Theme == Theme_e.MacBlack)
+                    if (control.Theme == Theme_e.Black || control.Theme == Theme_e.MacBlack)
                     {
                         control.Style = black;
                     }
