@@ -7,6 +7,7 @@ using System.Collections.ObjectModel;
 using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
+using System.Windows.Data;
 using System.Windows.Input;
 using System.Windows.Threading;
 
@@ -134,15 +135,23 @@ namespace CyraVik.WPF.Extended
             }
             if (string.IsNullOrEmpty(control.FilterableText))
             {
-                // Empty text restores the snapshot itself as ItemsSource.
-                control.ItemsSource = control.initialCollection as IEnumerable;
+                // Empty text restores the bound source, or else the snapshot itself, as ItemsSource.
+                var itemsSourceBinding = BindingOperations.GetBindingExpressionBase(control, ItemsSourceProperty);
+                if (itemsSourceBinding != null)
+                {
+                    itemsSourceBinding.UpdateTarget();
+                }
+                else
+                {
+                    control.SetCurrentValue(ItemsSourceProperty, control.initialCollection as IEnumerable);
+                }
             }
             else
             {
                 // A case-insensitive substring match on the display text, where enums show their
                 // Description. The search text is trimmed, the item text is not. The result is a
                 // lazy query that runs again on every enumeration.
-                control.ItemsSource = control.initialCollection.Where(i => i.ToString2().ToLower().Contains(control.FilterableText.ToLower().Trim())) as IEnumerable;
+                control.SetCurrentValue(ItemsSourceProperty, control.initialCollection.Where(i => i.ToString2().ToLower().Contains(control.FilterableText.ToLower().Trim())) as IEnumerable);
             }
         }
 
@@ -185,7 +194,7 @@ namespace CyraVik.WPF.Extended
         protected override void OnDropDownOpened(System.EventArgs e)
         {
             base.OnDropDownOpened(e);
-            initialCollection = new ObservableCollection<object>(this.ItemsSource.Cast<object>());
+            initialCollection = new ObservableCollection<object>((this.ItemsSource ?? this.Items).Cast<object>());
             SetTextBoxFocus();
         }
 
