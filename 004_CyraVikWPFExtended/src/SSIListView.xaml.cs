@@ -94,6 +94,7 @@ namespace CyraVik.WPF.Extended
                 {
                     Refresh();
                 };
+                Refresh();
             }
         }
 
