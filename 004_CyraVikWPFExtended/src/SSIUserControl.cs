@@ -107,14 +107,14 @@ namespace CyraVik.WPF.Extended {
         /// </summary>
         private static void Watcher_EventArrived(object sender, EventArrivedEventArgs e) {
             var ret = GetWindows11Value();
-            foreach (var instance in Controls) {
-                var baseControl = instance.Key as SSIUserControl;
-                if (baseControl.Visibility == Visibility.Visible) {
-                    Application.Current.Dispatcher.Invoke(new Action(() => {
+            Application.Current.Dispatcher.Invoke(new Action(() => {
+                foreach (var instance in Controls) {
+                    var baseControl = instance.Key as SSIUserControl;
+                    if (baseControl.Visibility == Visibility.Visible) {
                         baseControl.IsWindows11 = ret;
-                    }));
+                    }
                 }
-            }
+            }));
         }
 
         public static bool GetWindows11Value() {
@@ -358,6 +358,8 @@ namespace CyraVik.WPF.Extended {
             SSIOfficeThemeManager.OfficeThemeChanged -= this.OnThemeChanged;
             this.Loaded -= SSIUserControl_Loaded;
             this.Unloaded -= SSIUserControl_Unloaded;
+            Controls.Remove(this);
+            GC.SuppressFinalize(this);
         }
 
         /// <summary>
