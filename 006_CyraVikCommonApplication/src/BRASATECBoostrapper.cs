@@ -400,7 +400,7 @@ namespace CyraVik.Common.Application
                     {
                         var tab = new BRASATECTabItem();
 
-                        var titleProp = item.DataContext.GetType().GetProperty("Title");
+                        var titleProp = item.DataContext?.GetType().GetProperty("Title");
                         // The header comes from a Title property on the view's DataContext, found
                         // by reflection, with "New Tab" used when no such property exists.
                         object title = titleProp == null ? "New Tab" : titleProp.GetValue(item.DataContext);
