@@ -7,6 +7,7 @@ using System;
 using System.ComponentModel;
 using System.IO;
 using System.Net;
+using System.Threading;
 using System.Windows;
 
 namespace CyraVik.Common.Files
@@ -22,7 +23,8 @@ namespace CyraVik.Common.Files
         private ISSILogger _logger;
         private readonly IProgressCallback _progressIndicator;
         private int _downloadProgressPercent;
-        private bool _pass;
+        private volatile bool _pass;
+        private AsyncCompletedEventArgs _completedArgs;
 
         #endregion Fields
 
@@ -99,15 +101,15 @@ namespace CyraVik.Common.Files
                                 WaitIndicator.WaitIndicator.ShowIndicator((callback) =>
                                 {
                                 callback.Text = $"Downloading. Please wait...";
-                                    wc.DownloadFileAsync(new Uri(DownloadUrl), DownloadDestinationFullName);
+                                    StartDownload(wc, DownloadUrl, DownloadDestinationFullName);
                                 }, _progressIndicator));
 						}
 						else
 						{
-                            wc.DownloadFileAsync(new Uri(DownloadUrl), DownloadDestinationFullName);
+                            StartDownload(wc, DownloadUrl, DownloadDestinationFullName);
 						}
 
-                        while (!_pass) ;
+                        SpinWait.SpinUntil(() => _pass);
 
                         // This check is always true once the loop above has exited, so the final
                         // progress report of 100 is always raised.
@@ -120,11 +122,17 @@ namespace CyraVik.Common.Files
                             WaitIndicator.WaitIndicator.HideIndicator();
 						}
 
-                        // Success is logged whenever the completion event fires, even if the
-                        // download ended with an error or was cancelled, because the completion
-                        // arguments are not inspected.
-                        _logger.Log($"Download succeeded");
-                        downloadSucceeded = true;
+                        // The completion arguments decide whether the download succeeded.
+                        if (_completedArgs == null || _completedArgs.Cancelled || _completedArgs.Error != null)
+                        {
+                            _logger.Log($"Download failed, the webclient could not download the file.\nError Message= {_completedArgs?.Error?.Message ?? "Cancelled"}");
+                            downloadSucceeded = false;
+                        }
+                        else
+                        {
+                            _logger.Log($"Download succeeded");
+                            downloadSucceeded = true;
+                        }
                     }
                     catch (Exception ex)
                     {
@@ -148,7 +156,26 @@ namespace CyraVik.Common.Files
         /// </summary>
         private void Wc_DownloadFileCompleted(object sender, AsyncCompletedEventArgs e)
         {
+            _completedArgs = e;
             _pass = true;
+        }
+
+        /// <summary>
+        /// Starts the download without a synchronization context, so its events do not need the
+        /// waiting thread.
+        /// </summary>
+        private static void StartDownload(WebClient wc, string url, string destination)
+        {
+            var previousContext = SynchronizationContext.Current;
+            SynchronizationContext.SetSynchronizationContext(null);
+            try
+            {
+                wc.DownloadFileAsync(new Uri(url), destination);
+            }
+            finally
+            {
+                SynchronizationContext.SetSynchronizationContext(previousContext);
+            }
         }
 
         private void Wc_DownloadProgressChanged(object sender, DownloadProgressChangedEventArgs e)
