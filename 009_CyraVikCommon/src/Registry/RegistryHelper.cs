@@ -201,7 +201,7 @@ namespace CyraVik.Common.Registry
             {
                 // Every stored value is flattened to text first, so a DWORD 1 becomes "1" before
                 // it is converted back.
-                val = key != null ? key.GetValue(KeyName, DefaultValue).ToString() : (string)Convert.ChangeType(DefaultValue, typeof(string));
+                val = key != null ? key.GetValue(KeyName, DefaultValue)?.ToString() : DefaultValue?.ToString();
             }
             return ConvertRegistryValueForGet(val, KeyName, DefaultValue, targetType);
         }
