@@ -36,13 +36,13 @@ namespace CyraVik.Common.Updates
                 {
                     //File Name
                     line = sr.ReadLine();
-                    info.CurrentVersion = line.Substring("CurrentVersion=".Length + 1);
+                    info.CurrentVersion = line.Substring("CurrentVersion=".Length);
                     //File Date
                     line = sr.ReadLine();
-                    info.BuildDate = DateTime.Parse(line.Substring("BuildDate=".Length + 1));
+                    info.BuildDate = DateTime.Parse(line.Substring("BuildDate=".Length));
                     //Download Link
                     line = sr.ReadLine();
-                    info.DownloadZipFile = line.Substring("DownloadFiles=".Length + 1);
+                    info.DownloadZipFile = line.Substring("DownloadFiles=".Length);
                     return info;
                 }
                 else
