@@ -27,6 +27,7 @@ namespace CyraVik.Common.Updates
 
             while (waitAtMostFor > sw.Elapsed.TotalSeconds)
             {
+                node = TreeWalker.ControlViewWalker.GetFirstChild(element);
                 GetNextAutomationElement(node, ref IsSuccessful);
 
                 if (IsSuccessful)
