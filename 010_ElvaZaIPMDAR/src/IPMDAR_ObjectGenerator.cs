@@ -555,7 +555,7 @@ namespace ElvaZa.IPMDAR
                 }
 
                 //Only specify a lag duration if there is a lag
-                if (tDep.Lag > 0)
+                if (tDep.Lag != 0)
                 {
                     Project prj = tDep.Parent.ProjectObject();
 
