@@ -252,7 +252,9 @@ namespace ElvaZa.IPMDAR.Models
                     // Empty lists get no sheet.
                     if ((prop.GetValue(this) as IList).Count > 0)
                     {
-                        xlHelper.AddExcelSheetFromList<IPMDAR_CustomFieldDefinition>(this.ProjectCustomFieldDefinitions, xlPackage.Workbook, prop.Name);
+                        typeof(ISSIExcelHelper).GetMethod("AddExcelSheetFromList")
+                            .MakeGenericMethod(prop.PropertyType.GetGenericArguments()[0])
+                            .Invoke(xlHelper, new object[] { prop.GetValue(this), xlPackage.Workbook, prop.Name });
                     }
                 }
 
