@@ -20,6 +20,7 @@ namespace ElvaZa.IPMDAR
 		private readonly IProgressKeeper _pk;
 		private readonly IMSPIntegratedProjectHelper _mph;
 		private readonly I_IPMDAR_Settings _settings;
+		private readonly HashSet<string> _addedCalendarGuids = new HashSet<string>();
 
 		public SPDGenerator(I_IPMDAR_Settings settings, I_IPMDAR_ObjectGenerator objGenerator, IMSPIntegratedProjectHelper mph, IProgressKeeper pk)
 		{
@@ -36,6 +37,7 @@ namespace ElvaZa.IPMDAR
 			_pk.Max = GetProgressKeeperMax(prj);
 
 			var spd = new SchedulePerformanceDataset();
+			_addedCalendarGuids.Clear();
 
 			GetDatasetMetadata(spd);
 
@@ -230,9 +232,8 @@ namespace ElvaZa.IPMDAR
 
 		/// <summary>
 		/// Runs on every exported task, so a task calendar that is not a base calendar is added the
-		/// first time it is seen. The check compares against spd.Calendars, so it only finds
-		/// earlier entries when the calendars file is enabled. Otherwise the same calendar's
-		/// workshifts and exceptions are added again for each task that uses it.
+		/// first time it is seen. The check compares against spd.Calendars and the calendars
+		/// already passed to AddCalendarDataToSPD, so each calendar is added only once.
 		/// </summary>
 		private void CheckTaskCalendar(SchedulePerformanceDataset spd, Task t)
 		{
@@ -240,7 +241,7 @@ namespace ElvaZa.IPMDAR
 
 			var c = t.TaskCalendar();
 
-			if (!calGuids.Contains(c.Guid))
+			if (!calGuids.Contains(c.Guid) && !_addedCalendarGuids.Contains(c.Guid))
 			{
 				AddCalendarDataToSPD(spd, c);
 			}
@@ -395,6 +396,8 @@ namespace ElvaZa.IPMDAR
 
 		private void AddCalendarDataToSPD(SchedulePerformanceDataset spd, Calendar c)
 		{
+			_addedCalendarGuids.Add(c.Guid);
+
 			try
 			{
 				if (_settings.CreateCalendarsFile)
