@@ -142,11 +142,11 @@ namespace ElvaZa.IPMDAR.ViewModels
                     string selectedField = string.Empty;
                     if (savedFieldDef.FieldConstant.HasValue)
                     {
-                        // Matches by parsing each option string back to the enum; an option whose
-                        // text does not parse leaves FC at its default value.
+                        // Matches by comparing each option string with the description of the
+                        // saved enum value.
                         selectedField = MSPBuiltInDocPropNames.Where(f => {
-                            Enum.TryParse(f, out MSPBuiltInDocProp FC);
-                            if (FC == (MSPBuiltInDocProp)(object)savedFieldDef.FieldConstant) { return true; } return false; }).FirstOrDefault();
+                            string savedDescription = ((MSPBuiltInDocProp)(object)savedFieldDef.FieldConstant).DescriptionAttr();
+                            if (f == savedDescription) { return true; } return false; }).FirstOrDefault();
                     }
                     fieldModel.SelectedField = (OBJ)Convert.ChangeType(selectedField, typeof(OBJ));
                 }
