@@ -124,6 +124,7 @@ namespace ElvaZa.IPMDAR.ViewModels
             Settings.DatasetMetadata.PropertyChanged += DatasetMetadata_PropertyChanged;
 
             SetEVMSAcceptedInfo();
+            SetSelectedCountry();
         }
         #region Property Changed Events
         /// <summary>
@@ -202,6 +203,7 @@ namespace ElvaZa.IPMDAR.ViewModels
         {
            // The selection is cleared first, so a stored country that matches no enum description
            // leaves the view with no selection. A null stored value gives the same result.
+           PropertyChanged -= DatasetMetadataViewModel_PropertyChanged;
            SelectedCountry = null;
             foreach (WorldCountries_e wc in Enum.GetValues(typeof(WorldCountries_e)))
             {
@@ -210,9 +212,10 @@ namespace ElvaZa.IPMDAR.ViewModels
                 if (wc.DescriptionAttr() == Settings.DatasetMetadata.ContractorAddress_Country)
                 {
                     SelectedCountry = wc;
-                    return;
+                    break;
                 }
             }
+            PropertyChanged += DatasetMetadataViewModel_PropertyChanged;
         }
 
         /// <summary>
