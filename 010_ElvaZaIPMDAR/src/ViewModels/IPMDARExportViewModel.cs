@@ -410,19 +410,25 @@ namespace ElvaZa.IPMDAR.ViewModels
                 System.Windows.Forms.MessageBox.Show(shortErrMsg, "CyraVik", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
             }
 
-            if (spd != null)
+            try
             {
-                var di = new DirectoryInfo(OutputDirectoryPath);
-                // Settings is passed along with the folder. It carries the per-file Create* flags
-                // and the field mappings used for the JSON output.
-                spd.ExportToJson(di, Settings);
-                System.Windows.Forms.MessageBox.Show("Done Creating SPD.", "CyraVik", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
-                System.Diagnostics.Process.Start(di.FullName);
+                if (spd != null)
+                {
+                    var di = new DirectoryInfo(OutputDirectoryPath);
+                    // Settings is passed along with the folder. It carries the per-file Create* flags
+                    // and the field mappings used for the JSON output.
+                    spd.ExportToJson(di, Settings);
+                    System.Windows.Forms.MessageBox.Show("Done Creating SPD.", "CyraVik", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
+                    System.Diagnostics.Process.Start(di.FullName);
+                }
             }
-            // The busy flag and the progress value are reset whether generation succeeded or not.
-            // Exceptions thrown by the export step above are not caught, though.
-            IsBusy = false;
-            _pk.Value = 0;
+            finally
+            {
+                // The busy flag and the progress value are reset whether generation succeeded or not.
+                // Exceptions thrown by the export step above are not caught, though.
+                IsBusy = false;
+                _pk.Value = 0;
+            }
         }
         bool CanExecuteCreateSPDFilesCommand()
         {
@@ -460,22 +466,28 @@ namespace ElvaZa.IPMDAR.ViewModels
 
         /// <summary>
         /// This path does not catch exceptions as the JSON path does. If generation throws, IsBusy
-        /// remains true.
+        /// is still reset.
         /// </summary>
         void ExecuteExportSPDToExcelCommand()
         {
             IsBusy = true;
-            var spd = _spdGenerator.CreateSchedulePerformanceDataSet(_mspHelper.Application.ActiveProject);
-            var di = new DirectoryInfo(OutputDirectoryPath);
-            // The date and time parts are not zero-padded. For example, month 3, day 5, hour 9 and
-            // minute 7 produce "3-5_9_7", not "03-05_09_07".
-            var fileName = $"{_mspHelper.Application.ActiveProject.NameWithoutExtension()} SPD {string.Format("{0}-{1}-{2}_{3}_{4}", DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute)}";
+            try
+            {
+                var spd = _spdGenerator.CreateSchedulePerformanceDataSet(_mspHelper.Application.ActiveProject);
+                var di = new DirectoryInfo(OutputDirectoryPath);
+                // The date and time parts are not zero-padded. For example, month 3, day 5, hour 9 and
+                // minute 7 produce "3-5_9_7", not "03-05_09_07".
+                var fileName = $"{_mspHelper.Application.ActiveProject.NameWithoutExtension()} SPD {string.Format("{0}-{1}-{2}_{3}_{4}", DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute)}";
 
-             spd.ExportToExcel(di, fileName);
+                 spd.ExportToExcel(di, fileName);
 
-            // The workbook is opened through the shell's default program for ".xlsx".
-            Process.Start(fileName + ".xlsx");
-            IsBusy = false;
+                // The workbook is opened through the shell's default program for ".xlsx".
+                Process.Start(Path.Combine(di.FullName, fileName + ".xlsx"));
+            }
+            finally
+            {
+                IsBusy = false;
+            }
         }
 
         bool CanExecuteExportSPDToExcelCommand()
