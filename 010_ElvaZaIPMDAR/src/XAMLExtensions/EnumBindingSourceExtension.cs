@@ -54,9 +54,9 @@ namespace ElvaZa.IPMDAR.XAMLExtensions
                 return enumValues;
 
             // For a nullable enum the array is one longer and the values are copied from index 1,
-            // which leaves index 0 at the enum's default value. With values A and B the result is
-            // [default, A, B].
-            Array tempArray = Array.CreateInstance(actualEnumType, enumValues.Length + 1);
+            // which leaves index 0 null. With values A and B the result is
+            // [null, A, B].
+            Array tempArray = Array.CreateInstance(typeof(object), enumValues.Length + 1);
             enumValues.CopyTo(tempArray, 1);
             return tempArray;
         }
