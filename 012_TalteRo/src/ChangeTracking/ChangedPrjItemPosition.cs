@@ -42,7 +42,7 @@ namespace TalteRo.ChangeTracking
 		/// </summary>
 		private bool GetHasChangedPosition()
 		{
-			if (!CurrentAboveTaskTrackingUniqueID.Equals(OriginalAboveTaskTrackingUniqueID))
+			if (!string.Equals(CurrentAboveTaskTrackingUniqueID, OriginalAboveTaskTrackingUniqueID))
 				return true;
 
 			return false;
