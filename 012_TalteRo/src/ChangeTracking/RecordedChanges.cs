@@ -1506,7 +1506,8 @@ namespace TalteRo.ChangeTracking
 
         /// <summary>
         /// Loads a saved change file and exports it to Excel. Live project objects are ignored
-        /// during JSON serialization, so the loaded instance has no Project.
+        /// during JSON serialization, so the loaded data is placed in a new instance built on the
+        /// current Project.
         /// </summary>
         public void ConvertJsonToExcel()
         {
@@ -1520,7 +1521,8 @@ namespace TalteRo.ChangeTracking
                 {
                     // Any read or export failure is swallowed, so a bad file gives no workbook and
                     // no message.
-                    var rc = JsonConvert.DeserializeObject<RecordedChanges>(json);
+                    var rc = new RecordedChanges(Project, _pk, _fieldHelper);
+                    JsonConvert.PopulateObject(json, rc);
 
                     rc.ExportToExcel();
                 }
