@@ -776,9 +776,9 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
 
             var cal = pathTask.TaskCalendar();
             var upperLimitVal = (_drivingSlackUpperLimit + _settings.NearPathSlackAdder) * cal.MinutesPerDay(pathTask);
-            // The lower bound compares minutes with the limit in days as they stand, while the
-            // upper bound is turned into minutes using the calendar.
-            if (totalDS > _drivingSlackUpperLimit && totalDS <= upperLimitVal)
+            var lowerLimitVal = _drivingSlackUpperLimit * cal.MinutesPerDay(pathTask);
+            // Both the lower and the upper bound are turned into minutes using the calendar.
+            if (totalDS > lowerLimitVal && totalDS <= upperLimitVal)
                 return true;
             else
                 return false;
