@@ -273,9 +273,8 @@ namespace TalteRo.DependencyAnalysis.DirectionalPath
             Project.AddCustomProperty(DirectionalPathSetting.DP_SlackToleranceValue.ToString(), GetOldRegistryLevelSetting(OldTraceToolRegistryLevelSettingName.PathSlackToleranceValue, 0.0));
             Project.AddCustomProperty(DirectionalPathSetting.DP_ExcludeCompletedTasks.ToString(), GetOldRegistryLevelSetting(OldTraceToolRegistryLevelSettingName.ExcludeCompletedTasks, true));
             Project.AddCustomProperty(DirectionalPathSetting.DP_IgnoreConstraints.ToString(), GetOldRegistryLevelSetting(OldTraceToolRegistryLevelSettingName.IgnoreConstraints, false));
-            // A second add follows the carried-over IgnoreConstraints under the same key; which
-            // value remains depends on how AddCustomProperty treats an existing key.
-            Project.AddCustomProperty(DirectionalPathSetting.DP_IgnoreConstraints.ToString(), false);
+            // Leveling delay has no older trace-tool value to carry over, so it starts as false.
+            Project.AddCustomProperty(DirectionalPathSetting.DP_IgnoreLevelingDelay.ToString(), false);
         }
 
         private void SetupOutputDisplayProjectLevelSettings()
