@@ -10,6 +10,7 @@ using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
+using System.Globalization;
 using System.Linq;
 
 namespace TalteRo.DependencyAnalysis
@@ -433,7 +434,7 @@ namespace TalteRo.DependencyAnalysis
                 // Takes the number after the last colon, dropping the last two characters, which
                 // are taken to be the closing braces of the nested JSON.
                 int index = s.LastIndexOf(":") + 1;
-                double currentValue = double.Parse(s.Substring(index, s.Length - index - 2));
+                double currentValue = double.Parse(s.Substring(index, s.Length - index - 2), CultureInfo.InvariantCulture);
                 // Values of 480 or more are divided by 480. For example, 960 becomes 2 and 240
                 // stays 240.
                 if (currentValue >= 480)
@@ -445,7 +446,7 @@ namespace TalteRo.DependencyAnalysis
                 // by the plain number.
                 index = s.LastIndexOf("{");
                 s = s.Remove(index, s.Length - index);
-                s = s + currentValue + "}";
+                s = s + currentValue.ToString(CultureInfo.InvariantCulture) + "}";
 
                 RegistryHelper.SaveRegistryKeyValue(_regPath, keyName, s);
             }
