@@ -341,11 +341,10 @@ namespace TalteRo.MultiProject
                 {
                     var linkedHandoffs = prjHandoffs.Where(cpd => cpd.HandoffCode == handoffCode).ToList();
 
-                    // This takes the first remote entry for the code, whichever category it is.
+                    // This walks every remote entry for the code, one per category.
                     // Each branch below checks HandoffCategory, so only options matching that
                     // entry's category post a date.
-                    var remoteData = remoteHandoffs.FirstOrDefault(rh => rh.HandoffCode == handoffCode);
-
+                    foreach (var remoteData in remoteHandoffs.Where(rh => rh.HandoffCode == handoffCode).ToList())
                     if (remoteData != null)
                     {
                         foreach (var handoff in linkedHandoffs)
@@ -689,7 +688,8 @@ namespace TalteRo.MultiProject
                                         MinStart = minStart,
                                         MaxStart = maxStart,
                                         MinFinish = minFinish,
-                                        MaxFinish = maxFinish
+                                        MaxFinish = maxFinish,
+                                        AllComplete = awin
                                     };
 
                                     remoteHandOffDates.Add(remoteData);
@@ -758,7 +758,7 @@ namespace TalteRo.MultiProject
                 bool remoteOpenAlready = MSPProjectUtilities.ProjectFileIsOpen(prjApp, remoteAddress);
                 Microsoft.Office.Interop.MSProject.Project remoteProject = prjApp.OpenProjectFile(remoteAddress, true);
 
-                foreach (var sd in GetSummaryDatesDictionary(remoteProject))
+                foreach (var sd in remoteProject != null ? GetSummaryDatesDictionary(remoteProject) : new Dictionary<string, SummarizationDates>())
                 {
                     // A code found in several files is merged with GetTempDateValue. If either
                     // side is null, the merged value becomes null. So one file with no actual
@@ -1139,7 +1139,7 @@ namespace TalteRo.MultiProject
                 bool remoteOpenAlready = MSPProjectUtilities.ProjectFileIsOpen(prjApp, remoteAddress);
                 Microsoft.Office.Interop.MSProject.Project remoteProject = prjApp.OpenProjectFile(remoteAddress, true);
 
-                foreach (var dict in GetOneToOneTaskDictionary(remoteProject))
+                foreach (var dict in remoteProject != null ? GetOneToOneTaskDictionary(remoteProject) : new Dictionary<string, OneToOneTaskInfo>())
                 {
                     // When the same PUID exists in several files, the first file listed wins.
                     if (!oneToOnes.ContainsKey(dict.Key))
