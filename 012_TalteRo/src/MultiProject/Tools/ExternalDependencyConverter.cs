@@ -191,6 +191,7 @@ namespace TalteRo.MultiProject.Tools
                                 // An SF link becomes SS, because the milestone is linked from the
                                 // start of the task.
                                 giverDepLinkType = PjTaskLinkType.pjStartToStart;
+                                giverDepLag = newLagString;
                                 break;
 
                             default:
