@@ -67,6 +67,9 @@ namespace TalteRo.MultiProject.Tools
 			//Then subtract the same tasks from the master project as is in 
 			//the subproject copy
 			List<string> subprojectFilePaths = new List<string>();
+			bool originalDisplayAlerts = prjApp.DisplayAlerts;
+			try
+			{
 			foreach (SubprojectDistributeDto subproject in DistributeSettings.SubprojectsToDistribute)
 			{
 				_pk.Message = $@"Distributing subproject: {subproject.ProjectName}";
@@ -86,8 +89,8 @@ namespace TalteRo.MultiProject.Tools
 				MicrosoftProject.Task startT = masterProject.Tasks[int.Parse(subproject.StartID)];
 				MicrosoftProject.Task endT = masterProject.Tasks[int.Parse(subproject.EndID)];
 
-				// Turning alerts off keeps the delete prompts from halting the loop; it is not
-				// turned back on here.
+				// Turning alerts off keeps the delete prompts from halting the loop; the previous
+				// setting is restored once the loop ends.
 				prjApp.DisplayAlerts = false;
 				// The tasks outside the range are deleted from the open master itself, which is
 				// then saved under the subproject name; the master file on disk keeps all its
@@ -120,6 +123,11 @@ namespace TalteRo.MultiProject.Tools
 				masterProject = prjApp.ActiveProject;
 
 				_pk.IncrementProgressValue(1, "");
+			}
+			}
+			finally
+			{
+				prjApp.DisplayAlerts = originalDisplayAlerts;
 			}
 
 			//'subprojectDirectory' should now have all the subprojects in distribute
