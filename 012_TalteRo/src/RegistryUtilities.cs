@@ -1,6 +1,7 @@
 using System;
 using System.Windows;
 using System.Security.Cryptography;
+using System.Globalization;
 using Microsoft.Win32;
 
 namespace TalteRo
@@ -184,15 +185,22 @@ namespace TalteRo
 
         public static double GetRegistryKeyValue(string RegistryPath, string KeyName, double DefaultValue)
         {
-            // A double passed to SetValue is stored as a string, so this cast holds only when the
-            // value is missing and the default comes back.
-            return (double)Registry.GetValue(RegistryPath, KeyName, DefaultValue);
+            // A double passed to SetValue is stored as a string, so the value is read back by
+            // parsing that text.
+            return double.Parse(Registry.GetValue(RegistryPath, KeyName, DefaultValue).ToString());
         }
 
         public static DateTime GetRegistryKeyValue(string RegistryPath, string KeyName, DateTime DefaultValue)
         {
-            // The saved format is "MM-dd-yyyy", and parsing it depends on the current culture.
-            return DateTime.Parse(Registry.GetValue(RegistryPath, KeyName, DefaultValue).ToString());
+            // The saved format is "MM-dd-yyyy", which is parsed exactly; other text falls back to
+            // parsing with the current culture.
+            string text = Registry.GetValue(RegistryPath, KeyName, DefaultValue).ToString();
+            DateTime result;
+            if (DateTime.TryParseExact(text, "MM-dd-yyyy", CultureInfo.InvariantCulture, DateTimeStyles.None, out result))
+            {
+                return result;
+            }
+            return DateTime.Parse(text);
         }
 
         //Save Registry KeyValue
@@ -305,7 +313,7 @@ namespace TalteRo
         {
             get
             {
-                return @"HKEY_CURRENT_USER\Software\Wow6432Node\Microsoft\Office\PowerPoint\Addins\ElvaZa";
+                return @"HKEY_CURRENT_USER\Software\Wow6432Node\Microsoft\Office\PowerPoint\Addins\MileVo";
             }
         }
 
