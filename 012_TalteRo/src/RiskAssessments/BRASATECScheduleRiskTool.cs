@@ -185,7 +185,7 @@ namespace TalteRo.RiskAssessments
                 {
                     // Duration swings are skipped for a risk or opportunity with real duration;
                     // its effect is measured by the impact run below instead.
-                    if (!isRiskOrOpp || networkTask.OriginalRemainingDuration != 0)
+                    if (!isRiskOrOpp || networkTask.OriginalRemainingDuration == 0)
                     {
                         GetSensitivity(scheduleRiskNetwork, orderedNetworkTasks, networkTask, true, false);
                         GetSensitivity(scheduleRiskNetwork, orderedNetworkTasks, networkTask, false, false);
