@@ -65,13 +65,13 @@ namespace TalteRo.RiskAssessments
             }
 
             // Weighted-average tick offset for the mean (fractional ticks discarded by the cast).
-            double averageTicks = HitDatesInfo.Sum(x => (double)x.HitDate.Ticks * (double)x.Occurances) / totalIterationsRun;
-            // Mean is divided by totalIterationsRun too, so missed iterations pull the mean toward
-            // year one; zero iterations would give NaN here.
+            double totalHits = HitDatesInfo.Sum(x => (double)x.Occurances);
+            double averageTicks = HitDatesInfo.Sum(x => (double)x.HitDate.Ticks * (double)x.Occurances) / totalHits;
+            // Mean is divided by the total hit count, so missed iterations do not shift it.
             Mean = new DateTime((long)averageTicks);
 
             // Occurrence-weighted variance in ticks.
-            double squaredDifference = HitDatesInfo.Sum(x => Math.Pow(x.HitDate.Ticks - averageTicks, 2) * x.Occurances) / totalIterationsRun;
+            double squaredDifference = HitDatesInfo.Sum(x => Math.Pow(x.HitDate.Ticks - averageTicks, 2) * x.Occurances) / totalHits;
             double stdDeviation = Math.Sqrt(squaredDifference);
             // Population standard deviation, dropping fractional ticks.
             StandardDeviation = TimeSpan.FromTicks((long)stdDeviation);
