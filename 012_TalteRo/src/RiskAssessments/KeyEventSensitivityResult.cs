@@ -190,7 +190,7 @@ namespace TalteRo.RiskAssessments
                 HashSet<string> existingTabNames = new HashSet<string>(xlBook.Worksheets.Cast<net.Worksheet>().Select(x => x.Name));
 
                 // Excel limit is 31 characters.
-                worksheet.Name = BRASATECExcelHelper.MakeSafeWorksheetName(KeyEvent.ToString(), null);
+                worksheet.Name = BRASATECExcelHelper.MakeSafeWorksheetName(KeyEvent.ToString(), existingTabNames);
 
                 List<NetworkTaskSensitivityInfo> items = SensitiveTasks.OrderByDescending(t => t.TotalSensitivity).ThenBy(t => t.Name).ToList();
 
