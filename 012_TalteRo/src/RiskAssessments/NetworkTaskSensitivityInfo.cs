@@ -104,13 +104,12 @@ namespace TalteRo.RiskAssessments
 
             // Takes the leading number from a label such as "3.5 days"; the unit text is dropped,
             // so the value is in the project's default units rather than always days.
-            Match match = Regex.Match(label, @"^\s*(-?\d+(?:\.\d+)?)\s*(.*)$");
+            Match match = Regex.Match(label, @"^\s*(-?\d+(?:[.,]\d+)?)\s*(.*)$");
             if (match.Success)
             {
                 string numberPart = match.Groups[1].Value;
 
-                // Parses with the current culture, so a label using a comma decimal separator does
-                // not match the pattern and yields 0.
+                // Parses with the current culture, which also produced the label's decimal separator.
                 return Double.Parse(numberPart);
             }
 
