@@ -454,7 +454,7 @@ namespace TalteRo.ScheduleHealth.General
                     RunOnSummaries = false,
                     RunOnMilestones = true,
                     RunOnTasks = true,
-                    RunOn100PercentComplete = false,
+                    RunOn100PercentComplete = true,
                     RunOnInProgress = true,
                     RunOnZeroPercentComplete = true,
                     Target = { Condition = EvaluationCondition.IsLessThanOrEqualTo, Threshold = 0.05 }
@@ -510,7 +510,7 @@ namespace TalteRo.ScheduleHealth.General
                 description += "and requires additional investigation.";
                 description += "\n\nThe formula for calculating this metric is as follows:\nBEIcum = Total # of Tasks Complete Total / (# of Tasks Completed Before Now + Total # of Tasks Missing Baseline Finish Date.)";
 
-                // BEI is the only DCMA audit that includes 100 percent complete tasks, because
+                // BEI includes 100 percent complete tasks, because
                 // completed tasks form the numerator of the ratio. It also sets
                 // RunOnlyOnBaselined, so tasks without a baseline are left out of the population
                 // this audit inspects. For example, 95 completed out of 100 due gives 0.95 and
