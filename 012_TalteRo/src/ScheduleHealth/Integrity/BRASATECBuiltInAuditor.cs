@@ -121,7 +121,7 @@ namespace TalteRo.ScheduleHealth.Integrity
 
                     if (t.Assignments.Count > 0)
                     {
-                        result = CheckAssignmentsForInvalidStatus(t, statusDate);
+                        result = result.Passed ? CheckAssignmentsForInvalidStatus(t, statusDate) : result;
                     }
                     else
                     {
@@ -137,11 +137,11 @@ namespace TalteRo.ScheduleHealth.Integrity
                 {
                     if (true == (t.ActualWork > 0 || t.ActualCost > 0))
                     {
-                        result = CheckActualsForInvalidStatus(t, tExpectedResumeDate);
+                        result = result.Passed ? CheckActualsForInvalidStatus(t, tExpectedResumeDate) : result;
                     }
                     else if (t.SplitParts.Count > 1)
                     {
-                        result = CheckSplitsForInvalidStatus(t, statusDate, tCurrentResumeDate);
+                        result = result.Passed ? CheckSplitsForInvalidStatus(t, statusDate, tCurrentResumeDate) : result;
                     }
                     else
                     {
