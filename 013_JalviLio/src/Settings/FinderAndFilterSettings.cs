@@ -92,8 +92,7 @@ namespace JalviLio.Settings
         private List<FinderAndFilterSettings> _finderAndFilterDefaults;
         public FinderAndFilterSettings FinderAndFilterDefaults(string ProjectName)
         {
-            // The first call for an unknown project returns null; only the next call finds the
-            // newly added entry.
+            // For an unknown project a new entry is added to the list and returned.
             FinderAndFilterSettings setting = null;
             if (_finderAndFilterDefaults.Any())
             {
@@ -106,6 +105,7 @@ namespace JalviLio.Settings
                 {
                     //add setting to list, so it will be found next time
                     AddFindilterSettingsToList(ProjectName);
+                    setting = _finderAndFilterDefaults.Last();
                 }
 
             }
@@ -113,6 +113,7 @@ namespace JalviLio.Settings
             {
                 //add setting to list
                 AddFindilterSettingsToList(ProjectName);
+                setting = _finderAndFilterDefaults.Last();
             }
             return setting;
         }
