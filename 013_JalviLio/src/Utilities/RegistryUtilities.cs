@@ -36,7 +36,7 @@ namespace JalviLio.Utilities
             string KeyExists = GetRegistryKeyValue(RegistryPath, KeyName, "does not exist");
             // The sentinel text marks a missing value; a stored value equal to that text is also
             // treated as missing.
-            if (KeyExists == "does not exist")
+            if (KeyExists == null || KeyExists == "does not exist")
             {
                 //KEY DOES NOT EXIST
                 Registry.SetValue(RegistryPath, KeyName, Setting);
@@ -54,7 +54,7 @@ namespace JalviLio.Utilities
 
             //Populate Registry Key if it doesn't exist
             string KeyExists = GetRegistryKeyValue(RegistryPath, KeyName, "does not exist");
-            if (KeyExists == "does not exist")
+            if (KeyExists == null || KeyExists == "does not exist")
             {
                 //KEY DOES NOT EXIST
                 Registry.SetValue(RegistryPath, KeyName, Setting);
@@ -72,7 +72,7 @@ namespace JalviLio.Utilities
 
             //Populate Registry Key if it doesn't exist
             string KeyExists = GetRegistryKeyValue(RegistryPath, KeyName, "does not exist");
-            if (KeyExists == "does not exist")
+            if (KeyExists == null || KeyExists == "does not exist")
             {
                 //KEY DOES NOT EXIST
                 Registry.SetValue(RegistryPath, KeyName, Setting);
@@ -90,7 +90,7 @@ namespace JalviLio.Utilities
 
             //Populate Registry Key if it doesn't exist
             string KeyExists = GetRegistryKeyValue(RegistryPath, KeyName, "does not exist");
-            if (KeyExists == "does not exist")
+            if (KeyExists == null || KeyExists == "does not exist")
             {
                 //KEY DOES NOT EXIST
                 Registry.SetValue(RegistryPath, KeyName, Setting);
@@ -98,8 +98,7 @@ namespace JalviLio.Utilities
         }
 
         /// <summary>
-        /// Returns null only if the stored value itself converts to null; a missing value or key
-        /// yields DefaultValue as text.
+        /// Returns null when the key is missing; a missing value yields DefaultValue as text.
         /// </summary>
         public static string GetRegistryKeyValue(string RegistryPath, string KeyName, bool DefaultValue)
         {
