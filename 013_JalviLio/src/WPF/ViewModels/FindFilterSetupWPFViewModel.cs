@@ -86,6 +86,10 @@ namespace JalviLio.WPF.ViewModels
         {
             string CleanCustomFieldName;
             
+            if (SelectedMSPFieldObject == null)
+            {
+                return false;
+            }
             CleanCustomFieldName = SelectedMSPFieldObject.CustomFieldName;
             // Custom names are stored wrapped in parentheses for display, so they are stripped
             // before the defaults lookup.
