@@ -492,18 +492,20 @@ namespace CyraVik.Common.Forms.ViewModels
             _downloadAndInstallBetaBuildCommand ?? (_downloadAndInstallBetaBuildCommand = new DelegateCommand(ExecuteDownloadAndInstallBetaBuildCommand, CanExecuteDownloadAndInstallBetaBuildCommand));
 
         /// <summary>
-        /// Unlike the release download, this does not set IsBusy, so the other commands stay
-        /// enabled while the beta build downloads and installs.
+        /// Like the release download, this sets IsBusy, so the other commands are disabled
+        /// while the beta build downloads and installs.
         /// </summary>
         [STAThread]
         async void ExecuteDownloadAndInstallBetaBuildCommand()
         {
+            IsBusy = true;
             IsDownloadingBetaBuild = true;
             VSTOInstallationResult result = await SSIApp.DownloadAndInstallBetaBuildAsync(BetaBuildZipURl);
             System.Windows.Forms.MessageBoxIcon resultIcon = result.Success ? System.Windows.Forms.MessageBoxIcon.Information : System.Windows.Forms.MessageBoxIcon.Error;
             // The result is shown in every case; the dialog closes only on success.
             System.Windows.Forms.MessageBox.Show(_owner, result.Message, "CyraVik", System.Windows.Forms.MessageBoxButtons.OK, resultIcon);
             IsDownloadingBetaBuild = false;
+            IsBusy = false;
             DownloadProgress = 0;
 
             if (result.Success)
