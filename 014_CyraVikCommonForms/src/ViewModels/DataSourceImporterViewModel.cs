@@ -57,6 +57,9 @@ namespace CyraVik.Common.Forms.ViewModels
         int _uiHeight;
         bool _showProgressBar;
 
+        readonly Dictionary<IDataSourceColumn, object> _columnLoadTokens = new Dictionary<IDataSourceColumn, object>();
+        int _pendingRecordLoads;
+
         FileDialogSettings _fileDialogSettings;
 
         DelegateCommand _browseToDataSourceCommand;
@@ -88,13 +91,12 @@ namespace CyraVik.Common.Forms.ViewModels
                 IsBusy = true;
 
                 // Records are cleared before the reload starts. Because LoadDataColumnRecords is
-                // async void and returns at its first await, the cursor and IsBusy are restored
-                // while the records are still loading.
+                // async void and returns at its first await, the cursor is restored while the
+                // records are still loading; IsBusy is cleared when the last load finishes.
                 columnToUpdate.Records.Clear();
                 LoadDataColumnRecords(columnToUpdate, dataMap);
 
                 System.Windows.Forms.Cursor.Current = previousCursor;
-                IsBusy = false;
             }
         }
 
@@ -252,17 +254,33 @@ namespace CyraVik.Common.Forms.ViewModels
         }
 
         /// <summary>
-        /// async void: callers cannot await this or observe its exceptions, and an exception thrown
-        /// after the await reaches the synchronization context.
+        /// async void: callers cannot await this or observe its exceptions; an exception from the
+        /// excel load is caught and leaves the column empty.
         /// </summary>
         async void LoadDataColumnRecords(IDataSourceColumn dcm, DataMappingModel dmm)
         {
+            var loadToken = new object();
+            _columnLoadTokens[dcm] = loadToken;
+            _pendingRecordLoads++;
             var dataSourceType = GetDataSourceFileType();
             switch (dataSourceType)
             {
                 case DataSourceFileType.excel:
                     {
-                        var newRecords = await LoadExcelColumnRecordsAsync(dcm, dmm);
+                        IDataColumnRecord[] newRecords;
+                        try
+                        {
+                            newRecords = await LoadExcelColumnRecordsAsync(dcm, dmm);
+                        }
+                        catch (Exception)
+                        {
+                            newRecords = new IDataColumnRecord[0];
+                        }
+                        if (_columnLoadTokens[dcm] != loadToken)
+                        {
+                            break;
+                        }
+                        dcm.Records.Clear();
                         foreach (var newRecord in newRecords)
                         {
                             // Records are added after the await, back on the calling context, so
@@ -284,6 +302,10 @@ namespace CyraVik.Common.Forms.ViewModels
                     {
                         break;
                     }
+            }
+            if (--_pendingRecordLoads == 0)
+            {
+                IsBusy = false;
             }
         }
 
@@ -382,6 +404,8 @@ namespace CyraVik.Common.Forms.ViewModels
             }
             catch (Exception)
             {
+                this.PropertyChanged -= DataSourceImporterViewModel_PropertyChanged;
+                this.PropertyChanged += DataSourceImporterViewModel_PropertyChanged;
             }
         }
 
