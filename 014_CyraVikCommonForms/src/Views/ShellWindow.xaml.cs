@@ -26,7 +26,10 @@ namespace CyraVik.Common.Forms.Views
         private void Window_MouseDown(object sender, MouseButtonEventArgs e)
         {
             // DragMove accepts only a pressed left button and throws otherwise.
-            DragMove();
+            if (e.ChangedButton == MouseButton.Left && e.ButtonState == MouseButtonState.Pressed)
+            {
+                DragMove();
+            }
         }
     }
 }
