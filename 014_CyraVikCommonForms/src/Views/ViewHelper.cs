@@ -5,6 +5,7 @@ using System;
 using System.Drawing;
 using System.Linq;
 using System.Windows;
+using System.Windows.Threading;
 using Rect = CyraVik.Common.Extensions.Rect;
 
 namespace CyraVik.Common.Forms.Views
@@ -41,12 +42,17 @@ namespace CyraVik.Common.Forms.Views
             if (!modal)
             {
                 dialogService?.Show(DialogName, dialogParameters, callback, "DialogShell");
+                CenterActiveWindowWithOffset(ParentWindowHandle, offsetPercentage);
             }
             else
             {
+                Application.Current.Dispatcher.BeginInvoke(new Action(() => CenterActiveWindowWithOffset(ParentWindowHandle, offsetPercentage)), DispatcherPriority.ApplicationIdle);
                 dialogService?.ShowDialog(DialogName, dialogParameters, callback, "DialogShell");
             }
+        }
 
+        private static void CenterActiveWindowWithOffset(IntPtr ParentWindowHandle, double offsetPercentage)
+        {
             // The dialog just shown is taken to be the active window; if no window is active, no
             // repositioning is done.
             var lastActiveWindow = Application.Current.Windows.Cast<Window>().Where(w => w.IsActive).FirstOrDefault();
