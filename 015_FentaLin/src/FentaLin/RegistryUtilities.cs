@@ -165,23 +165,23 @@ namespace FentaLin
         /// <returns>A string of the registry setting</returns>
         public static string GetRegistryKeyValue(string RegistryPath, string KeyName, bool DefaultValue)
         {
-            return Registry.GetValue(RegistryPath, KeyName, DefaultValue)?.ToString();
+            return Registry.GetValue(WithCurrentUserRoot(RegistryPath), KeyName, DefaultValue)?.ToString();
         }
         public static string GetRegistryKeyValue(string RegistryPath, string KeyName, string DefaultValue)
         {
-            return Registry.GetValue(RegistryPath, KeyName, DefaultValue)?.ToString();
+            return Registry.GetValue(WithCurrentUserRoot(RegistryPath), KeyName, DefaultValue)?.ToString();
         }
         public static string GetRegistryKeyValue(string RegistryPath, string KeyName, int DefaultValue)
         {
-            return Registry.GetValue(RegistryPath, KeyName, DefaultValue)?.ToString();
+            return Registry.GetValue(WithCurrentUserRoot(RegistryPath), KeyName, DefaultValue)?.ToString();
         }
         public static string GetRegistryKeyValue(string RegistryPath, string KeyName, double DefaultValue)
         {
-            return Registry.GetValue(RegistryPath, KeyName, DefaultValue)?.ToString();
+            return Registry.GetValue(WithCurrentUserRoot(RegistryPath), KeyName, DefaultValue)?.ToString();
         }
         public static string GetRegistryKeyValue(string RegistryPath, string KeyName, DateTime DefaultValue)
         {
-            return Registry.GetValue(RegistryPath, KeyName, DefaultValue)?.ToString();
+            return Registry.GetValue(WithCurrentUserRoot(RegistryPath), KeyName, DefaultValue)?.ToString();
         }
 
         /// <summary>
@@ -192,25 +192,30 @@ namespace FentaLin
         /// <param name="Setting">The value to be given to the registry key under the registry path</param>
         public static void SaveRegistryKeyValue(string RegistryPath, string KeyName, string Setting)
         {
-            Registry.SetValue(RegistryPath, KeyName, Setting);
+            Registry.SetValue(WithCurrentUserRoot(RegistryPath), KeyName, Setting);
         }
         public static void SaveRegistryKeyValue(string RegistryPath, string KeyName, int Setting)
         {
-            Registry.SetValue(RegistryPath, KeyName, Setting);
+            Registry.SetValue(WithCurrentUserRoot(RegistryPath), KeyName, Setting);
         }
         public static void SaveRegistryKeyValue(string RegistryPath, string KeyName, double Setting)
         {
-            Registry.SetValue(RegistryPath, KeyName, Setting);
+            Registry.SetValue(WithCurrentUserRoot(RegistryPath), KeyName, Setting);
         }
         public static void SaveRegistryKeyValue(string RegistryPath, string KeyName, bool Setting)
         {
-            Registry.SetValue(RegistryPath, KeyName, Setting);
+            Registry.SetValue(WithCurrentUserRoot(RegistryPath), KeyName, Setting);
         }
         public static void SaveRegistryKeyValue(string RegistryPath, string KeyName, DateTime Setting)
         {
             // Dates are stored as text in month-day-year form, such as "03-07-2024", rather than
             // in the culture's default format.
-            Registry.SetValue(RegistryPath, KeyName, Setting.ToString("MM-dd-yyyy"));
+            Registry.SetValue(WithCurrentUserRoot(RegistryPath), KeyName, Setting.ToString("MM-dd-yyyy"));
+        }
+
+        private static string WithCurrentUserRoot(string RegistryPath)
+        {
+            return RegistryPath.Contains("HKEY_CURRENT_USER\\") ? RegistryPath : "HKEY_CURRENT_USER\\" + RegistryPath;
         }
     }
 }
