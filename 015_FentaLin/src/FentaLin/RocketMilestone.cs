@@ -59,7 +59,7 @@ namespace FentaLin
                          select shp).FirstOrDefault();
             rocket.LockAspectRatio = MsoTriState.msoTrue;
 
-            return null;
+            return rocket;
         }
     }
 }
