@@ -15,7 +15,7 @@ namespace FentaLin.Utilities
         }
 
         /// <summary>
-        /// Fiscal years begin on 1 Oct of the given date's year. Calendar years begin on 1 Jan.
+        /// Fiscal years begin on 1 Oct, of the prior year for dates before October. Calendar years begin on 1 Jan.
         /// </summary>
         public static DateTime GetFirstDateOfYear(DateTime date, bool useFiscalCalendar = false)
         {
@@ -27,8 +27,8 @@ namespace FentaLin.Utilities
             }
             else
             {
-                //use Oct 1 of the given year
-                d = new DateTime(date.Year, 10, 1);
+                //use Oct 1 that starts the fiscal year containing the date
+                d = new DateTime(date.Month >= 10 ? date.Year : date.Year - 1, 10, 1);
             }
             return d;
         }
@@ -46,7 +46,8 @@ namespace FentaLin.Utilities
             }
             else
             {
-                d = new DateTime(date.Year, 9, DateTime.DaysInMonth(date.Year, 9));
+                int fy = date.Month >= 10 ? date.Year + 1 : date.Year;
+                d = new DateTime(fy, 9, DateTime.DaysInMonth(fy, 9));
             }
             return d;
         }
