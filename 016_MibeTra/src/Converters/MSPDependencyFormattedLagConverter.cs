@@ -40,9 +40,9 @@ namespace MibeTra.Converters
                         return $"{lagValue}{lagSeparator}{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjHours:
                         lagTypeLabel = MSPU.MSPHourLabelDisplay.displayMiddle.DescriptionAttr();
-                        // Integer division truncates, so 90 minutes shows as 1 hour with no
-                        // fraction. The same holds for every hours case below.
-                        return $"{lagValue / 60}{lagSeparator}{lagTypeLabel}";
+                        // Dividing by 60.0 keeps the fraction, so 90 minutes shows as 1.5 hours.
+                        // The same holds for every hours case below.
+                        return $"{(lagValue / 60.0).ToString(System.Globalization.CultureInfo.InvariantCulture)}{lagSeparator}{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjDays:
                         lagTypeLabel = MSPU.MSPDayLabelDisplay.displayMiddle.DescriptionAttr();
                         return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Days, project)}{lagSeparator}{lagTypeLabel}";
@@ -59,7 +59,7 @@ namespace MibeTra.Converters
                         return $"{lagValue}{lagSeparator}e{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjElapsedHours:
                         lagTypeLabel = MSPU.MSPHourLabelDisplay.displayMiddle.DescriptionAttr();
-                        return $"{lagValue / 60}{lagSeparator}e{lagTypeLabel}";
+                        return $"{(lagValue / 60.0).ToString(System.Globalization.CultureInfo.InvariantCulture)}{lagSeparator}e{lagTypeLabel}";
                     case MSProject.PjFormatUnit.pjElapsedDays:
                         lagTypeLabel = MSPU.MSPDayLabelDisplay.displayMiddle.DescriptionAttr();
                         // The extra true argument is passed only for elapsed units, so those
@@ -78,7 +78,7 @@ namespace MibeTra.Converters
                         return $"{lagValue}{lagSeparator}{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjHoursEstimated:
                         lagTypeLabel = MSPU.MSPHourLabelDisplay.displayMiddle.DescriptionAttr();
-                        return $"{lagValue / 60}{lagSeparator}{lagTypeLabel}?";
+                        return $"{(lagValue / 60.0).ToString(System.Globalization.CultureInfo.InvariantCulture)}{lagSeparator}{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjDaysEstimated:
                         lagTypeLabel = MSPU.MSPDayLabelDisplay.displayMiddle.DescriptionAttr();
                         return $"{MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Days, project)}{lagSeparator}{lagTypeLabel}?";
@@ -93,7 +93,7 @@ namespace MibeTra.Converters
                         return $"{lagValue}{lagSeparator}e{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjElapsedHoursEstimated:
                         lagTypeLabel = MSPU.MSPHourLabelDisplay.displayMiddle.DescriptionAttr();
-                        return $"{lagValue / 60}{lagSeparator}e{lagTypeLabel}?";
+                        return $"{(lagValue / 60.0).ToString(System.Globalization.CultureInfo.InvariantCulture)}{lagSeparator}e{lagTypeLabel}?";
                     case MSProject.PjFormatUnit.pjElapsedDaysEstimated:
                         lagTypeLabel = MSPU.MSPDayLabelDisplay.displayMiddle.DescriptionAttr();
                         return $"{(MSPU.MSPDurationUtilities.ConvertMinutesToPrjDuration(lagValue, MSPU.MSPDurationType.Days, project, true))}{lagSeparator}e{lagTypeLabel}?";
@@ -273,10 +273,9 @@ namespace MibeTra.Converters
         /// <returns>An integer value indicating the format unit for the passed lag String</returns>
         private int GetParsedLagType(string lagString, MSProject.Project prj)
         {
-            // Strips digits, dots, ASCII hyphens and U+2212 minus signs, leaving only the unit
-            // text. Spaces are kept, so "3 d" yields " d", which matches no case and takes the
-            // project default.
-            string lagType = Regex.Replace(lagString, @"[\d.\-−]", string.Empty);
+            // Strips digits, dots, ASCII hyphens, U+2212 minus signs and whitespace, leaving only
+            // the unit text, so "3 d" yields "d".
+            string lagType = Regex.Replace(lagString, @"[\d.\-−\s]", string.Empty);
             MSProject.PjFormatUnit lagUnit = MSProject.PjFormatUnit.pjDays;
                 // The match ignores case, so "3D" and "3Days" parse as days.
                 switch (lagType.ToLower())
@@ -467,9 +466,8 @@ namespace MibeTra.Converters
                     }
                 }
             }
-            // Parsing uses the current culture. Under a culture whose decimal separator is a
-            // comma, "1.5" may read as 15 or throw.
-            return double.Parse(lagValueString);
+            // Parsing uses the invariant culture, so the dot is always the decimal separator.
+            return double.Parse(lagValueString, System.Globalization.CultureInfo.InvariantCulture);
         }
 
         /// <summary>
