@@ -24,10 +24,10 @@ namespace MibeTra.Converters
         public object ConvertBack(object value, Type targetType, object parameter, System.Globalization.CultureInfo culture)
         {
             int duration;
-            if (Int32.TryParse(value.ToString(), out duration))
+            if (Int32.TryParse(value.ToString().Trim().TrimEnd('d'), out duration))
             {
-                // This does not read the "d" that Convert writes, so "2d" returns 0 while "2"
-                // returns 960.
+                // The "d" that Convert writes is removed first, so "2d" and "2" both
+                // return 960.
                 return duration * 480;
             }
             return 0;
