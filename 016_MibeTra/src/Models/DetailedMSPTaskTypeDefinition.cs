@@ -78,10 +78,9 @@ namespace MibeTra.Models
         }
         private void DetailedMSPTaskTypeDefinition_PropertyChanged(object sender, System.ComponentModel.PropertyChangedEventArgs e)
         {
-            if (e.PropertyName == "DetailedField")
+            // Setting DetailedField to null leaves Field as it is.
+            if (e.PropertyName == "DetailedField" && this.DetailedField != null)
             {
-                // Setting DetailedField to null throws here, since its field constant is read
-                // without a check.
                 this.Field = this.DetailedField.FieldConstant;
             }
         }
