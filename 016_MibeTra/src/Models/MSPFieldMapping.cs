@@ -69,9 +69,9 @@ namespace MibeTra.Models
                 MapToFields = new ObservableCollection<T>(this.Fields);
             }
 
-            // Requires Fields and MapFromField to be non-null when the source changes; the source
+            // Requires Fields to be non-null when a non-null source is set; the source
             // itself is excluded, so a field never maps to itself.
-            if (e.PropertyName == nameof(MapFromField))
+            if (e.PropertyName == nameof(MapFromField) && MapFromField != null)
             {
                 var filteredFields =
                     Fields.Where(
