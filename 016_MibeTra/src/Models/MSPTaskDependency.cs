@@ -331,7 +331,18 @@ namespace MibeTra.Models
             }
 
             // The old link is removed before the new one is made. If linking then fails, the old
-            // link is not restored.
+            // link is relinked with its previous type and lag, unless it was an external placeholder.
+            Task oldDependTask = null;
+            MSPTaskLinkType oldType = Type;
+            string oldLag = FormattedLag;
+            if (Dependency != null)
+            {
+                oldDependTask = predecessor ? Dependency.From : Dependency.To;
+                if (oldDependTask != null && oldDependTask.ExternalTask == true) { oldDependTask = null; }
+                oldType = (MSPTaskLinkType)Dependency.Type;
+                oldLag = LagToFormattedLag((int)Dependency.Lag);
+            }
+
             if (!UnlinkDependency(predecessor, t)) { return false; }
 
             bool successFlag = true;
@@ -350,6 +361,23 @@ namespace MibeTra.Models
             catch (Exception)
             {
                 successFlag = false; 
+                if (oldDependTask != null)
+                {
+                    try
+                    {
+                        if (predecessor)
+                        {
+                            t.LinkPredecessors(oldDependTask, oldType, oldLag);
+                        }
+                        else
+                        {
+                            t.LinkSuccessors(oldDependTask, oldType, oldLag);
+                        }
+                    }
+                    catch (Exception)
+                    {
+                    }
+                }
             }
 
             if (successFlag)
