@@ -21,7 +21,8 @@ namespace MibeTra.ValidationRules
             int.TryParse(value.ToString(), out int ID);
 
             IMSPApp _mspApplication = ContainerLocator.Container.Resolve<IMSPApp>();
-            var project = _mspApplication.Application.ActiveSelection.Tasks[1];
+            var tasks = _mspApplication.Application.ActiveSelection.Tasks;
+            var project = (tasks != null && tasks.Count > 0) ? tasks[1] : null;
 
 
 
