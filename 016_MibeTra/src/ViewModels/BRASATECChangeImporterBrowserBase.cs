@@ -42,7 +42,14 @@ namespace MibeTra.ViewModels
 			// error is shown only when a non-blank path was returned that no longer exists.
 			if (File.Exists(tcsFilePath))
 			{
-				DeserializeTCSFile(tcsFilePath);
+				try
+				{
+					DeserializeTCSFile(tcsFilePath);
+				}
+				catch (Exception)
+				{
+					MessageBox.Show("The file selected could not be read or imported. Please choose a different file.", "BRASATEC Tools", MessageBoxButtons.OK, MessageBoxIcon.Error);
+				}
 			}
 			else if (!string.IsNullOrWhiteSpace(tcsFilePath))
 			{
@@ -247,8 +254,8 @@ namespace MibeTra.ViewModels
 			foreach (var importedFileTrackedChanges in importedTrackedChangesList)
 			{
 
-				CombineAddedOrDeletedChanges(importedFileTrackedChanges.DeletedTasks.Values, importedCombinedTrackedChanges.DeletedTasks.Values.ToList());
-				CombineAddedOrDeletedChanges(importedFileTrackedChanges.AddedTasks.Values, importedCombinedTrackedChanges.AddedTasks.Values.ToList());
+				CombineAddedOrDeletedEntries(importedFileTrackedChanges.DeletedTasks, importedCombinedTrackedChanges.DeletedTasks);
+				CombineAddedOrDeletedEntries(importedFileTrackedChanges.AddedTasks, importedCombinedTrackedChanges.AddedTasks);
 
 				foreach (var importedChangedTask in importedFileTrackedChanges.ChangedTasks.Values)
 				{
@@ -259,14 +266,17 @@ namespace MibeTra.ViewModels
 					{
 						var combinedTrackedChanges = importedCombinedTrackedChanges.ChangedTasks.Where(x => x.Value.TrackingUniqueID == importedChangedTask.TrackingUniqueID).FirstOrDefault().Value;
 
-						CombineAddedOrDeletedChanges(importedChangedTask.DeletedPredecessors.Values, combinedTrackedChanges.DeletedPredecessors.Values.ToList());
-						CombineAddedOrDeletedChanges(importedChangedTask.DeletedSuccessors.Values, combinedTrackedChanges.DeletedSuccessors.Values.ToList());
-						CombineAddedOrDeletedChanges(importedChangedTask.AddedPredecessors.Values, combinedTrackedChanges.AddedPredecessors.Values.ToList());
-						CombineAddedOrDeletedChanges(importedChangedTask.AddedSuccessors.Values, combinedTrackedChanges.AddedSuccessors.Values.ToList());
+						CombineAddedOrDeletedEntries(importedChangedTask.DeletedPredecessors, combinedTrackedChanges.DeletedPredecessors);
+						CombineAddedOrDeletedEntries(importedChangedTask.DeletedSuccessors, combinedTrackedChanges.DeletedSuccessors);
+						CombineAddedOrDeletedEntries(importedChangedTask.AddedPredecessors, combinedTrackedChanges.AddedPredecessors);
+						CombineAddedOrDeletedEntries(importedChangedTask.AddedSuccessors, combinedTrackedChanges.AddedSuccessors);
 
 						CombineChangedFields(importedChangedTask.ChangedFieldValues.Values.ToList(), combinedTrackedChanges.ChangedFieldValues.Values.ToList());
 						CombineChangedDependencies(importedChangedTask.ChangedPredecessors.Values.ToList(), combinedTrackedChanges.ChangedPredecessors.Values.ToList());
 						CombineChangedDependencies(importedChangedTask.ChangedSuccessors.Values.ToList(), combinedTrackedChanges.ChangedSuccessors.Values.ToList());
+						CombineAddedOrDeletedEntries(importedChangedTask.ChangedFieldValues, combinedTrackedChanges.ChangedFieldValues);
+						CombineAddedOrDeletedEntries(importedChangedTask.ChangedPredecessors, combinedTrackedChanges.ChangedPredecessors);
+						CombineAddedOrDeletedEntries(importedChangedTask.ChangedSuccessors, combinedTrackedChanges.ChangedSuccessors);
 					}
 					else
 					{
@@ -356,6 +366,17 @@ namespace MibeTra.ViewModels
 				combinedChangedDeps.Add(ad);
 			}
 
+		}
+
+		private void CombineAddedOrDeletedEntries<TKey, T>(IDictionary<TKey, T> importedChanges, IDictionary<TKey, T> combinedChanges)
+		{
+			foreach (var ad in importedChanges)
+			{
+				if (!combinedChanges.ContainsKey(ad.Key))
+				{
+					combinedChanges.Add(ad.Key, ad.Value);
+				}
+			}
 		}
 
 	}
