@@ -71,8 +71,8 @@ namespace MibeTra.ViewModels
         {
             if (e.PropertyName == nameof(SelectedInitialDateField))
             {
-                // Any change of the selected field, whether from the combo or from the watchlist
-                // itself, passes through here and may prompt the user.
+                // Any change of the selected field made from the combo passes through here and
+                // may prompt the user.
                 ResetWatchlistDates();
             }
         }
@@ -81,10 +81,12 @@ namespace MibeTra.ViewModels
         {
             if (e.PropertyName == nameof(CurrentWatchlist.InitialDateField))
             {
-                // Mirrors a field change made on the watchlist itself; the resulting
-                // ResetWatchlistDates call writes the same value back, so no further change
-                // follows.
+                // Mirrors a field change made on the watchlist itself; the handler is detached
+                // so that no prompt or reset follows.
+                this.PropertyChanged -= BRASATECWatchlistTabViewModel_PropertyChanged;
                 this.SelectedInitialDateField = SelectableDateFields.Where(f => f.FieldConstant == CurrentWatchlist.InitialDateField).FirstOrDefault();
+                this.PropertyChanged += BRASATECWatchlistTabViewModel_PropertyChanged;
+                _lastSelectedInitialDateField = SelectedInitialDateField;
             }
         }
 
@@ -106,7 +108,7 @@ namespace MibeTra.ViewModels
                         // The revert is made with the handler detached; otherwise restoring the
                         // old field would raise the prompt a second time.
                         this.PropertyChanged -= BRASATECWatchlistTabViewModel_PropertyChanged;
-                        SelectedInitialDateField = SelectableDateFields.Where(f => f.FieldConstant == _lastSelectedInitialDateField.FieldConstant).FirstOrDefault();
+                        SelectedInitialDateField = _lastSelectedInitialDateField == null ? null : SelectableDateFields.Where(f => f.FieldConstant == _lastSelectedInitialDateField.FieldConstant).FirstOrDefault();
                         this.PropertyChanged += BRASATECWatchlistTabViewModel_PropertyChanged;
                     }
                 }
