@@ -296,9 +296,13 @@ namespace MibeTra.ViewModels
         private bool CanExecuteOpenSettingsDialogCommand() => !IsBusy;
         private void _prjEvents_ProjectBeforeClose(Microsoft.Office.Interop.MSProject.Project pj, ref bool Cancel)
         {
-            // Only the collection for the project this pane was set up for is removed, whichever
-            // project pj is; its watchlists are dropped when that project closes.
-            Watchlister.ProjectWatchlists.Remove(CurrentProjectWatchlists);
+            // Only the collection for the closing project pj is removed; its watchlists are
+            // dropped when that project closes.
+            var closingPwlc = Watchlister.ProjectWatchlists.Where(pwl => pwl.Project == pj).FirstOrDefault();
+            if (!(closingPwlc is null))
+            {
+                Watchlister.ProjectWatchlists.Remove(closingPwlc);
+            }
         }
 
         private void OnCloseRequested()
