@@ -73,10 +73,10 @@ namespace MibeTra.ViewModels.Casper
                 CornerRadius = 0, 
                 Text = "Thinking...."
             });
-            // Yield lets the prompt and placeholder render first, but the continuation usually
-            // resumes on the UI thread, so the Sleep that follows still blocks it for two seconds.
+            // Yield lets the prompt and placeholder render first, and the two-second pause that
+            // follows is awaited so the UI thread stays responsive.
             await Task.Yield();
-            System.Threading.Thread.Sleep(2000);            
+            await Task.Delay(2000);
 
             // The reply is fixed text, and it overwrites the "Thinking...." entry just added.
             await TypeTextAsync(CasperChats.Last(), $"Hi! I'm Casper. I'm named after a very cute and fluffy dog.", 40);
