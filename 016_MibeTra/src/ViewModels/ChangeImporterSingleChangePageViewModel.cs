@@ -431,6 +431,7 @@ namespace MibeTra.ViewModels
             }
             catch (Exception ex)
             {
+                _mspHelper.Application.CloseUndoTransaction();
                 _logger.Log(ex.Message);
                 _logger.Log(ex.StackTrace);
                 MessageBox.Show("An error occured when attempting to make this change. See the error log for details.", "BRASATEC Tools", MessageBoxButtons.OK, MessageBoxIcon.Error);
