@@ -428,14 +428,20 @@ namespace MibeTra.ViewModels
                     {
                         var addedAssignment = item.TrackedChange as AddedPrjAssignment;
 
-                        if (!_changeImporter.Settings.AddedTaskImportOptions.AcceptAddedAssignments)
+                        if (addedAssignment.Parent is AddedPrjTask)
                         {
-                            listOfItemsToRemove.Add(item);
+                            if (!_changeImporter.Settings.AddedTaskImportOptions.AcceptAddedAssignments)
+                            {
+                                listOfItemsToRemove.Add(item);
+                            }
                         }
 
-                        if (!_changeImporter.Settings.ChangedTaskImportOptions.AcceptAddedAssignments)
+                        if (addedAssignment.Parent is ChangedPrjTask)
                         {
-                            listOfItemsToRemove.Add(item);
+                            if (!_changeImporter.Settings.ChangedTaskImportOptions.AcceptAddedAssignments)
+                            {
+                                listOfItemsToRemove.Add(item);
+                            }
                         }
                     }
 
