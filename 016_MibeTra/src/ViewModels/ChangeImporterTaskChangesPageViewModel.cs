@@ -72,9 +72,9 @@ namespace MibeTra.ViewModels
             // itself, which is why it is filtered out below.
             MibeTra.Models.BRASATECHierarchicalItemHlper.GetAllChildren(CurrentChange, ref allChildren);
 
-            // Items are appended to the existing collection and it is not cleared first, so
-            // navigating to this page again with the same instance adds the children a second
-            // time.
+            // The existing collection is cleared first, since navigating to this page again
+            // reuses the same instance.
+            TrackedChangeHieracrchicalItems.Clear();
             allChildren.Where(x => x != _currentChange).ToList().ForEach(x => TrackedChangeHieracrchicalItems.Add(x as MibeTra.Models.TrackedChangeHierarchicalItem));
         }
     }
