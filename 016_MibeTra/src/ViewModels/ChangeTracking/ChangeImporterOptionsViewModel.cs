@@ -142,15 +142,27 @@ namespace MibeTra.ViewModels.ChangeTracking
         /// </summary>
         protected override void SaveSpecificSettings()
         {
-            Settings.TaskFieldMapDictionary.Clear();
-            Settings.AssignmentFieldMapDictionary.Clear();
+            var taskMap = new Dictionary<int, int>();
+            var assignmentMap = new Dictionary<int, int>();
             foreach (MSPFieldMapping<MSPField> mapping in TaskFieldMappingVM.FieldMappings)
             {
-                Settings.TaskFieldMapDictionary.Add((int)mapping.MapFromField.FieldConstant, (int)mapping.MapToField.FieldConstant);
+                if (mapping.MapFromField == null || mapping.MapToField == null) continue;
+                taskMap.Add((int)mapping.MapFromField.FieldConstant, (int)mapping.MapToField.FieldConstant);
             }
             foreach (MSPFieldMapping<MSPAssignmentField> mapping in AssignmentFieldMappingVM.FieldMappings)
             {
-                Settings.AssignmentFieldMapDictionary.Add((int)mapping.MapFromField.AssignmentFieldConstant, (int)mapping.MapToField.AssignmentFieldConstant);
+                if (mapping.MapFromField == null || mapping.MapToField == null) continue;
+                assignmentMap.Add((int)mapping.MapFromField.AssignmentFieldConstant, (int)mapping.MapToField.AssignmentFieldConstant);
+            }
+            Settings.TaskFieldMapDictionary.Clear();
+            Settings.AssignmentFieldMapDictionary.Clear();
+            foreach (var pair in taskMap)
+            {
+                Settings.TaskFieldMapDictionary.Add(pair.Key, pair.Value);
+            }
+            foreach (var pair in assignmentMap)
+            {
+                Settings.AssignmentFieldMapDictionary.Add(pair.Key, pair.Value);
             }
         }
 
