@@ -122,13 +122,13 @@ namespace MibeTra.ViewModels.ChangeTracking
             if (e.PropertyName == "Settings")
             {
                 // Assigning Settings reselects both fields by constant; if no listed field
-                // matches, the selection becomes null and the handler below then dereferences it.
+                // matches, the selection becomes null and the handler below leaves Settings as is.
                 SelectedTaskTrackingUniqueIDField = TaskTrackingUniqueIDFields.Where(f => f.FieldConstant == Settings.TrackingUniqueIDField).FirstOrDefault();
                 SelectedResourceTrackingUniqueIDField = ResourceTrackingUniqueIDFields.Where(f => f.FieldConstant == Settings.ResourceTrackingUniqueIDField).FirstOrDefault();
             }
 
             // If tracking field is changed, also update settings
-            if (e.PropertyName == "SelectedTaskTrackingUniqueIDField")
+            if (e.PropertyName == "SelectedTaskTrackingUniqueIDField" && SelectedTaskTrackingUniqueIDField != null)
             {
                 // Fires on every selection change, including the one made when Settings is
                 // assigned, so Settings must not be null by the time a selection changes.
@@ -136,7 +136,7 @@ namespace MibeTra.ViewModels.ChangeTracking
             }
 
             // If resource tracking field is changed, also update settings
-            if (e.PropertyName == "SelectedResourceTrackingUniqueIDField")
+            if (e.PropertyName == "SelectedResourceTrackingUniqueIDField" && SelectedResourceTrackingUniqueIDField != null)
             {
                 Settings.ResourceTrackingUniqueIDField = SelectedResourceTrackingUniqueIDField.FieldConstant;
             }
@@ -239,10 +239,10 @@ namespace MibeTra.ViewModels.ChangeTracking
             Settings.TaskFieldsToIgnore = Array.Empty<PjField>();
             Settings.AssignmentFieldsToIgnore = Array.Empty<PjAssignmentField>();
 
-            // A row with no selected field throws NullReferenceException here, after the
+            // A row with no selected field is skipped here, after the
             // uniqueness checks have passed but before anything is saved.
-            Settings.TaskFieldsToIgnore = TaskFieldsToIgnoreVM.IgnoredFields.Select(f => f.SelectedIgnoredField.FieldConstant).ToArray();
-            Settings.AssignmentFieldsToIgnore = AssignmentFieldsToIgnoreVM.IgnoredFields.Select(f => f.SelectedIgnoredField.AssignmentFieldConstant).ToArray();
+            Settings.TaskFieldsToIgnore = TaskFieldsToIgnoreVM.IgnoredFields.Where(f => f.SelectedIgnoredField != null).Select(f => f.SelectedIgnoredField.FieldConstant).ToArray();
+            Settings.AssignmentFieldsToIgnore = AssignmentFieldsToIgnoreVM.IgnoredFields.Where(f => f.SelectedIgnoredField != null).Select(f => f.SelectedIgnoredField.AssignmentFieldConstant).ToArray();
 
             // The hook runs before Save so that settings from a derived class are written in the
             // same save.
