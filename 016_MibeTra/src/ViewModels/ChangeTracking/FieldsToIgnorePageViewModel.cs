@@ -202,7 +202,7 @@ namespace MibeTra.ViewModels.ChangeTracking
         /// </summary>
         private void OnIgnorableFieldSelectionClosed(IDialogResult obj)
         {
-            if (obj.Result == ButtonResult.OK)
+            if (obj.Result == ButtonResult.OK && obj.Parameters.GetValue<T>("SelectedField") != null)
             {
                 IgnorableMSPField<T> ignorableField = new IgnorableMSPField<T>();
                 // Each row gets its own copy of the list, so the rows never share one collection
