@@ -231,12 +231,12 @@ namespace MibeTra.ViewModels
 
       // LastOrDefault picks the last match if a constant appears more than once in the list. If
       // the saved constant is no longer in the list, for example a custom field that has since
-      // been removed, the slot becomes null.
-      AdditionalField1 = AdditionalFields.Where(f => f.FieldConstant == DTSettings.AdditionalField1).LastOrDefault();
-      AdditionalField2 = AdditionalFields.Where(f => f.FieldConstant == DTSettings.AdditionalField2).LastOrDefault();
-      AdditionalField3 = AdditionalFields.Where(f => f.FieldConstant == DTSettings.AdditionalField3).LastOrDefault();
-      AdditionalField4 = AdditionalFields.Where(f => f.FieldConstant == DTSettings.AdditionalField4).LastOrDefault();
-      AdditionalField5 = AdditionalFields.Where(f => f.FieldConstant == DTSettings.AdditionalField5).LastOrDefault();
+      // been removed, the slot falls back to the first entry, "None".
+      AdditionalField1 = AdditionalFields.Where(f => f.FieldConstant == DTSettings.AdditionalField1).LastOrDefault() ?? AdditionalFields[0];
+      AdditionalField2 = AdditionalFields.Where(f => f.FieldConstant == DTSettings.AdditionalField2).LastOrDefault() ?? AdditionalFields[0];
+      AdditionalField3 = AdditionalFields.Where(f => f.FieldConstant == DTSettings.AdditionalField3).LastOrDefault() ?? AdditionalFields[0];
+      AdditionalField4 = AdditionalFields.Where(f => f.FieldConstant == DTSettings.AdditionalField4).LastOrDefault() ?? AdditionalFields[0];
+      AdditionalField5 = AdditionalFields.Where(f => f.FieldConstant == DTSettings.AdditionalField5).LastOrDefault() ?? AdditionalFields[0];
 
     }
 
