@@ -716,15 +716,14 @@ namespace MibeTra.ViewModels
             // traced task, so the panel keeps showing the same task once the view changes.
             int uid = GetUID(selectedTask);
             string field = _mspHelper.Application.FieldConstantToFieldName(MsoProj.PjField.pjTaskUniqueID);
-            // The search is repeated until the task found by the unique-ID field matches the
-            // selected task's UID; the loop has no other exit, so it relies on Find eventually
-            // landing on that task.
+            // Find's result decides the outcome: it is true when it landed on the task with the
+            // selected task's UID, and a failed search ends the loop instead of repeating.
             while (!foundTask)
             {
-                _mspHelper.Application.Find(field, "equals", uid);
-                if (GetUID(ActivelySelectedTask[0].Task) == uid)
+                foundTask = _mspHelper.Application.Find(field, "equals", uid);
+                if (!foundTask)
                 {
-                    foundTask = true;
+                    break;
                 }
             }
         }
@@ -858,7 +857,7 @@ namespace MibeTra.ViewModels
             try
             {
                 SelectedTask.AdjustTask();
-                Task t = SelectedTask.Task;
+                Task t = ActivelySelectedTask.FirstOrDefault()?.Task;
                 // handle predecessors
                 if (ActivelySelectedTaskPredecessors.Any())
                 {
@@ -924,13 +923,13 @@ namespace MibeTra.ViewModels
                     // loop.
                     if (externalDepMap.TryGetValue(value, out int childIndex))
                     {
-                        t.ProjectObject().Tasks[childIndex]?.Delete();
+                        t.ProjectObject().Tasks.Cast<Task>().FirstOrDefault(x => x != null && x.UniqueID == childIndex)?.Delete();
                     }
                     else
                     {
-                        // Tasks is indexed here by the UID taken from GetTaskUID, so the lookup
-                        // depends on that value matching this collection's index.
-                        Task dependencyToDelete = _mspHelper.Application.ActiveProject.Tasks[value];
+                        // The task is found by matching the UID taken from GetTaskUID, since this
+                        // collection's index is a position, not a UID.
+                        Task dependencyToDelete = _mspHelper.Application.ActiveProject.Tasks.Cast<Task>().FirstOrDefault(x => x != null && _mspHelper.MultiProject.GetTaskUID(x) == value);
                         if (dependencyToDelete != null)
                         {
                             externalsToDeleteAfter.Add(dependencyToDelete);
@@ -1232,7 +1231,7 @@ namespace MibeTra.ViewModels
             // already present are not added again.
             List<IMSPField> fieldValue = this.GetType()
                 .GetProperties()
-                .Where(x => x.PropertyType == typeof(IMSPField) && x.Name.StartsWith("Dependency"))
+                .Where(x => typeof(IMSPField).IsAssignableFrom(x.PropertyType) && x.Name.StartsWith("Dependency"))
                 .Select(x => x.GetValue(this) as IMSPField)
                 .ToList();
             foreach (IMSPField prop in fieldValue)
@@ -1392,9 +1391,13 @@ namespace MibeTra.ViewModels
                 if (typeof(T) == typeof(PjField))
                 {
                     PjField pF = (PjField)(object)field;
-                    // Column names come from field display names; two settings naming the same
-                    // field make Add throw on the duplicate key.
-                    props.Add(_mspHelper.Application.FieldConstantToFieldName(pF), pF);
+                    // Column names come from field display names; when two settings name the same
+                    // field, only the first column is kept.
+                    string pFName = _mspHelper.Application.FieldConstantToFieldName(pF);
+                    if (!props.ContainsKey(pFName))
+                    {
+                        props.Add(pFName, pF);
+                    }
                 }
                 if (typeof(T) == typeof(_dependencyField))
                 {
