@@ -169,9 +169,9 @@ namespace MibeTra.ViewModels
                     p.Add("Title", "Clear Group?");
                     p.Add("Question", "Do you want to clear the group view?");
 
-                    // The callback clears IsBusy only through RunShowAll. If the dialog closes
-                    // with a result other than Yes or No, RunShowAll never runs and IsBusy stays
-                    // true, which keeps ShowAllTasksCommand disabled.
+                    // The callback clears IsBusy through RunShowAll. If the dialog closes
+                    // with a result other than Yes or No, RunShowAll does not run and IsBusy is
+                    // cleared directly, so ShowAllTasksCommand becomes available again.
                     ViewHelper.ShowDialogWindowCenter("MemoryYesNo", p, new Action<IDialogResult>(obj =>
                     {
                         // With "remember" ticked, the question is suppressed from then on, and the
@@ -192,6 +192,7 @@ namespace MibeTra.ViewModels
                             RunShowAll(false);
                             return;
                         }                        
+                        IsBusy = false;
                     }), true);
                 }
                 else 
