@@ -174,6 +174,10 @@ namespace MibeTra.ViewModels.Enterprise
 
         void ExecuteSaveEnterpriseProjectsLocallyCommand()
         {
+            if (EnterpriseProjects == null)
+            {
+                return;
+            }
             IsBusy = true;
             IsSavingEnterpriseProjects = true;
             // Progress counts one step per listed project, including ones skipped as already
