@@ -97,15 +97,22 @@ namespace MibeTra.ViewModels
             FileInfo fi = new FileInfo(filePath);
             if (CheckExcelFile(fi))
             {
-                // Both flags stay set until the background export returns; an exception from
-                // Process.Start skips the reset and leaves IsBusy true.
+                // Both flags stay set until the background export returns and the workbook open
+                // has been attempted.
                 IsBusy = true;
                 IsExporting = true;
                 if (await RunExportToExcelAsync(fi, worksheetInfo))
                 {   //  if the the export was successful, open the file
                     // Opens the workbook with whatever program the shell associates with .xlsx
                     // files.
-                    Process.Start(fi.FullName);
+                    try
+                    {
+                        Process.Start(fi.FullName);
+                    }
+                    catch (Exception)
+                    {
+                        System.Windows.Forms.MessageBox.Show($"The data was exported to {fi.FullName}, but the file could not be opened.", "CyraVik", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
+                    }
                 }
                 else
                 {   //  otherwise, handle the error
