@@ -138,7 +138,7 @@ namespace MibeTra.ViewModels.MultiProject
 		private void SetTargetFolderToMasterPrjFolderIfPossible()
 		{
 			var project = _mspHelper.Application.ActiveProject;
-		    var projectFilePath = Path.GetFullPath(project.FullName);
+		    var projectFilePath = project.IsFromPWA() ? null : Path.GetFullPath(project.FullName);
 
             if (project.IsFromPWA() == false && File.Exists(projectFilePath))
 			{
@@ -188,6 +188,8 @@ namespace MibeTra.ViewModels.MultiProject
 			List<int> taskIds = new List<int>();
 			foreach (Task task in project.Tasks.Cast<Task>())
             {
+				if (task == null)
+					continue;
 				var value = task.GetField(SelectedTextField.FieldConstant);
 				switch (SelectedStringComparator)
 				{
