@@ -386,10 +386,10 @@ namespace MibeTra.ViewModels.MultiProject
             _mspHelper.Optimizer.OptimizeStart(false);
 
             var invalidExternalLinks = _mspHelper.MultiProject.GetInvalidExternalTaskReferences(proj, true);
-            // Stale references to external tasks stop the run only when the user agrees to
-            // download the log; answering No leaves success true and conversion proceeds anyway.
+            // Stale references to external tasks stop the run; the user may also download the log.
             if (invalidExternalLinks.Any())
             {
+                success = false;
                 if(System.Windows.Forms.MessageBox.Show("This Master Project contains references to external tasks that no longer exist Please resolve these before using this tool. Would you like to download the log?","BRASATEC Tools",System.Windows.Forms.MessageBoxButtons.YesNo,System.Windows.Forms.MessageBoxIcon.Stop) == System.Windows.Forms.DialogResult.Yes)
                 {
                     Dictionary<string, IEnumerable<object>> dictionary = new Dictionary<string, IEnumerable<object>>();
