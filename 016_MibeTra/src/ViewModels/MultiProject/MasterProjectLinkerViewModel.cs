@@ -87,11 +87,12 @@ namespace MibeTra.ViewModels.MultiProject
 
             set { SetProperty(ref _promptSave, value); }
         }
+        private bool _calculatingProject;
         public bool IsCalculating
         {
-            get { return _promptSave; }
+            get { return _calculatingProject; }
 
-            set { SetProperty(ref _promptSave, value); }
+            set { SetProperty(ref _calculatingProject, value); }
         }
 
         public MasterProjectLinkerViewModel(IMSPHelper mspHelper, IMasterProjectLinker linker,
@@ -320,14 +321,14 @@ namespace MibeTra.ViewModels.MultiProject
             {
                 // Either failing check makes the whole result false. No single offending field is
                 // reported.
-                if (!proj.IsFieldWritable(SelectedLinkLogField.FieldConstant, true))
+                if (SelectedLinkLogField == null || !proj.IsFieldWritable(SelectedLinkLogField.FieldConstant, true))
                 {
                     result = false;
                 }
             }
             if (Linker.LinkOptions.CopyHandoffDates)
             {
-                if (!proj.IsFieldWritable(SelectedDateCopyField.FieldConstant, true))
+                if (SelectedDateCopyField == null || !proj.IsFieldWritable(SelectedDateCopyField.FieldConstant, true))
                 {
                     result = false;
                 }
