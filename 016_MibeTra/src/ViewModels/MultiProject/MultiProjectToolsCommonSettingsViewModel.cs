@@ -123,7 +123,7 @@ namespace MibeTra.ViewModels.MultiProject
             // are not duplicated.
             TextFields.AddRange(fields);
             // FirstOrDefault leaves the selection null when the stored field constant is not among
-            // the task text fields. Save then dereferences it, so a user must pick a field first.
+            // the task text fields. Save then keeps the stored field constant unless a field is picked.
             SelectedGRCodeField = TextFields.Where(f => f.FieldConstant == _multiProjectBaseOptions.HandoffCodeField).FirstOrDefault();
 
             fields = _mspHelper.Fields.GetMSPFields(MSPFieldDataType.Flag, PjFieldType.pjTask);
@@ -143,9 +143,9 @@ namespace MibeTra.ViewModels.MultiProject
 
         private void ExecuteSaveSettingsCommand()
         {
-            MultiProjectBaseOptions.HandoffCodeField = SelectedGRCodeField.FieldConstant;
-            MultiProjectBaseOptions.GiverFlagField = SelectedGiverFlagField.FieldConstant;
-            MultiProjectBaseOptions.ReceiverFlagField = SelectedReceiverFlagField.FieldConstant;
+            MultiProjectBaseOptions.HandoffCodeField = SelectedGRCodeField?.FieldConstant ?? MultiProjectBaseOptions.HandoffCodeField;
+            MultiProjectBaseOptions.GiverFlagField = SelectedGiverFlagField?.FieldConstant ?? MultiProjectBaseOptions.GiverFlagField;
+            MultiProjectBaseOptions.ReceiverFlagField = SelectedReceiverFlagField?.FieldConstant ?? MultiProjectBaseOptions.ReceiverFlagField;
             MultiProjectBaseOptions.GiverName = GiverName;
             MultiProjectBaseOptions.ReceiverName = ReceiverName;
             // All values are assigned to the settings object first and persisted in one call.
