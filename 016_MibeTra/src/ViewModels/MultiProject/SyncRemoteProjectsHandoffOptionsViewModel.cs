@@ -96,15 +96,15 @@ namespace MibeTra.ViewModels.MultiProject
                 SubprojectSyncer.HandoffOptions.GettingOptions.ReceiverToReceiverDateField = SelectedGetReceiverToReceiverField.FieldConstant;
             }
 
-            if (e.PropertyName == "SelectedGiverReceiverCodeField")
+            if (e.PropertyName == "SelectedGiverReceiverCodeField" && SelectedGiverReceiverCodeField != null)
             {
                 SubprojectSyncer.HandoffOptions.IdentificationOptions.HandoffCodeField = SelectedGiverReceiverCodeField.FieldConstant;
             }
-            if (e.PropertyName == "SelectedGiverFlagField")
+            if (e.PropertyName == "SelectedGiverFlagField" && SelectedGiverFlagField != null)
             {
                 SubprojectSyncer.HandoffOptions.IdentificationOptions.GiverFlagField = SelectedGiverFlagField.FieldConstant;
             }
-            if (e.PropertyName == "SelectedReceiverFlagField")
+            if (e.PropertyName == "SelectedReceiverFlagField" && SelectedReceiverFlagField != null)
             {
                 SubprojectSyncer.HandoffOptions.IdentificationOptions.ReceiverFlagField = SelectedReceiverFlagField.FieldConstant;
             }
