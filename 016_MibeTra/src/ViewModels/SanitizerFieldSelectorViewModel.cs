@@ -129,13 +129,14 @@ namespace MibeTra.ViewModels
             AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Flag, 
                 PjFieldType.pjResource));
 
-            // Only task fields are loaded for Cost and Finish. No resource fields of these types
-            // are added.
+            // Cost and Finish fields are loaded for both tasks and resources.
             AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Cost, 
                 PjFieldType.pjTask));
 
             AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Finish, 
                 PjFieldType.pjTask));
+            AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Finish, 
+                PjFieldType.pjResource));
 
             AllItems.AddRange(_mspHelper.Fields.GetMSPFields(MSPFieldDataType.Cost, 
                 PjFieldType.pjTask));
