@@ -585,6 +585,7 @@ namespace MibeTra.ViewModels.ScheduleRisk
             }, PjFieldType.pjTask));
             #endregion
             #region Task Distribution Mode Fields
+            TaskDistributionModeFields.Clear();
             TaskDistributionModeFields.Add(MSPField.NoneField());
             TaskDistributionModeFields.AddRange(TextOutlineCodeAndNumberFields);
             #endregion
