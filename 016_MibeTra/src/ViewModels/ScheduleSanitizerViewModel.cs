@@ -433,9 +433,11 @@ namespace MibeTra.ViewModels
                 // new, import, open folder) report they cannot execute while the run is in
                 // progress.
                 IsBusy = true;
+                try
+                {
                 // Add-in event handlers are switched off for the run and back on afterwards.
-                // Nothing here restores them if SanitizeSchedule throws, so IsBusy, the optimizer
-                // and events would stay in their run state.
+                // If the run throws before IsBusy is cleared, the finally block restores IsBusy,
+                // the optimizer and events.
                 _eventAggregator.GetEvent<TurnEventsOff>().Publish();
                 _mspHelper.Optimizer.OptimizeStart(true);
 
@@ -490,6 +492,16 @@ namespace MibeTra.ViewModels
                     case SanitizationResult.Failure:
                         System.Windows.Forms.MessageBox.Show(result.Message, "BRASATEC Tools for Microsoft Project", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Stop);
                         break;
+                }
+                }
+                finally
+                {
+                    if (IsBusy)
+                    {
+                        _mspHelper.Optimizer.OptimizeEnd();
+                        _eventAggregator.GetEvent<TurnEventsOn>().Publish();
+                        IsBusy = false;
+                    }
                 }
             }
         }
