@@ -77,9 +77,11 @@ namespace MibeTra.ViewModels.TraceTools
             IsBusy = true;
             _eventAggregator.GetEvent<Events.PassIsBusyEvent>().Publish(IsBusy);
 
-            // Paired with OptimizeEnd below; an exception from RunTraceAnalysis would leave the
-            // optimizer started and IsBusy stuck true.
+            // Paired with OptimizeEnd below, which runs and clears IsBusy even when
+            // RunTraceAnalysis throws.
             _mspHelper.Optimizer.OptimizeStart(false);
+            try
+            {
 
             var sw = Stopwatch.StartNew();
             var result = _traceToolsController.RunTraceAnalysis(false);
@@ -105,10 +107,14 @@ namespace MibeTra.ViewModels.TraceTools
 
             
 
+            }
+            finally
+            {
             _mspHelper.Optimizer.OptimizeEnd();
 
             IsBusy = false;
             _eventAggregator.GetEvent<Events.PassIsBusyEvent>().Publish(IsBusy);
+            }
         }
 
         private bool CanExecuteRunNewAnalysisCommand()
