@@ -68,10 +68,10 @@ namespace MibeTra.Views
 			if (!(sender is DependencyObject control))
 				return;
 
-			// A target that does not implement IFileDragDropMouseEffect gives null here and throws
-			// on the next line.
+			// A target that does not implement IFileDragDropMouseEffect gives null here and shows
+			// no highlight.
 			IFileDragDropMouseEffect view = control.GetValue(FileDragDropTargetProperty) as IFileDragDropMouseEffect;
-			view.Show = true;
+			if (view != null) view.Show = true;
 		}
 		private static void Control_DragLeave(object sender, DragEventArgs e)
 		{
@@ -79,7 +79,7 @@ namespace MibeTra.Views
 				return;
 
 			IFileDragDropMouseEffect view = control.GetValue(FileDragDropTargetProperty) as IFileDragDropMouseEffect;
-			view.Show = false;
+			if (view != null) view.Show = false;
 		}
 		private static void Control_DragEnter(object sender, DragEventArgs e)
 		{
@@ -87,7 +87,7 @@ namespace MibeTra.Views
 				return;
 
 			IFileDragDropMouseEffect view = control.GetValue(FileDragDropTargetProperty) as IFileDragDropMouseEffect;
-			view.Show = true;
+			if (view != null) view.Show = true;
 		}
 
 		/// <summary>
@@ -106,7 +106,7 @@ namespace MibeTra.Views
 			{
 				if (_dragEventArgs.Data.GetDataPresent(DataFormats.FileDrop))
 				{
-					(value as IFileDragDropMouseEffect).Show = false;
+					if (value is IFileDragDropMouseEffect effect) effect.Show = false;
 					fileDragDropTarget.OnFileDrop((string[])_dragEventArgs.Data.GetData(DataFormats.FileDrop));
 				}
 			}
