@@ -174,10 +174,9 @@ namespace MibeTra.Views
 
             if (control.ItemsSource != null)
             {
-                if (control.ItemsSource.Cast<object>().Count() > 0)
+                if (control.ItemsSource.Cast<object>().Count() > 0 && GetSelectedItems(control) != null)
                 {
-                    // Items already selected are added again; GetSelectedItems must not be null
-                    // here when ItemsSource has items.
+                    // Items already selected are added again; a null collection adds nothing.
                     foreach (var i in GetSelectedItems(control))
                     {
                         control.SelectedItems.Add(i);
