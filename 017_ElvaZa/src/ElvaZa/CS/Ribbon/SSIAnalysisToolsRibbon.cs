@@ -615,7 +615,7 @@ namespace ElvaZa.CS.Ribbon
             var newPath = string.Empty;
 
             // If the folder dialog is cancelled or returns a blank name, newPath stays empty and
-            // is still passed to the save below.
+            // the save below is skipped.
             using (var dialog = new CommonOpenFileDialog("Browse new location to Save Master Project and Subprojects")
             {
                 IsFolderPicker = true,
@@ -629,6 +629,11 @@ namespace ElvaZa.CS.Ribbon
                         newPath = dialog.FileName;
                     }
                 }
+            }
+
+            if (string.IsNullOrWhiteSpace(newPath))
+            {
+                return;
             }
 
 
@@ -789,12 +794,12 @@ namespace ElvaZa.CS.Ribbon
             {
                 CyraVik.Common.Forms.Views.ViewHelper.ShowDialogWindowCenter(Globals.ThisAddIn.Application.ActiveWindow.Handle(), FormRegionNames.FloatingProgressBar.ToString());
                 _mspHelper.MultiProject.RefreshSubprojectList(_mspHelper.Application.ActiveProject);
-                // Events are only turned back on when the refresh succeeds; after a failure they
-                // remain off.
+                // Events are turned back on whether or not the refresh succeeds.
                 eventAggregator.GetEvent<TurnEventsOn>().Publish();
             }
             catch (Exception)
             {
+                eventAggregator.GetEvent<TurnEventsOn>().Publish();
                 MessageBox.Show("An error occured while trying to read subproject info.", "CyraVik", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 success = false;
             }
@@ -1610,10 +1615,16 @@ namespace ElvaZa.CS.Ribbon
                         var optimizer = Globals.ThisAddIn.Boostrapper.Container.Resolve<IMSPOptimizer>();
                         // All finish-date changes are grouped into a single undo step.
                         Globals.ThisAddIn.Application.OpenUndoTransaction("Adjust Finish Date");
-                        optimizer.OptimizeStart(false);
-                        optimizer.Application.ActiveSelection.Tasks.AdjustFinishDates(castedResult.SelectedDate.Value);
-                        optimizer.OptimizeEnd();
-                        Globals.ThisAddIn.Application.CloseUndoTransaction();
+                        try
+                        {
+                            optimizer.OptimizeStart(false);
+                            optimizer.Application.ActiveSelection.Tasks.AdjustFinishDates(castedResult.SelectedDate.Value);
+                        }
+                        finally
+                        {
+                            optimizer.OptimizeEnd();
+                            Globals.ThisAddIn.Application.CloseUndoTransaction();
+                        }
                     }
                 }
             }
