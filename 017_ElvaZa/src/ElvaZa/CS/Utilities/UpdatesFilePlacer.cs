@@ -41,7 +41,7 @@ namespace ElvaZa.CS.Utilities
                 return true;
             }
 
-            // Stays true for the whole method, so the result is true whenever the loop is reached.
+            // Cleared when any file fails to copy or delete.
             var allUpdateFilesCopiedSuccessfully = true;
 
             foreach (var appFile in appFiles)
@@ -109,6 +109,7 @@ namespace ElvaZa.CS.Utilities
                 }
                 catch (Exception)
                 {
+                    allUpdateFilesCopiedSuccessfully = false;
                 }
             }
 
@@ -131,9 +132,10 @@ namespace ElvaZa.CS.Utilities
 
             var appFiles = appFilesDirectory.GetFiles();
 
-            // The macro file is closed before the setup check, so it is closed even when the
-            // method returns false. BRASATEC_EVTools.mpp is not closed here.
+            // The macro files are closed before the setup check, so they are closed even when the
+            // method returns false.
             CloseCyraVikMPPFile("BRASATEC_Tools");
+            CloseCyraVikMPPFile("BRASATEC_EVTools.mpp");
 
             // File.Exists returns false for null, so a missing setup file skips the copy and
             // reports failure.
