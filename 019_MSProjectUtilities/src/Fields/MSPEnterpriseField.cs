@@ -52,12 +52,12 @@ namespace MSProjectUtilities.Fields
 
         /// <summary>
         /// The base constructor may have fallen back to "None", in which case the names below
-        /// become "None" and "None (Enterprise)" while IsNull is forced to false.
+        /// become "None" and "None (Enterprise)" and IsNull is set to true.
         /// </summary>
         public MSPEnterpriseField(PjField fieldConstant, Application prjApp) : base(fieldConstant, prjApp)
         {
             IsEnterprise = true;
-            IsNull = false;
+            IsNull = Name == "None";
             DisplayName = Name;
             FullName = $"{Name} (Enterprise)";
         }
