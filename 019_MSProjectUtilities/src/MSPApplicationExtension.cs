@@ -74,9 +74,9 @@ namespace MSProjectUtilities
         {
             try
             {
-                // The probe reads Active on the first task; the Tasks collection is 1-based. Any
-                // exception at all is read as "not supported", whatever its cause.
-                bool test = prjApp.Application.ActiveProject.Tasks[1].Active;
+                // The probe reads Active on the project summary task, which exists even when the
+                // project has no tasks. Any exception at all is read as "not supported", whatever its cause.
+                bool test = prjApp.Application.ActiveProject.ProjectSummaryTask.Active;
                 return true;
             }
             catch (Exception)
