@@ -45,7 +45,7 @@ namespace MSProjectUtilities
     CostOverbudget,
     [Description("Group...")]
     Group,
-    [Description("Non-budget Resource")]
+    [Description("Non-budget Resources")]
     NonBudgetResources,
     [Description("Overallocated Resources")]
     OverallocatedResources,
