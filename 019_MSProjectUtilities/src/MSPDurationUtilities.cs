@@ -56,15 +56,15 @@ namespace MSProjectUtilities
                 case PjUnit.pjMinute:
                     return totalMinutes;
                 case PjUnit.pjHour:
-                    return totalMinutes / 60;
+                    return totalMinutes / 60.0;
                 case PjUnit.pjDay:
-                    if (elapsedDuration) return totalMinutes / 1440;
+                    if (elapsedDuration) return totalMinutes / 1440.0;
                     else return totalMinutes / (60.0 * pj.HoursPerDay);
                 case PjUnit.pjWeek:
-                    if (elapsedDuration) return totalMinutes / (60 * 24 * 7);
+                    if (elapsedDuration) return totalMinutes / (60.0 * 24.0 * 7.0);
                     else return totalMinutes / (60.0 * pj.HoursPerWeek);
                 case PjUnit.pjMonthUnit:
-                    if (elapsedDuration) return totalMinutes / (60 * 24 * 30);
+                    if (elapsedDuration) return totalMinutes / (60.0 * 24.0 * 30.0);
                     else return totalMinutes / (60.0 * pj.HoursPerDay * pj.DaysPerMonth);
                 default:
                     return totalMinutes;
@@ -90,7 +90,7 @@ namespace MSProjectUtilities
                 case PjFormatUnit.pjElapsedHours:
                 case PjFormatUnit.pjHoursEstimated:
                 case PjFormatUnit.pjElapsedHoursEstimated:
-                    correctedDur = totalMinutes / 60;
+                    correctedDur = totalMinutes / 60.0;
                     break;
                 case PjFormatUnit.pjDays:
                 case PjFormatUnit.pjDaysEstimated:
@@ -106,15 +106,15 @@ namespace MSProjectUtilities
                     break;
                 case PjFormatUnit.pjElapsedDays:
                 case PjFormatUnit.pjElapsedDaysEstimated:
-                    correctedDur = totalMinutes / 1440;
+                    correctedDur = totalMinutes / 1440.0;
                     break;
                 case PjFormatUnit.pjElapsedWeeks:
                 case PjFormatUnit.pjElapsedWeeksEstimated:
-                    correctedDur = totalMinutes / (60 * 24 * 7);
+                    correctedDur = totalMinutes / (60.0 * 24.0 * 7.0);
                     break;
                 case PjFormatUnit.pjElapsedMonths:
                 case PjFormatUnit.pjElapsedMonthsEstimated:
-                    correctedDur = totalMinutes / (60 * 24 * 30);
+                    correctedDur = totalMinutes / (60.0 * 24.0 * 30.0);
                     break;
             }
             return correctedDur;
@@ -564,7 +564,7 @@ namespace MSProjectUtilities
 
             if (match.Success)
             {
-                durNum = Double.Parse(match.Groups[1].Value, System.Globalization.CultureInfo.InvariantCulture);
+                durNum = Double.Parse(match.Groups[1].Value.Replace(',', '.'), System.Globalization.CultureInfo.InvariantCulture);
                 durString = match.Groups[2].Value;
             }
             else
