@@ -11,7 +11,12 @@ namespace MSProjectUtilities
 	/// </summary>
 	public class MSPEnterpriseField : BindableBase, IDisplayableMSPEnterpriseField
 	{
-		public string BaseName { get; set; }
+		private string _baseName;
+		public string BaseName
+		{
+			get { return _baseName; }
+			set { SetProperty(ref _baseName, value); }
+		}
 		public PjField FieldConstant { get; set; }
 		public MSPFieldDataTypes DataType { get; set; }
 		public string FullName 
