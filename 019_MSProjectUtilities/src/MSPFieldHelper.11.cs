@@ -147,6 +147,7 @@ namespace MSProjectUtilities
                 case PjField.pjTaskEnterpriseProjectCost8:
                 case PjField.pjTaskEnterpriseProjectCost9:
                 case PjField.pjTaskEnterpriseProjectCost10:
+                    return PrimativeFieldDataType.Cost;
                 case PjField.pjTaskEnterpriseProjectDate1:
                 case PjField.pjTaskEnterpriseProjectDate2:
                 case PjField.pjTaskEnterpriseProjectDate3:
@@ -177,6 +178,7 @@ namespace MSProjectUtilities
                 case PjField.pjTaskEnterpriseProjectDate28:
                 case PjField.pjTaskEnterpriseProjectDate29:
                 case PjField.pjTaskEnterpriseProjectDate30:
+                    return PrimativeFieldDataType.Date;
                 case PjField.pjTaskBudgetCost:
                 case PjField.pjTaskBaselineBudgetCost:
                 case PjField.pjTaskBaseline1BudgetCost:
