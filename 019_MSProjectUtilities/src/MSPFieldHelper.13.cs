@@ -111,8 +111,11 @@ namespace MSProjectUtilities
 
             if (FindCustomField(fieldName, out cf))
             {
-                // Always hands back the task constant, whatever kind of field was found.
-                field = cf.TaskConstant;
+                // Hands back the constant that matches the kind of field that was found.
+                string kind = cf.PjConstant.ToString();
+                if (kind.StartsWith("pjCustomResource")) field = cf.ResourceConstant;
+                else if (kind.StartsWith("pjCustomProject")) field = cf.ProjectConstant;
+                else field = cf.TaskConstant;
                 return true;
             }
 
