@@ -659,32 +659,32 @@ namespace MSProjectUtilities
                 case MSPFieldDataType.BaselineEstimatedStart:
                     if (entityType == PjFieldType.pjTask)
                     {
-                        fieldConstants.Add(PjField.pjTaskBaseline1Start);
-                        fieldConstants.Add(PjField.pjTaskBaseline2Start);
-                        fieldConstants.Add(PjField.pjTaskBaseline3Start);
-                        fieldConstants.Add(PjField.pjTaskBaseline4Start);
-                        fieldConstants.Add(PjField.pjTaskBaseline5Start);
-                        fieldConstants.Add(PjField.pjTaskBaseline6Start);
-                        fieldConstants.Add(PjField.pjTaskBaseline7Start);
-                        fieldConstants.Add(PjField.pjTaskBaseline8Start);
-                        fieldConstants.Add(PjField.pjTaskBaseline9Start);
-                        fieldConstants.Add(PjField.pjTaskBaseline10Start);
+                        fieldConstants.Add(PjField.pjTaskBaseline1EstimatedStart);
+                        fieldConstants.Add(PjField.pjTaskBaseline2EstimatedStart);
+                        fieldConstants.Add(PjField.pjTaskBaseline3EstimatedStart);
+                        fieldConstants.Add(PjField.pjTaskBaseline4EstimatedStart);
+                        fieldConstants.Add(PjField.pjTaskBaseline5EstimatedStart);
+                        fieldConstants.Add(PjField.pjTaskBaseline6EstimatedStart);
+                        fieldConstants.Add(PjField.pjTaskBaseline7EstimatedStart);
+                        fieldConstants.Add(PjField.pjTaskBaseline8EstimatedStart);
+                        fieldConstants.Add(PjField.pjTaskBaseline9EstimatedStart);
+                        fieldConstants.Add(PjField.pjTaskBaseline10EstimatedStart);
                     }
                     break;
                 // Task only. A pjResource request returns an empty array.
                 case MSPFieldDataType.BaselineEstimatedFinish:
                     if (entityType == PjFieldType.pjTask)
                     {
-                        fieldConstants.Add(PjField.pjTaskBaseline1Finish);
-                        fieldConstants.Add(PjField.pjTaskBaseline2Finish);
-                        fieldConstants.Add(PjField.pjTaskBaseline3Finish);
-                        fieldConstants.Add(PjField.pjTaskBaseline4Finish);
-                        fieldConstants.Add(PjField.pjTaskBaseline5Finish);
-                        fieldConstants.Add(PjField.pjTaskBaseline6Finish);
-                        fieldConstants.Add(PjField.pjTaskBaseline7Finish);
-                        fieldConstants.Add(PjField.pjTaskBaseline8Finish);
-                        fieldConstants.Add(PjField.pjTaskBaseline9Finish);
-                        fieldConstants.Add(PjField.pjTaskBaseline10Finish);
+                        fieldConstants.Add(PjField.pjTaskBaseline1EstimatedFinish);
+                        fieldConstants.Add(PjField.pjTaskBaseline2EstimatedFinish);
+                        fieldConstants.Add(PjField.pjTaskBaseline3EstimatedFinish);
+                        fieldConstants.Add(PjField.pjTaskBaseline4EstimatedFinish);
+                        fieldConstants.Add(PjField.pjTaskBaseline5EstimatedFinish);
+                        fieldConstants.Add(PjField.pjTaskBaseline6EstimatedFinish);
+                        fieldConstants.Add(PjField.pjTaskBaseline7EstimatedFinish);
+                        fieldConstants.Add(PjField.pjTaskBaseline8EstimatedFinish);
+                        fieldConstants.Add(PjField.pjTaskBaseline9EstimatedFinish);
+                        fieldConstants.Add(PjField.pjTaskBaseline10EstimatedFinish);
                     }
                     break;
                 // Task only. A pjResource request returns an empty array.
