@@ -589,7 +589,7 @@ namespace MSProjectUtilities
             else
             {
                 // Only the first resource is probed. The Resources collection is 1-based.
-                Resource r = prj.Resources[1];
+                Resource r = prj.Resources.Count > 0 ? prj.Resources[1] : null;
                 if(r != null)
                 {
                     string s = r.GetField(prjField);
@@ -1174,8 +1174,13 @@ namespace MSProjectUtilities
                 foreach (Subproject sp in app.ActiveProject.Subprojects)
                 {
                     Application spApp = sp.SourceProject.GetApplication();
-                    spApp.BaselineSave(true, copyFrom, copyInto);
+                    if (sp.SourceProject.SetAsActiveProject())
+                    {
+                        spApp.BaselineSave(true, copyFrom, copyInto);
+                    }
                 }
+
+                prj.SetAsActiveProject();
             }
         }
 
