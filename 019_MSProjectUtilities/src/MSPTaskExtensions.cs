@@ -2412,7 +2412,8 @@ namespace MSProjectUtilities
             // The unique IDs are collected up front, using the integrated helper, before any
             // deletion. Deleting rows while reading the collection would shift what the collection
             // returns.
-            var tsksUIDs = tsks.ToArray().Select(t => mph.GetTaskUID(t)).ToArray(); 
+            var tsksArray = tsks.ToArray();
+            var tsksUIDs = tsksArray.Select(t => mph.GetTaskUID(t)).ToArray(); 
 
             foreach(var tUID in tsksUIDs)
             {
@@ -2420,7 +2421,7 @@ namespace MSProjectUtilities
                 // here; otherwise it would delete itself.
                 if (tUID != mph.GetTaskUID(mergedTask))
                 {
-                    tsks[tUID].Delete(); 
+                    tsksArray[Array.IndexOf(tsksUIDs, tUID)].Delete(); 
                 }
             }
 
