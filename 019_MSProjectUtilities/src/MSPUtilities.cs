@@ -448,28 +448,28 @@ namespace MSProjectUtilities
                         if (!ElapsedDuration)
                             return TotalMinutes / ((double)MSTimeConversionConstants.MSPDBookConstMinutesInHour * Pj.HoursPerDay);
                         else
-                            return TotalMinutes / 1440;
+                            return TotalMinutes / 1440d;
                     }
                 case MSPDurationType.Weeks:
                     {
                         if (!ElapsedDuration)
                             return TotalMinutes / ((double)MSTimeConversionConstants.MSPDBookConstMinutesInHour * Pj.HoursPerWeek);
                         else
-                            return TotalMinutes / 10080;
+                            return TotalMinutes / 10080d;
                     }
                 case MSPDurationType.Months:
                     {
                         if (!ElapsedDuration)
                             return TotalMinutes / ((double)MSTimeConversionConstants.MSPDBookConstMinutesInHour * Pj.HoursPerDay * (double)Pj.DaysPerMonth);
                         else
-                            return TotalMinutes / 43200;
+                            return TotalMinutes / 43200d;
                     }
                 case MSPDurationType.Years:
                     {
                         if (!ElapsedDuration)
                             return TotalMinutes / ((double)MSTimeConversionConstants.MSPDBookConstMinutesInHour * Pj.HoursPerDay * (double)Pj.DaysPerMonth * (double)12);
                         else
-                            return TotalMinutes / 525600;
+                            return TotalMinutes / 525600d;
                     }
                 // Unit types not listed here return the minute count unchanged.
                 default:
@@ -497,21 +497,21 @@ namespace MSProjectUtilities
                         if (!ElapsedDuration)
                             return TotalMinutes / ((double)MSTimeConversionConstants.MSPDBookConstMinutesInHour * Pj.HoursPerDay);
                         else
-                            return TotalMinutes / 1440;
+                            return TotalMinutes / 1440d;
                     }
                 case PjUnit.pjWeek:
                     {
                         if (!ElapsedDuration)
                             return TotalMinutes / ((double)MSTimeConversionConstants.MSPDBookConstMinutesInHour * Pj.HoursPerWeek);
                         else
-                            return TotalMinutes / 10080;
+                            return TotalMinutes / 10080d;
                     }
                 case PjUnit.pjMonthUnit:
                     {
                         if (!ElapsedDuration)
                             return TotalMinutes / ((double)MSTimeConversionConstants.MSPDBookConstMinutesInHour * Pj.HoursPerDay * Pj.DaysPerMonth);
                         else
-                            return TotalMinutes / 43200;
+                            return TotalMinutes / 43200d;
                     }
                 default:
                     return TotalMinutes;
