@@ -41,7 +41,8 @@ namespace MSProjectUtilities.Models
             {
                 MainTask = madeTask,
                 DependencyTask = mainTask,
-                DependencyType = dep.Type
+                DependencyType = dep.Type,
+                DependencyCategory = depCat
             };
 
             string lagString = string.Empty;
