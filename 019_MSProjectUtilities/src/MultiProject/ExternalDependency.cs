@@ -81,8 +81,8 @@ namespace MSProjectUtilities.MultiProject
             List<string> dependsOnUniqueIDs;
             string dependsOnUniqueIDsString;
 
-            // The predecessor list lives on the task in this schedule: when the external task is
-            // the predecessor, entries are removed from To, otherwise from From.
+            // The link is listed on the task in this schedule: when the external task is the
+            // predecessor, entries are removed from To's predecessors, otherwise from From's successors.
             if (this.ExternalTaskSide == MSPDependencyDirection.Predecessor)
             {
                 thisProjectPath = this.FromProjectFilePath;
@@ -98,15 +98,18 @@ namespace MSProjectUtilities.MultiProject
                 thisProjectPath = this.ToProjectFilePath;
                 thisTaskID = this.ToNativeUniqueID?.ToString() ?? "";
                 externalTaskIDAndPath = $"{thisProjectPath}{System.IO.Path.DirectorySeparatorChar}{thisTaskID}";
-                dependsOnUniqueIDs = this.From.UniqueIDPredecessors.Split(',').ToList();
+                dependsOnUniqueIDs = this.From.UniqueIDSuccessors.Split(',').ToList();
             }
 
             // Walks backwards so RemoveAt does not shift entries that are still to be checked;
             // every duplicate is removed.
             for (int i = dependsOnUniqueIDs.Count - 1; i >= 0; i--)
             {
-                // Case is ignored because Windows paths are case-insensitive.
-                if (dependsOnUniqueIDs[i].Equals(externalTaskIDAndPath, StringComparison.OrdinalIgnoreCase))
+                // Case is ignored because Windows paths are case-insensitive. A type/lag suffix may
+                // follow the ID, so the entry matches when no further digit follows it.
+                string entry = dependsOnUniqueIDs[i];
+                if (entry.StartsWith(externalTaskIDAndPath, StringComparison.OrdinalIgnoreCase)
+                    && (entry.Length == externalTaskIDAndPath.Length || !char.IsDigit(entry[externalTaskIDAndPath.Length])))
                 {
                     dependsOnUniqueIDs.RemoveAt(i);
                 }
@@ -121,7 +124,7 @@ namespace MSProjectUtilities.MultiProject
             }
             else
             {
-                this.From.UniqueIDPredecessors = dependsOnUniqueIDsString;
+                this.From.UniqueIDSuccessors = dependsOnUniqueIDsString;
             }
         }
     }
