@@ -104,7 +104,7 @@ namespace MSProjectUtilities.MultiProject
             {
                 if (t != null)
                 {
-                    if (!needTask)
+                    if (!needTask || subprojectSummaryUIDs.Contains(t.UniqueID))
                     {
                         // This relies on the tasks of a sub-plan following its inserted summary in
                         // master order. That order holds only after the summaries were expanded in
