@@ -146,7 +146,7 @@ namespace MSProjectUtilities.Multi_Project
                     {
                         // A failing lookup leaves tempT holding the previous candidate, which was
                         // already tested and rejected, so it is only tested again.
-                        tempT = proj.Tasks[taskIDs[i]];
+                        tempT = proj.Tasks.UniqueID[taskIDs[i]];
                     }
                     catch (Exception)
                     {
