@@ -103,7 +103,7 @@ namespace MSProjectUtilities.ProjectServer
 
         /// <summary>
         /// The department "None" (in any case) also matches fields whose department is blank.
-        /// Otherwise the comparison ignores case. A null Department on the field throws on ToLower.
+        /// Otherwise the comparison ignores case. A null Department on the field counts as blank.
         /// </summary>
         private bool IsFieldDepartmentCurrentSavedDepartment(MSPEnterpriseFieldModel eField)
         {
@@ -111,12 +111,12 @@ namespace MSProjectUtilities.ProjectServer
 
             if (SavedCurrentDepartment.ToLower() == "none")
             {
-                if (eField.Department.ToLower() == "none" || string.IsNullOrWhiteSpace(eField.Department))
+                if (eField.Department?.ToLower() == "none" || string.IsNullOrWhiteSpace(eField.Department))
                 {
                     retVal = true;
                 }
             }
-            else if (eField.Department.ToLower() == SavedCurrentDepartment.ToLower())
+            else if (eField.Department?.ToLower() == SavedCurrentDepartment.ToLower())
             {
                 retVal = true;
             }
