@@ -19,9 +19,10 @@ namespace MSProjectUtilities.Proxies
             {
                 // SourceObject is skipped so the copy loop never overwrites the stored reference
                 // to the source.
-                if (myProperty.Name != nameof(SourceObject))
+                var sourceProperty = sourceType.GetProperty(myProperty.Name);
+                if (myProperty.Name != nameof(SourceObject) && sourceProperty != null)
                 {
-                    var value = myProperty.GetValue(source);
+                    var value = sourceProperty.GetValue(source);
                     myProperty.SetValue(this, value);
                 }
             }
