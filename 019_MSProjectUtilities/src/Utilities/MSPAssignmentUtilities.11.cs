@@ -76,9 +76,9 @@ namespace MSProjectUtilities.Utilities
 
             if (resType == PjResourceTypes.pjResourceTypeWork)
             {
-                // Work resources use the raw value as minutes and format it in hours; the dynamic
-                // cast needs a numeric workVal at runtime.
-                return ((int)(dynamic)workVal).ConvertDurationMinutesToDurationString(PjFormatUnit.pjHours, prj);
+                // Work resources use the value as minutes and format it in hours; non-double work
+                // values count as 0.
+                return ((int)val).ConvertDurationMinutesToDurationString(PjFormatUnit.pjHours, prj);
             }
 
             if (resType == PjResourceTypes.pjResourceTypeMaterial)
