@@ -51,6 +51,10 @@ namespace CyraVik.WPF.Extended
             {
                 Theme = theme;
             }
+            else
+            {
+                OnThemePropertyChanged(this, new DependencyPropertyChangedEventArgs(ThemeProperty, theme, theme));
+            }
         }
 
         /// <summary>
@@ -72,11 +76,11 @@ namespace CyraVik.WPF.Extended
             {
                 control.Style = light;
             }
-            else if (control.Theme == Theme_e.MacDark && dark != null)
+            else if ((control.Theme == Theme_e.Dark || control.Theme == Theme_e.MacDark) && dark != null)
             {
                 control.Style = dark;
             }
-            else if (control.Theme == Theme_e.MacBlack && black != null)
+            else if ((control.Theme == Theme_e.Black || control.Theme == Theme_e.MacBlack) && black != null)
             {
                 control.Style = black;
             }
