@@ -1,3 +1,4 @@
+using CyraVik.Common.Registry;
 using CyraVik.Common.Settings;
 using System.Collections.Generic;
 using System.IO;
@@ -29,6 +30,15 @@ namespace CyraVik.Common.Tests
 
             Assert.False(app.SaveSettingsJsonFile(new { A = 1 }, "Test Settings", Path.Combine("..", "..", "Escaped")));
             Assert.False(File.Exists(Path.Combine(app.InstallDirectory, "Escaped.json")));
+        }
+
+        [Fact]
+        public void ASettingNeverSaved_ReadsAsItsDefault()
+        {
+            var app = AddInFixture.StartProjectAddIn();
+
+            Assert.Null(RegistryHelper.GetRegistryKeyValue<string>(app.BaseRegistryPath, "NeverSaved", null));
+            Assert.Equal(new List<string> { "Finish" }, RegistryHelper.GetRegistryKeyValue(app.BaseRegistryPath + @"\Never Saved", "Fields", new List<string> { "Finish" }));
         }
     }
 }
