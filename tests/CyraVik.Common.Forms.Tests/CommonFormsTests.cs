@@ -69,5 +69,33 @@ namespace CyraVik.Common.Forms.Tests
             Assert.Equal("Alpha", rows.Single()["Name"]);
             Assert.Equal("AB", rows.Single()["Abbreviation"]);
         }
+
+        [Fact]
+        public void DataSourceImporter_MappingTheTableAgain_KeepsOneRecordPerRow()
+        {
+            var file = Path.Combine(Path.GetTempPath(), "cyravik-forms-tests-" + System.Guid.NewGuid().ToString("N") + ".xlsx");
+            using (var package = new ExcelPackage())
+            {
+                var sheet = package.Workbook.Worksheets.Add("Fields");
+                sheet.Cells["A1"].Value = "Name";
+                sheet.Cells["A2"].Value = "Alpha";
+                package.SaveAs(new FileInfo(file));
+            }
+            var vm = Bootstrapper.Container.Resolve<DataSourceImporterViewModel>();
+            var parameters = new DialogParameters();
+            parameters.Add("PropertiesToMap", new List<DataSourceColumn> { new DataSourceColumn { Header = "Name" } });
+            parameters.Add("FileDialogSettings", new FileDialogSettings());
+            vm.OnDialogOpened(parameters);
+            vm.DataSourceFilePath = file;
+
+            foreach (var table in new[] { new DataTableModel("Fields"), new DataTableModel("Fields") })
+            {
+                table.AddColumnHeader("Name", "A");
+                vm.SelectedDataTable = table;
+            }
+            Assert.True(SpinWait.SpinUntil(() => !vm.IsBusy, 10000));
+
+            Assert.Equal("Alpha", vm.DataSourceColumns.Single().Records.Single().Value);
+        }
     }
 }
