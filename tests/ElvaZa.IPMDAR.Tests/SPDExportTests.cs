@@ -81,6 +81,19 @@ namespace ElvaZa.IPMDAR.Tests
             Assert.Equal(new[] { "7>8", "7>9", "8>9" }, links.Select(l => $"{l["PredecessorTaskID"]}>{l["SuccessorTaskID"]}").OrderBy(x => x));
         }
 
+        // A lead is a negative lag and is exported as one.
+        [Fact]
+        public void Lead_IsExportedAsANegativeLag()
+        {
+            var links = Export((s, app) =>
+            {
+                s.ExportOption = OperationOption.AllTasks;
+                app.ActiveProject.Tasks.UniqueID[8].TaskDependencies.Cast<TaskDependency>().Single(d => d.From.UniqueID == 7).Lag = -480;
+            }, "TaskRelationships");
+
+            Assert.Equal(-8.0, (double)links.Single(l => (string)l["SuccessorTaskID"] == "8")["LagDuration"]);
+        }
+
         // The subtype comes from the chosen field through the cross reference and its evaluation condition.
         [Fact]
         public void TaskSubtype_IsCrossReferencedFromTheChosenField()
