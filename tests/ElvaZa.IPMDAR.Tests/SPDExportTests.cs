@@ -94,6 +94,15 @@ namespace ElvaZa.IPMDAR.Tests
             Assert.Equal(-8.0, (double)links.Single(l => (string)l["SuccessorTaskID"] == "8")["LagDuration"]);
         }
 
+        // Without the calendars file, each calendar's workshifts are still written once, not once per task.
+        [Fact]
+        public void CalendarWorkshifts_AreWrittenOncePerCalendar()
+        {
+            var shifts = Export((s, app) => { s.ExportOption = OperationOption.AllTasks; s.CreateCalendarsFile = false; }, "CalendarWorkshifts");
+
+            Assert.Equal(shifts.Count, shifts.Select(w => w.ToString()).Distinct().Count());
+        }
+
         // The subtype comes from the chosen field through the cross reference and its evaluation condition.
         [Fact]
         public void TaskSubtype_IsCrossReferencedFromTheChosenField()
