@@ -1,4 +1,5 @@
 using CyraVik.Common;
+using CyraVik.Common.EPPlusExcelUtilities.Modules;
 using CyraVik.Common.Modules;
 using CyraVik.Common.TextServices;
 using ElvaZa.IPMDAR.Modules;
@@ -7,6 +8,7 @@ using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using MSProjectUtilities.Modules;
 using Newtonsoft.Json.Linq;
+using OfficeOpenXml;
 using Prism.Events;
 using Prism.Ioc;
 using Prism.Unity;
@@ -101,6 +103,24 @@ namespace ElvaZa.IPMDAR.Tests
             var shifts = Export((s, app) => { s.ExportOption = OperationOption.AllTasks; s.CreateCalendarsFile = false; }, "CalendarWorkshifts");
 
             Assert.Equal(shifts.Count, shifts.Select(w => w.ToString()).Distinct().Count());
+        }
+
+        // The workbook gives each list section a sheet of its own rows.
+        [Fact]
+        public void ExcelExport_WritesEachSectionsOwnRows()
+        {
+            var container = new UnityContainerExtension();
+            ContainerLocator.SetContainerExtension(() => container);
+            new ExcelUtilitiesModule().RegisterTypes(container);
+            var spd = new Models.SchedulePerformanceDataset();
+            spd.Tasks.Add(new IPMDAR_Task { ID = "1", Name = "Design" });
+            dir = Path.Combine(Path.GetTempPath(), "ipmdar-tests", Guid.NewGuid().ToString("N"));
+            spd.ExportToExcel(new DirectoryInfo(dir), "SPD");
+
+            using (var package = new ExcelPackage(new FileInfo(Path.Combine(dir, "SPD.xlsx"))))
+            {
+                Assert.Equal("Design", package.Workbook.Worksheets["Tasks"].Cells["B2"].Value);
+            }
         }
 
         // The subtype comes from the chosen field through the cross reference and its evaluation condition.
