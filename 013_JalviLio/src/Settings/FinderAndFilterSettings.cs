@@ -60,7 +60,7 @@ namespace JalviLio.Settings
             // Defaults are joined with commas because the registry stores the list as one
             // comma-separated string.
             string defs = string.Join(",", GetDefaultPossibilities(Field, CustomFieldName));
-            string regStrings = RegistryUtilities.GetRegistryKeyValue(_regPath, Field, defs);
+            string regStrings = RegistryUtilities.GetRegistryKeyValue(_regPath, Field, defs) ?? defs;
             // Headings containing a comma cannot round-trip; they are split into separate entries.
             var items = regStrings.Split(',').ToList();
             return items;
