@@ -1,3 +1,4 @@
+using System.IO;
 using System.Linq;
 using Microsoft.Office.Interop.MSProject;
 using TalteRo.MultiProject;
@@ -25,6 +26,17 @@ namespace TalteRo.Tests
             Assert.Equal("H1 Backend", string.Join(",", givers.Select(h => h.HandoffCode + " " + h.Task.Name)));
             Assert.Equal("H1 Integration", string.Join(",", receivers.Select(h => h.HandoffCode + " " + h.Task.Name)));
             Assert.Empty(general.GetReceivers(Prj));
+        }
+
+        [Fact]
+        public void OneToOneData_FromASubprojectFileThatIsGone_IsSkipped()
+        {
+            var sync = Resolve<ISubprojectSynchronizer>();
+            sync.InitializeProperties(Prj);
+
+            var result = sync.GetOneToOneDataFromSubprojects(Prj, new[] { Path.Combine(Path.GetTempPath(), "moved-subproject.xml") });
+
+            Assert.Empty(result.TasksSynchronized);
         }
     }
 }
