@@ -385,12 +385,11 @@ namespace TalteRo.RiskAssessments
 
         /// <summary>
         /// Reads the leading optionally negative decimal from a label such as "3.5 days". Anything
-        /// else returns 0. double.Parse uses the current culture, so a culture with a comma decimal
-        /// separator will not read "3.5" as 3.5.
+        /// else returns 0. double.Parse uses the current culture, which also wrote the label.
         /// </summary>
         private double GetNumericValueFromLabel(string label)
         {
-            Match m = Regex.Match(label, @"^\s*(-?\d+(?:\.\d+)?)\s*(.*)$");
+            Match m = Regex.Match(label, @"^\s*(-?\d+(?:[.,]\d+)?)\s*(.*)$");
             if (m.Success)
             {
                 return double.Parse(m.Groups[1].Value);
