@@ -1,6 +1,7 @@
 using System.Linq;
 using System.Windows.Input;
 using Microsoft.Office.Interop.MSProject;
+using MibeTra.Models;
 using MibeTra.ViewModels;
 using Prism.Ioc;
 using Prism.Regions;
@@ -30,6 +31,20 @@ namespace MibeTra.Tests
                 Assert.Equal("Tracked Changes|Changed Tasks|7|Changed Fields|Text2", string.Join("|", vm.TrackedChangeHieracrchicalItems.Select(i => i.Name)));
             }
             finally { vm.Dispose(); recorder.StopTrackingChanges(); }
+        }
+
+        [Fact]
+        public void TaskChangesPage_ListsTheChildrenOnceWhenOpenedAgain()
+        {
+            var task = new TrackedChangeHierarchicalItem { Name = "7" };
+            task.Add(new TrackedChangeHierarchicalItem { Name = "Text2" });
+            var parameters = new NavigationParameters();
+            parameters.Add("AllChanges", new[] { task });
+            parameters.Add("CurrentChange", task);
+            var vm = Resolve<ChangeImporterTaskChangesPageViewModel>();
+            vm.OnNavigatedTo(new NavigationContext(null, parameters));
+            vm.OnNavigatedTo(new NavigationContext(null, parameters));
+            Assert.Equal("Text2", string.Join("|", vm.TrackedChangeHieracrchicalItems.Select(i => i.Name)));
         }
     }
 }
