@@ -54,6 +54,7 @@ namespace ElvaZa.Tests
             try
             {
                 var vm = Opening<ServerFileDownloaderViewModel>(() => BehindTheCheck("OnSaveEnterpriseProjectsLocallyClicked"));
+                ((ICommand)vm.SaveEnterpriseProjectsLocallyCommand).Execute(null); // before any project is listed: saves nothing
                 vm.EnterpriseProjects = new ObservableCollection<string> { @"<>\East Span" };
                 vm.OutputFolderPath = server;
                 Assert.Contains("Done saving", Answering(() => ((ICommand)vm.SaveEnterpriseProjectsLocallyCommand).Execute(null), DialogResult.OK));
