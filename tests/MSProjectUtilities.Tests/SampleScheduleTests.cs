@@ -86,6 +86,13 @@ namespace MSProjectUtilities.Tests
         }
 
         [Fact]
+        public void DurationText_KeepsFractionsOfHoursAndDecimalCommas()
+        {
+            Assert.Equal(1.5, MSPDurationUtilities.ConvertMinutesToPrjDuration(90, PjFormatUnit.pjHours, prj));
+            Assert.Equal(1200, MSPDurationUtilities.ConvertDurationStringToDurationMinutes("2,5d", prj));
+        }
+
+        [Fact]
         public void AdjustTaskFinishDate_ShortensByTheWorkingTimeRemoved()
         {
             var t = T("Backend");
