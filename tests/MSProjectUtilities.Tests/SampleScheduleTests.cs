@@ -93,6 +93,12 @@ namespace MSProjectUtilities.Tests
         }
 
         [Fact]
+        public void EnterpriseProjectDateField_IsADate()
+        {
+            Assert.Equal(PrimativeFieldDataType.Date, MSPFieldHelper.GetLocalFieldPrimativeDataType(PjField.pjTaskEnterpriseProjectDate1));
+        }
+
+        [Fact]
         public void AdjustTaskFinishDate_ShortensByTheWorkingTimeRemoved()
         {
             var t = T("Backend");
