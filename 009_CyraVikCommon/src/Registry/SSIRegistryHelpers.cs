@@ -203,7 +203,7 @@ namespace CyraVik.Common.Registry
         public string SSIMSProject32ManifestPath { get { return @"HKEY_CURRENT_USER\Software\Microsoft\Office\MS Project\AddIns\ElvaZa"; } }
         public string MelreNiaPro32ManifestPath { get { return @"HKEY_CURRENT_USER\Software\Microsoft\Office\PowerPoint\AddIns\MileVo"; } }
         public string SSIMSProject64ManifestPath { get { return @"HKEY_CURRENT_USER\Software\Wow6432Node\Microsoft\Office\MS Project\Addins\ElvaZa"; } }
-        public string MelreNiaPro64ManifestPath { get { return @"HKEY_CURRENT_USER\Software\Wow6432Node\Microsoft\Office\PowerPoint\Addins\ElvaZa"; } }
+        public string MelreNiaPro64ManifestPath { get { return @"HKEY_CURRENT_USER\Software\Wow6432Node\Microsoft\Office\PowerPoint\Addins\MileVo"; } }
 
         public string CyraVikBasePath { get { return @"HKEY_CURRENT_USER\Software\CyraVik"; } }
 
