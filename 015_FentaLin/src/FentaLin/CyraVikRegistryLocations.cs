@@ -45,7 +45,7 @@ namespace FentaLin
         /// <summary>
         /// The location of the Presentation Professional 64 bit manifest location in the Window Registry
         /// </summary>
-        public string MelreNiaPro64ManifestPath { get { return @"HKEY_CURRENT_USER\Software\Wow6432Node\Microsoft\Office\PowerPoint\Addins\ElvaZa"; } }
+        public string MelreNiaPro64ManifestPath { get { return @"HKEY_CURRENT_USER\Software\Wow6432Node\Microsoft\Office\PowerPoint\Addins\MileVo"; } }
 
         /// <summary>
         /// A base path for all BRASATEC Tools registry entries.
