@@ -1,4 +1,0 @@
-Partial Class frmTimelineAndTaskDefaultOptions
-    Inherits System.Windows.Forms.Form
-
-End Class
