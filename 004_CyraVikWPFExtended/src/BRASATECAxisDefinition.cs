@@ -1,5 +1,5 @@
-using BRASATECLiveCharts;
-using BRASATECLiveCharts.Wpf;
+using LiveCharts;
+using LiveCharts.Wpf;
 using System;
 using System.Linq;
 using System.Windows.Media;
@@ -12,7 +12,7 @@ namespace CyraVik.WPF.Extended
     /// AxisDefinition class is meant to act as a datacontext
     /// within a <see cref="BRASATECChart"/>
     /// <para>Lots of the time, it just wraps around an 
-    /// existing <see cref="BRASATECLiveCharts"/> or <see cref="Series"/>
+    /// existing <see cref="LiveCharts"/> or <see cref="Series"/>
     /// control.</para>
     /// </summary>
     public class BRASATECAxisDefinition : BindableBase
@@ -142,7 +142,7 @@ namespace CyraVik.WPF.Extended
         }      
 
         /// <summary>
-        /// Generates a standard linear axis based on a <see cref="BRASATECLiveCharts.Wpf.ColumnSeries"/> object.
+        /// Generates a standard linear axis based on a <see cref="LiveCharts.Wpf.ColumnSeries"/> object.
         /// </summary>
         /// <param name="axisSeries">Axis series to apply to the YAxis</param>
         /// <param name="min"></param>

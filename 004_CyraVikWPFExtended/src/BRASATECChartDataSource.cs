@@ -1,4 +1,4 @@
-using BRASATECLiveCharts;
+using LiveCharts;
 using Prism.Mvvm;
 
 namespace CyraVik.WPF.Extended

@@ -1,5 +1,5 @@
-using BRASATECLiveCharts;
-using BRASATECLiveCharts.Wpf;
+using LiveCharts;
+using LiveCharts.Wpf;
 using CyraVik.WPF.Extended.SSICharts;
 using System.Linq;
 using System.Windows;

@@ -1,6 +1,6 @@
 using CyraVik.WPF.Extended.SSICharts;
-using BRASATECLiveCharts;
-using BRASATECLiveCharts.Wpf;
+using LiveCharts;
+using LiveCharts.Wpf;
 using System;
 using System.ComponentModel;
 using System.Linq;

@@ -1,11 +1,11 @@
-// Stands in for the LiveCharts chart library (spelt BRASATECLiveCharts / SSILiveCharts by the code): series, values and axis parts that hold what the code sets.
+// Stands in for the LiveCharts chart library (namespaces LiveCharts and LiveCharts.Wpf; the real package is not served here): series, values and axis parts that hold what the code sets.
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
-using BRASATECLiveCharts.Wpf;
+using LiveCharts.Wpf;
 
-namespace BRASATECLiveCharts
+namespace LiveCharts
 {
     public enum StackMode { Values, Percentage }
 
@@ -28,7 +28,7 @@ namespace BRASATECLiveCharts
     }
 }
 
-namespace BRASATECLiveCharts.Wpf
+namespace LiveCharts.Wpf
 {
     using System.Windows.Media;
 
