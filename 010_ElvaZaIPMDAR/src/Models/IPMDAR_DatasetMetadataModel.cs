@@ -269,7 +269,7 @@ namespace ElvaZa.IPMDAR.Models
         /// </summary>
         public object Clone()
         {
-            var cloned = (IPMDAR_DatasetMetadataModel)Newtonsoft.Json.JsonConvert.DeserializeObject<IPMDAR_DatasetMetadataModel>(Newtonsoft.Json.JsonConvert.SerializeObject(this));
+            var cloned = Newtonsoft.Json.JsonConvert.DeserializeObject<IPMDAR_DatasetMetadataModel>(Newtonsoft.Json.JsonConvert.SerializeObject(this));
             return cloned;
         }
     }

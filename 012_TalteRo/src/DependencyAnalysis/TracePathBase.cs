@@ -262,7 +262,7 @@ namespace TalteRo.DependencyAnalysis
                 {
                     // Each probe adds the step to i, applies it, reads the focus start and undoes
                     // it. i is therefore the total offset tested so far.
-                    newDate = GetNewStartFromDrivingSlack(tpt, app, ref i, (int)mpd);
+                    newDate = GetNewStartFromDrivingSlack(tpt, app, ref i, mpd);
 
                     if (dateBeforeTest >= newDate)
                     {
@@ -273,11 +273,11 @@ namespace TalteRo.DependencyAnalysis
                             // This steps back one coarse jump so the 60-minute pass starts below
                             // the point where the date stopped being driven. For example, stopping
                             // at i = 960 with steps of 480 restarts the 60-minute pass from 480.
-                            i = i - (int)mpd;
+                            i = i - mpd;
                             mpd = 60; //after stopping at lower number, need to readjust back down in case mpd is 1
                             do
                             {
-                                newDate = GetNewStartFromDrivingSlack(tpt, app, ref i, (int)mpd);
+                                newDate = GetNewStartFromDrivingSlack(tpt, app, ref i, mpd);
 
                                 if (dateBeforeTest >= newDate)
                                 {
@@ -288,11 +288,11 @@ namespace TalteRo.DependencyAnalysis
                                         // This steps back one hour again before the final 1-minute
                                         // pass, so the exact tipping minute is found between i and
                                         // i + 60.
-                                        i = i - (int)mpd;
+                                        i = i - mpd;
                                         mpd = 1;
                                         do
                                         {
-                                            newDate = GetNewStartFromDrivingSlack(tpt, app, ref i, (int)mpd);
+                                            newDate = GetNewStartFromDrivingSlack(tpt, app, ref i, mpd);
 
                                             if (dateBeforeTest == newDate)
                                             {
@@ -300,7 +300,7 @@ namespace TalteRo.DependencyAnalysis
                                                 // The first offset that leaves the focus start
                                                 // unchanged fixes the slack as the stored slack
                                                 // minus that offset.
-                                                slack = tpt.DrivingSlackMinutesToFocusTask - (int)i;
+                                                slack = tpt.DrivingSlackMinutesToFocusTask - i;
                                             }
                                         }
                                         while (valueFound);

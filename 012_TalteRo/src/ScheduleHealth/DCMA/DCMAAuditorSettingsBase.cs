@@ -218,7 +218,7 @@ namespace TalteRo.ScheduleHealth.DCMA
                 }
 
                 //calculate high total float minute definition from a number of days
-                int loadedTFInMinutes = (int)MSPDurationUtilities.ConvertPrjDurationToMinutes(44, MSPDurationType.Days, p);
+                int loadedTFInMinutes = MSPDurationUtilities.ConvertPrjDurationToMinutes(44, MSPDurationType.Days, p);
                 this.HighTotalFloatMinutesDefinition = MSPProjectExtensions.GetCustomProperty<int>(p, settingsPrefix + nameof(this.HighTotalFloatMinutesDefinition), loadedTFInMinutes);
 
             }
@@ -265,7 +265,7 @@ namespace TalteRo.ScheduleHealth.DCMA
                 }
 
                 //calculate high total float minute definition from a number of days
-                int loadedTFInMinutes = (int)MSPDurationUtilities.ConvertPrjDurationToMinutes(44, MSPDurationType.Days, p);                
+                int loadedTFInMinutes = MSPDurationUtilities.ConvertPrjDurationToMinutes(44, MSPDurationType.Days, p);                
                 p.AddCustomProperty(settingsPrefix + nameof(this.HighTotalFloatMinutesDefinition), loadedTFInMinutes);
             }
         }
