@@ -269,8 +269,7 @@ namespace ElvaZa.IPMDAR.Models
         /// </summary>
         public object Clone()
         {
-            var cloned = Newtonsoft.Json.JsonConvert.DeserializeObject<IPMDAR_DatasetMetadataModel>(Newtonsoft.Json.JsonConvert.SerializeObject(this));
-            return cloned;
+            return Newtonsoft.Json.JsonConvert.DeserializeObject<IPMDAR_DatasetMetadataModel>(Newtonsoft.Json.JsonConvert.SerializeObject(this));
         }
     }
 }

@@ -140,8 +140,7 @@ namespace ElvaZa.IPMDAR.Settings
             // Name is assigned before the write, so it stays changed even when the save returns
             // false, and the saved JSON holds the new name.
             Name = settingsName;
-            var result = brasatecApp.SaveSettingsJsonFile(this, SETTINGS_FOLDER_NAME, settingsName);
-            return result;
+            return brasatecApp.SaveSettingsJsonFile(this, SETTINGS_FOLDER_NAME, settingsName);
         }
 
         /// <summary>

@@ -58,8 +58,7 @@ namespace TalteRo.ChangeTracking
 		/// </summary>
 		internal static AddedPrjDependency FromDependencyInfo(DependencyInfo depInfo, string trackingUID, Tasks.IEditablePrjTask parent, MSPDependencyDirection depDir)
 		{
-			var addedDep = new AddedPrjDependency(depInfo.UID, trackingUID, depDir) { Parent = parent, CurrentLagString = depInfo.LagString, CurrentType = depInfo.Type };
-			return addedDep;
+			return new AddedPrjDependency(depInfo.UID, trackingUID, depDir) { Parent = parent, CurrentLagString = depInfo.LagString, CurrentType = depInfo.Type };
 		}
 	}
 }

@@ -55,8 +55,7 @@ namespace TalteRo.ChangeTracking
 		/// </summary>
 		internal static DeletedPrjDependency FromDependencyInfo(int nativeUID, string trackingUID, Tasks.IEditablePrjTask parent, MSPDependencyDirection depDir)
 		{
-			var deletedDep = new DeletedPrjDependency(nativeUID, trackingUID, depDir) { Parent = parent };
-			return deletedDep;
+			return new DeletedPrjDependency(nativeUID, trackingUID, depDir) { Parent = parent };
 		}
 	}
 }

@@ -443,8 +443,7 @@ namespace TalteRo.DependencyAnalysis
 
         protected int GetPathCurrentDrivingSlack(TracePathTask tpt, TracePathDependency tpd)
         {
-            var currentDrivingSlackVal = tpt.DrivingSlackMinutesToFocusTask + tpd.DrivingSlackMinutes;
-            return currentDrivingSlackVal;
+            return tpt.DrivingSlackMinutesToFocusTask + tpd.DrivingSlackMinutes;
         }
 
         protected Task GetTaskDependencyTask(TracePathDependency tpd)
@@ -727,8 +726,7 @@ namespace TalteRo.DependencyAnalysis
                 return 0.0;
             }
             var t = GetTaskDependencyTask(tpd);
-            var days = ConvertMinutesToDays(tpd.DrivingSlackMinutes, t);
-            return days;
+            return ConvertMinutesToDays(tpd.DrivingSlackMinutes, t);
         }
 
         protected double ConvertDrivingSlackMinutesToDays(TracePathTask tpt)
@@ -740,8 +738,7 @@ namespace TalteRo.DependencyAnalysis
             }
 
             var t = tpt.Task;
-            var days = ConvertMinutesToDays(tpt.DrivingSlackMinutesToFocusTask, t);
-            return days;
+            return ConvertMinutesToDays(tpt.DrivingSlackMinutesToFocusTask, t);
         }
 
         private double ConvertMinutesToDays(int drivingSlackMinutes, Task t)

@@ -725,8 +725,7 @@ namespace TalteRo.RiskAssessments
                 return 0;
             }
 
-            int durationMinutes = MSPDurationUtilities.ConvertDurationStringToDurationMinutes(strField, _prj);
-            return durationMinutes;
+            return MSPDurationUtilities.ConvertDurationStringToDurationMinutes(strField, _prj);
         }
 
         private void SetDurationUncertainty(ScheduleRiskNetworkTask networkTask)

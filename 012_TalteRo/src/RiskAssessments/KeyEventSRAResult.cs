@@ -232,8 +232,7 @@ namespace TalteRo.RiskAssessments
 
         internal static KeyEventSRAResult FromKeyEvent(KeyEventActivity keyEvent, int iterationsRun, bool includesRisksAndOpps)
         {
-            KeyEventSRAResult result = new KeyEventSRAResult(keyEvent, iterationsRun, includesRisksAndOpps);
-            return result;
+            return new KeyEventSRAResult(keyEvent, iterationsRun, includesRisksAndOpps);
         }
     }
 }

@@ -160,8 +160,7 @@ namespace TalteRo.StatusBar
                 }
             }
 
-            string status = "BRASATEC Analysis   |" + $"   Count: {numberOfSelectedTasks}" + $"       Sum of Remaining Work: {remWorkStr}" + $"       Sum of Remaining Cost: {remCostStr}";
-            return status;
+            return "BRASATEC Analysis   |" + $"   Count: {numberOfSelectedTasks}" + $"       Sum of Remaining Work: {remWorkStr}" + $"       Sum of Remaining Cost: {remCostStr}";
         }
 
         private void _prjApp_WindowSelectionChange(MProject.Window Window, MProject.Selection sel, object selType)

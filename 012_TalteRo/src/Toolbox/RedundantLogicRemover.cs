@@ -164,8 +164,7 @@ namespace TalteRo.Toolbox
             // Only successors starting on or before the end task's finish are followed. The date
             // is passed by ref but never changes.
             DateTime dateLimit = endTask.Finish;
-            var isRedundant = IsDependencyRedundantRecursive(depTask, depTaskUID, ref dateLimit, alreadyLookedAtTasksUIDs, predDepsDictionary);
-            return isRedundant;
+            return IsDependencyRedundantRecursive(depTask, depTaskUID, ref dateLimit, alreadyLookedAtTasksUIDs, predDepsDictionary);
         }
 
         /// <summary>

@@ -62,8 +62,7 @@ namespace JalviLio.Settings
             string defs = string.Join(",", GetDefaultPossibilities(Field, CustomFieldName));
             string regStrings = RegistryUtilities.GetRegistryKeyValue(_regPath, Field, defs) ?? defs;
             // Headings containing a comma cannot round-trip; they are split into separate entries.
-            var items = regStrings.Split(',').ToList();
-            return items;
+            return regStrings.Split(',').ToList();
         }
 
         public void SaveFieldPossibilities(string FieldName, List<string> Possibilities)

@@ -1055,8 +1055,7 @@ namespace TalteRo.ChangeTracking.Recording
             var bracketIndex = resName.IndexOf('[');
             if (bracketIndex < 0)
                 return preBracketVal;
-            var val = preBracketVal.Substring(0, bracketIndex);
-            return val;
+            return preBracketVal.Substring(0, bracketIndex);
         }
 
         private string GetResourceNameBracketValue(string resName)
