@@ -372,7 +372,7 @@ namespace TalteRo.ChangeTracking
 		private void GetRegistryLevelSettings()
 		{
 			// The fallback 2 is used only when the value cannot be read.
-			StartupDockPosition = (TaskPaneDockPosition)RegistryHelper.GetRegistryKeyValue<int>(_regPath, "StartupDockPosition", 2);
+			StartupDockPosition = (TaskPaneDockPosition)RegistryHelper.GetRegistryKeyValue<int>(_regPath, "StartupDockPosition", (int)TaskPaneDockPosition.Left);
 		}
 
 		#endregion

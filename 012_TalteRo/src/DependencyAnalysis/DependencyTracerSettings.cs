@@ -255,7 +255,7 @@ namespace TalteRo.DependencyAnalysis
 
         private void GetRegistryLevelSettings()
         {
-            StartupDockPosition = (TaskPaneDockPosition)RegistryHelper.GetRegistryKeyValue(_regPath, DependencyTracerSetting.StartupDockPosition.ToString(), 0);
+            StartupDockPosition = (TaskPaneDockPosition)RegistryHelper.GetRegistryKeyValue(_regPath, DependencyTracerSetting.StartupDockPosition.ToString(), (int)TaskPaneDockPosition.Bottom);
         }
 
         /// <summary>

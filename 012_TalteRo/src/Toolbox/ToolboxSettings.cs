@@ -41,7 +41,7 @@ namespace TalteRo.Toolbox
             // TaskPaneDockPosition without any range check.
             StartupDockPosition = (TaskPaneDockPosition)RegistryHelper.GetRegistryKeyValue(_regPath,
                                                                                            "StartupDockPosition",
-                                                                                           2);
+                                                                                           (int)TaskPaneDockPosition.Left);
         }
         #endregion
         #region IHasEvents

@@ -426,7 +426,7 @@ namespace TalteRo.ScheduleHealth.DCMA {
 
         private void GetRegistryLevelSettings() {
             // A missing key falls back to 3, which is cast straight to TaskPaneDockPosition.
-            StartupDockPosition = (TaskPaneDockPosition)RegistryHelper.GetRegistryKeyValue(regPath, "StartupDockPosition", 3);
+            StartupDockPosition = (TaskPaneDockPosition)RegistryHelper.GetRegistryKeyValue(regPath, "StartupDockPosition", (int)TaskPaneDockPosition.Right);
             var additionSelectedAsSemiColonDelmited = RegistryHelper.GetRegistryKeyValue(regPath, "AdditionalAuditsSelected", string.Empty);
             if(!string.IsNullOrWhiteSpace(additionSelectedAsSemiColonDelmited)) {
                 // Names are split on commas, so an audit name that contains a comma cannot

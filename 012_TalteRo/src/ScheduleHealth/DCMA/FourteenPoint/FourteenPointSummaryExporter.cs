@@ -513,16 +513,16 @@ namespace TalteRo.ScheduleHealth.DCMA.FourteenPoint
                 Worksheet.Cells[1, 1].Value = "DCMA 14 Point Assessment Results Run by BRASATEC Tools";
                 Worksheet.Cells[1, 1].Style.Font.Bold = true;
                 Worksheet.Cells[1, 1].Style.Font.Size = 20;
-                Worksheet.Cells[2, 1].Value = "Audit Name";
-                Worksheet.Cells[2, 1].Style.Font.Bold = true;
-                Worksheet.Cells[2, 3].Value = "Count";
-                Worksheet.Cells[2, 3].Style.Font.Bold = true;
-                Worksheet.Cells[2, 4].Value = "Total";
-                Worksheet.Cells[2, 4].Style.Font.Bold = true;
-                Worksheet.Cells[2, 5].Value = "Threshold";
-                Worksheet.Cells[2, 5].Style.Font.Bold = true;
-                Worksheet.Cells[2, 2].Value = "Score";
-                Worksheet.Cells[2, 2].Style.Font.Bold = true;
+                Worksheet.Cells[2, AUDIT_NAME_COL].Value = "Audit Name";
+                Worksheet.Cells[2, AUDIT_NAME_COL].Style.Font.Bold = true;
+                Worksheet.Cells[2, COUNT_COL].Value = "Count";
+                Worksheet.Cells[2, COUNT_COL].Style.Font.Bold = true;
+                Worksheet.Cells[2, TOTAL_COL].Value = "Total";
+                Worksheet.Cells[2, TOTAL_COL].Style.Font.Bold = true;
+                Worksheet.Cells[2, THRESHOLD_COL].Value = "Threshold";
+                Worksheet.Cells[2, THRESHOLD_COL].Style.Font.Bold = true;
+                Worksheet.Cells[2, SCORE_COL].Value = "Score";
+                Worksheet.Cells[2, SCORE_COL].Style.Font.Bold = true;
             }
 
             public override void PopulateDCMAAuditResults(IEnumerable<IAdvancedScheduleAuditResult> auditResults)
@@ -655,10 +655,10 @@ namespace TalteRo.ScheduleHealth.DCMA.FourteenPoint
 
                 for (int rowIndex = STARTING_ROW_INDEX; rowIndex <= rowCount; rowIndex++)
                 {
-                    if (Worksheet.Cells[rowIndex, 4].Text == "0")
+                    if (Worksheet.Cells[rowIndex, TOTAL_COL].Text == "0")
                     {
-                        Worksheet.Cells[rowIndex, 2].Value = "NOT RAN";
-                        Worksheet.Cells[rowIndex, 2].Style.Fill.BackgroundColor.SetColor(System.Drawing.Color.White);
+                        Worksheet.Cells[rowIndex, SCORE_COL].Value = "NOT RAN";
+                        Worksheet.Cells[rowIndex, SCORE_COL].Style.Fill.BackgroundColor.SetColor(System.Drawing.Color.White);
                     }
                 }
             }
@@ -681,11 +681,11 @@ namespace TalteRo.ScheduleHealth.DCMA.FourteenPoint
             {
                 return
                      (
-                        auditNameRow: index, auditNameCol: 1,
-                        scoreRow: index, scoreCol: 2,
-                        numeratorRow: index, numeratorCol: 3,
-                        denominatorRow: index, denominatorCol: 4,
-                        thresholdRow: index, thresholdCol: 5
+                        auditNameRow: index, auditNameCol: AUDIT_NAME_COL,
+                        scoreRow: index, scoreCol: SCORE_COL,
+                        numeratorRow: index, numeratorCol: COUNT_COL,
+                        denominatorRow: index, denominatorCol: TOTAL_COL,
+                        thresholdRow: index, thresholdCol: THRESHOLD_COL
                      );
             }
 
@@ -695,9 +695,9 @@ namespace TalteRo.ScheduleHealth.DCMA.FourteenPoint
             /// </summary>
             int GetNextAvailableRow()
             {
-                int row = 3;
+                int row = STARTING_ROW_INDEX;
 
-                while (Worksheet.Cells[row, 1].Value != null)
+                while (Worksheet.Cells[row, AUDIT_NAME_COL].Value != null)
                 {
                     row++;
                 }
