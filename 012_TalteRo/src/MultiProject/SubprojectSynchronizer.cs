@@ -660,7 +660,7 @@ namespace TalteRo.MultiProject
 
                                 // True only when every task of this code and category in this file
                                 // is 100% complete.
-                                var awin = remoteCachedCpds.All(g => g.Task.PercentComplete == 100);
+                                var allComplete = remoteCachedCpds.All(g => g.Task.PercentComplete == 100);
 
                                 // A code and category already seen in an earlier remote file is
                                 // widened, not duplicated. Its min dates only move earlier and its
@@ -676,7 +676,7 @@ namespace TalteRo.MultiProject
                                         if (remoteData.MaxStart < maxStart) { remoteData.MaxStart = maxStart; }
                                         if (remoteData.MinFinish > minFinish) { remoteData.MinFinish = minFinish; }
                                         if (remoteData.MaxFinish < maxFinish) { remoteData.MaxFinish = maxFinish; }
-                                        if (!awin) { remoteData.AllComplete = false; }
+                                        if (!allComplete) { remoteData.AllComplete = false; }
                                     }
                                 }
                                 else
@@ -689,7 +689,7 @@ namespace TalteRo.MultiProject
                                         MaxStart = maxStart,
                                         MinFinish = minFinish,
                                         MaxFinish = maxFinish,
-                                        AllComplete = awin
+                                        AllComplete = allComplete
                                     };
 
                                     remoteHandOffDates.Add(remoteData);

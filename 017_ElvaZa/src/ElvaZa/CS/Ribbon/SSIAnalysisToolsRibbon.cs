@@ -1136,8 +1136,8 @@ namespace ElvaZa.CS.Ribbon
         {
             // Item1 is true when a check is allowed now; otherwise Item2 carries the message
             // explaining why not.
-            var tooFast = Globals.ThisAddIn.BRASATECApp.CanUserCheckForUpdates();
-            if (tooFast.Item1)
+            var canCheckForUpdates = Globals.ThisAddIn.BRASATECApp.CanUserCheckForUpdates();
+            if (canCheckForUpdates.Item1)
             {
                 var d = new DialogParameters();
                 d.Add("OwnerHandle", Globals.ThisAddIn.Application.ActiveWindow.Handle());
@@ -1145,7 +1145,7 @@ namespace ElvaZa.CS.Ribbon
             }
             else
             {
-                MessageBox.Show(tooFast.Item2, Globals.ThisAddIn.BRASATECApp.Name.DescriptionAttr(),
+                MessageBox.Show(canCheckForUpdates.Item2, Globals.ThisAddIn.BRASATECApp.Name.DescriptionAttr(),
                     MessageBoxButtons.OK, MessageBoxIcon.Warning);
             }
         }
