@@ -287,14 +287,14 @@ namespace MSProjectUtilities
 					prevEndOrStart = GetDepEarliestDate(prevEndOrStart, dep_lag, calendar, prjApp, dependency.IsLagElapsed());
 					break;
 				case PjTaskLinkType.pjStartToFinish:
-					prevEndOrStart = (DateTime)GetDepEarliestDate(
+					prevEndOrStart = GetDepEarliestDate(
 						(DateTime)pred.Start,
 						dep_lag,
 						calendar, prjApp, dependency.IsLagElapsed());
 					currEndOrStart = (DateTime)succ.Finish;
 					break;
 				case PjTaskLinkType.pjStartToStart:
-					prevEndOrStart = (DateTime)GetDepEarliestDate(
+					prevEndOrStart = GetDepEarliestDate(
 						(DateTime)pred.Start,
 						dep_lag,
 						calendar, prjApp, dependency.IsLagElapsed());

@@ -237,7 +237,7 @@ namespace MSProjectUtilities
             try
             {
                 // Resource views are searched by resource unique ID, task views by task unique ID.
-                PjField TaskFieldtoLookIn = (PjField)((viewInfo.ViewObj.Type == PjItemType.pjTaskItem) ? PjField.pjTaskUniqueID : PjField.pjResourceUniqueID);
+                PjField TaskFieldtoLookIn = (viewInfo.ViewObj.Type == PjItemType.pjTaskItem) ? PjField.pjTaskUniqueID : PjField.pjResourceUniqueID;
                 string FindTaskField = prjApp.FieldConstantToFieldName(TaskFieldtoLookIn);
                 prjApp.FindEx(FindTaskField, "equals", origUID, Type.Missing, Type.Missing, TaskFieldtoLookIn, PjComparison.pjCompareEquals);
             }

@@ -115,7 +115,7 @@ namespace MibeTra.ViewModels
         {
             if (_undoDictionary.ContainsKey(bstrGUID))
             {
-                var change = _undoDictionary[bstrGUID] as IAcceptableTrackedChange;
+                var change = _undoDictionary[bstrGUID];
 
                 if (fUndo)
                 {

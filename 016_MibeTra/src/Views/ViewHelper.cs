@@ -42,7 +42,7 @@ namespace MibeTra.Views
             var _service = (ISSIDialogService)_dialogService;
             if (dialogParameters is null) dialogParameters = new DialogParameters(string.Empty);
 
-            IntPtr _handle = (System.IntPtr)_mspApp.Application.ActiveWindow.Handle();
+            IntPtr _handle = _mspApp.Application.ActiveWindow.Handle();
             if (!modal)
             {
                 _service.ShowCentered(dialogName, dialogParameters, callback, windowHandle: _handle);
@@ -83,7 +83,7 @@ namespace MibeTra.Views
                 if (_dialog is object)
                 {
                     WindowInteropHelper _helper = new WindowInteropHelper(_dialog);
-                    IntPtr _handle = (System.IntPtr)_container.Resolve<IMSPApp>().Application.ActiveWindow.Handle();
+                    IntPtr _handle = _container.Resolve<IMSPApp>().Application.ActiveWindow.Handle();
                     // Makes the dialog owned by the scheduling window so it stays in front of it.
                     _helper.Owner = _handle;
                     CyraVik.Common.Extensions.Rect _schedWindowSize = new CyraVik.Common.Extensions.Rect();
