@@ -198,9 +198,9 @@ namespace MSProjectUtilities
             // FindEx returns false when the row is not found, for example when it is hidden by a
             // filter or a collapsed outline. ShowAll reveals every row of the active project, and
             // then the search is repeated once.
-            var calledOfAction = prjApp.FindEx(uidFieldName, "Equals", uid, Type.Missing, Type.Missing, MsPjMain.PjField.pjTaskUniqueID, MsPjMain.PjComparison.pjCompareEquals); 
+            var found = prjApp.FindEx(uidFieldName, "Equals", uid, Type.Missing, Type.Missing, MsPjMain.PjField.pjTaskUniqueID, MsPjMain.PjComparison.pjCompareEquals); 
 
-            if (!calledOfAction)
+            if (!found)
             {
                 prjApp.ActiveProject.ShowAll(true);
                 prjApp.FindEx(uidFieldName, "Equals", uid, Type.Missing, Type.Missing, MsPjMain.PjField.pjTaskUniqueID, MsPjMain.PjComparison.pjCompareEquals);

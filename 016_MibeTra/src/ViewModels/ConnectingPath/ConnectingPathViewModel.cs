@@ -156,11 +156,11 @@ namespace MibeTra.ViewModels.ConnectingPath
                 {
                     // When the first task is valid, focus moves to task 2 unless task 2 already
                     // resolves, in which case the run button is highlighted.
-                    bool validUml = int.TryParse(Task2Info?.UniqueID, out int umi);
+                    bool validUid2 = int.TryParse(Task2Info?.UniqueID, out int uid2);
                     // -1 is passed for an unparsable ID so the lookup fails through the same null
                     // path.
-                    MSP.Task umlTask = TryGetTask(validUml ? umi : -1);
-                    if (umlTask == null)
+                    MSP.Task task2 = TryGetTask(validUid2 ? uid2 : -1);
+                    if (task2 == null)
                     {
                         AnimateButton2 = true;
                     }
@@ -174,9 +174,9 @@ namespace MibeTra.ViewModels.ConnectingPath
             {
                 // Task 2 is judged only after task 1 resolves; while task 1 is unresolved the
                 // prompt stays on the first button.
-                bool validUma = int.TryParse(Task1Info?.UniqueID, out int umi);
-                MSP.Task umaTask = TryGetTask(validUma ? umi : -1);
-                if (umaTask != null)
+                bool validUid1 = int.TryParse(Task1Info?.UniqueID, out int uid1);
+                MSP.Task task1 = TryGetTask(validUid1 ? uid1 : -1);
+                if (task1 != null)
                 {
                     if (!validInput)
                     {
@@ -200,8 +200,8 @@ namespace MibeTra.ViewModels.ConnectingPath
         /// </summary>
         protected override void ExecuteRunPathAnalysisCommand()
         {
-            bool validUid1 = int.TryParse(Task1Info.UniqueID, out int umi); // UID = Unique idenfier number
-            bool validUid2 = int.TryParse(Task2Info.UniqueID, out int umi2);
+            bool validUid1 = int.TryParse(Task1Info.UniqueID, out int uid1); // UID = Unique idenfier number
+            bool validUid2 = int.TryParse(Task2Info.UniqueID, out int uid2);
 
             if (!validUid1 || !validUid2)
             {
@@ -214,8 +214,8 @@ namespace MibeTra.ViewModels.ConnectingPath
             MSP.Task currentTask1, currentTask2;
             try
             {
-                currentTask1 = currentPrj.Tasks.UniqueID[umi];
-                currentTask2 = currentPrj.Tasks.UniqueID[umi2];
+                currentTask1 = currentPrj.Tasks.UniqueID[uid1];
+                currentTask2 = currentPrj.Tasks.UniqueID[uid2];
             }
             catch (System.Runtime.InteropServices.COMException)
             {
