@@ -76,15 +76,13 @@ namespace MSProjectUtilities
 					// custom field.
 					var fieldConst = prjApp.FieldNameToFieldConstant(baseName, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask);
 					string customName = prjApp.CustomFieldGetName((PjCustomField)fieldConst);
-					DisplayableMSPLocalField field = new DisplayableMSPLocalField(baseName, customName, fieldConst);
-					return field;
+					return new DisplayableMSPLocalField(baseName, customName, fieldConst);
 				}
 				else
 				{
 					// The placeholder uses the public constructor with an empty label, so no
 					// custom-label lookup runs for it.
-					DisplayableMSPLocalField field = new DisplayableMSPLocalField(baseName, string.Empty);
-					return field;
+					return new DisplayableMSPLocalField(baseName, string.Empty);
 				}
 			}
 			// An empty base name gives null, but a whitespace-only name passes this check.

@@ -106,13 +106,11 @@ namespace MSProjectUtilities
 				{
 					var fieldConst = prjApp.FieldNameToFieldConstant(baseName, Microsoft.Office.Interop.MSProject.PjFieldType.pjTask);
 					string customName = prjApp.CustomFieldGetName((PjCustomField)fieldConst);
-					MSPLocalField field = new MSPLocalField(baseName, customName, fieldConst);
-					return field;
+					return new MSPLocalField(baseName, customName, fieldConst);
 				}
 				else
 				{
-					MSPLocalField field = new MSPLocalField(baseName, string.Empty);
-					return field;
+					return new MSPLocalField(baseName, string.Empty);
 				}
 			}
 			return null;

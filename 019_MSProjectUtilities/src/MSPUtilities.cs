@@ -135,8 +135,7 @@ namespace MSProjectUtilities
 			try
 			{
 				// Any failure to create the COM object returns null instead of throwing.
-				var app = (Application)(Microsoft.VisualBasic.Interaction.CreateObject("MSProject.Application", ""));
-				return app;
+				return (Application)(Microsoft.VisualBasic.Interaction.CreateObject("MSProject.Application", ""));
 			}
 			catch (Exception)
 			{
@@ -965,8 +964,7 @@ namespace MSProjectUtilities
             // Item and Value are read through reflection on the COM DocumentProperties object. A
             // property name that does not exist makes the Item call throw.
             object item = customProp.GetType().InvokeMember("Item", System.Reflection.BindingFlags.GetProperty, null, customProp, new object[] { Prop });
-            String result = item.GetType().InvokeMember("Value", System.Reflection.BindingFlags.GetProperty, null, item, new object[] { }).ToString();
-            return result;
+            return item.GetType().InvokeMember("Value", System.Reflection.BindingFlags.GetProperty, null, item, new object[] { }).ToString();
         }
 
         public static bool IsTaskReadable(Task t)

@@ -21,8 +21,7 @@ namespace MibeTra.Views
         /// </summary>
         public static Type GetViewType(string name)
         {
-            Type viewType = Type.GetType("MibeTra.Views." + name);
-            return viewType;
+            return Type.GetType("MibeTra.Views." + name);
         }
         /// <summary>
         /// Shows dialog centered on current window

@@ -106,9 +106,7 @@ namespace FentaLin.Timeline
                     dateInterval = DateInterval.Month;
                     break;
             }
-            int numIncrements = (int)DateAndTime.DateDiff(dateInterval, _start, _finish, Microsoft.VisualBasic.FirstDayOfWeek.Sunday, Microsoft.VisualBasic.FirstWeekOfYear.Jan1);
-
-            return numIncrements;
+            return (int)DateAndTime.DateDiff(dateInterval, _start, _finish, Microsoft.VisualBasic.FirstDayOfWeek.Sunday, Microsoft.VisualBasic.FirstWeekOfYear.Jan1);
         }
         /// <summary>
         /// Quarter and year rounding use the calendar here, since the formats passed are Q_Num and
