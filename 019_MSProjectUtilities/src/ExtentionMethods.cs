@@ -445,7 +445,7 @@ namespace MSProjectUtilities
             {
                 // Keeps only the remainder below 4194304, so 4194309 gives 5 and 12 gives 12; a
                 // value already under 4194304 comes back unchanged.
-                return t.UniqueID % 4194304; // 0x400000
+                return t.UniqueID % MultiProject.MSPIntegratedProjectHelper.BASE_UID_SEED; // 0x400000
             }
 
             return 0;

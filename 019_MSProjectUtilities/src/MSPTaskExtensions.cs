@@ -96,7 +96,7 @@ namespace MSProjectUtilities
             {
                 // The result is the remainder of the unique ID after dividing by 4194304. For
                 // example, 25 gives 25 and 4194310 gives 6. A null task gives 0.
-                return t.UniqueID % 4194304; 
+                return t.UniqueID % MSPIntegratedProjectHelper.BASE_UID_SEED; 
             }
 
             return 0; 

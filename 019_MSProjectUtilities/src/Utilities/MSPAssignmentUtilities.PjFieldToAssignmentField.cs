@@ -483,11 +483,11 @@ namespace MSProjectUtilities.Utilities
                     return PjAssignmentField.pjAssignmentBaseline10Start;
                 case PjField.pjTaskBaseline10Finish:
                     return PjAssignmentField.pjAssignmentBaseline10Finish;
-                // The input here is matched by its raw numeric value, not by a named member. The
-                // switch compares values, so changing this number changes which field maps to the
-                // owner field. C# rejects duplicate case labels at compile time, so this number
-                // must not equal any other label's value.
-                case (PjField)188744850:
+                // The input here is matched by the raw-valued TaskOwnerField constant, not by a
+                // named member. The switch compares values, so changing that number changes which
+                // field maps to the owner field. C# rejects duplicate case labels at compile time,
+                // so this number must not equal any other label's value.
+                case TaskOwnerField:
                     return PjAssignmentField.pjAssignmentOwner;
                 case PjField.pjTaskResourceType:
                     return PjAssignmentField.pjAssignmentResourceType;
@@ -644,31 +644,31 @@ namespace MSProjectUtilities.Utilities
                 // Only task outline codes 1 to 10 are mapped. Higher outline code numbers reach
                 // the default case and throw.
                 case PjField.pjTaskOutlineCode1:
-                    // From here to the end of the block, the task outline code fields return raw
-                    // numeric values cast to PjAssignmentField instead of named members. Each
+                    // From here to the end of the block, the task outline code fields return the
+                    // locally declared raw-valued constants instead of named members. Each
                     // output is one greater than the previous one, matching the order of
                     // OutlineCode1 to OutlineCode10. If these values are edited, that one-to-one
                     // order must be kept, or outline codes will be read from or written to the
                     // wrong assignment field.
-                    return (PjAssignmentField)255869008;
+                    return AssignmentEnterpriseTaskOutlineCode1;
                 case PjField.pjTaskOutlineCode2:
-                    return (PjAssignmentField)255869009;
+                    return AssignmentEnterpriseTaskOutlineCode2;
                 case PjField.pjTaskOutlineCode3:
-                    return (PjAssignmentField)255869010;
+                    return AssignmentEnterpriseTaskOutlineCode3;
                 case PjField.pjTaskOutlineCode4:
-                    return (PjAssignmentField)255869011;
+                    return AssignmentEnterpriseTaskOutlineCode4;
                 case PjField.pjTaskOutlineCode5:
-                    return (PjAssignmentField)255869012;
+                    return AssignmentEnterpriseTaskOutlineCode5;
                 case PjField.pjTaskOutlineCode6:
-                    return (PjAssignmentField)255869013;
+                    return AssignmentEnterpriseTaskOutlineCode6;
                 case PjField.pjTaskOutlineCode7:
-                    return (PjAssignmentField)255869014;
+                    return AssignmentEnterpriseTaskOutlineCode7;
                 case PjField.pjTaskOutlineCode8:
-                    return (PjAssignmentField)255869015;
+                    return AssignmentEnterpriseTaskOutlineCode8;
                 case PjField.pjTaskOutlineCode9:
-                    return (PjAssignmentField)255869016;
+                    return AssignmentEnterpriseTaskOutlineCode9;
                 case PjField.pjTaskOutlineCode10:
-                    return (PjAssignmentField)255869017;
+                    return AssignmentEnterpriseTaskOutlineCode10;
             default:
                 // Any input without a case lands here. This includes valid task or resource fields
                 // with no assignment counterpart, and integers cast to PjField that match no
