@@ -408,11 +408,11 @@ Public Class ProgressBar
     Public Shared Function GetTaskProgressBarShape(TaskShp As Shape) As Shape
 
         Dim foundShape As Shape = Nothing
-        Dim prspx As Presentation = ShapeUtilities.GetShapePresentation(TaskShp)
+        Dim pres As Presentation = ShapeUtilities.GetShapePresentation(TaskShp)
         Dim slideID As Integer = ShapeUtilities.GetShapeSlideID(TaskShp)
         Dim taskID As Integer = Task.GetTaskShapeID(TaskShp)
 
-        For Each Shp As Shape In prspx.Slides.FindBySlideID(slideID).Shapes
+        For Each Shp As Shape In pres.Slides.FindBySlideID(slideID).Shapes
             ' The match is lowercase, and the first shape on the slide holding this task's bar
             ' name is returned. If none is found the result is Nothing.
             If Shp.Name.ToLower.Contains("brasatec task shape," & taskID & ",progress bar") Then
@@ -428,14 +428,14 @@ Public Class ProgressBar
     Public Shared Function GetProgressBarsTaskShape(progressBarShape As Shape) As Shape
 
         Dim foundShape As Shape = Nothing
-        Dim prspx As Presentation = ShapeUtilities.GetShapePresentation(progressBarShape)
+        Dim pres As Presentation = ShapeUtilities.GetShapePresentation(progressBarShape)
         Dim slideID As Integer = ShapeUtilities.GetShapeSlideID(progressBarShape)
         Dim taskID As Integer = Task.GetTaskShapeID(progressBarShape)
 
         REM MUST MAKE SURE THAT IF THERE ARE TASKS WITH FOLLOWER ITEMS THAT THE CORRECT TASK IS SELECTED
         REM BY CHECKING THAT THE TASK SHAPE ID OF THE TASK IS THE SAME AS THE MAIN TASK SHAPE ID
         REM BECAUSE THE BRASATEC TASK SHAPE ID PLUS PROGRESS BAR NAME CAN BE FOUND FOR MULTIPLE TASKS
-        For Each Shp As Shape In prspx.Slides.FindBySlideID(slideID).Shapes
+        For Each Shp As Shape In pres.Slides.FindBySlideID(slideID).Shapes
             ' The match has no trailing comma, so task ID 1 also matches names carrying 12 or 105.
             ' The main-shape Id comparison below is what picks the right task.
             If Shp.Name.ToLower.Contains("brasatec task shape," & taskID) Then

@@ -22,7 +22,7 @@ Partial Public Class Task
         Dim ShpStyle As ShapeStyles
         Dim tempShp As Shape
         Dim idx As Integer = 0
-        Dim hj_Shp As Shape = Nothing
+        Dim mainShp As Shape = Nothing
         Dim sameStyleTasks() As String = Nothing
         Dim sameStyleIdx As Integer = 0
         Dim departID As Integer
@@ -156,11 +156,11 @@ Partial Public Class Task
                         tmpLegendDisplayDates = GetTaskLeftDisplayDate(tempShp) & ";" & GetTaskRightDisplayDate(tempShp)
                         tmpLegendDisplayDateFormat = GetTaskDisplayDateFormat(tempShp)
 
-                        hj_Shp = GetGroupedTaskMainShape(tempShp)
+                        mainShp = GetGroupedTaskMainShape(tempShp)
 
                         ' Checks to see if the legend and task type match.
                         ' Matches on start/finish milestones by using on their alt-type
-                        Dim ttype As String = GetTaskShapePrimaryType(hj_Shp).ToLower
+                        Dim ttype As String = GetTaskShapePrimaryType(mainShp).ToLower
 
                         ' Start and finish milestone types are folded into "milestone" or
                         ' "milestone complete" so they compare equal to the legend types. Any type
@@ -173,7 +173,7 @@ Partial Public Class Task
                             End If
                         End If
 
-                        Dim alttype As String = GetTaskShapeSecondaryType(hj_Shp).ToLower
+                        Dim alttype As String = GetTaskShapeSecondaryType(mainShp).ToLower
 
                         If IsTaskTypeAStartOrFinishMilestone(alttype) Then
                             If alttype.Contains("complete") Then
@@ -189,7 +189,7 @@ Partial Public Class Task
 
                             ' The frozen state is read before restyling and written back
                             ' afterwards, but only when it was True.
-                            Dim tmpFrozenState As Boolean = GetFrozenState(hj_Shp)
+                            Dim tmpFrozenState As Boolean = GetFrozenState(mainShp)
 
                             ' Note that I'm using a "/" instead of a "-" because the autocorrect wants to change
                             ' it and can disable this function from finding it.
@@ -200,7 +200,7 @@ Partial Public Class Task
                                 If alttype = "milestone" Then
                                     tmpDefaultTaskType = ShpStyle.ShapeStyle
                                     If ShapeStyles.ShapeStyleIsMilestoneShape(tmpDefaultTaskType) = False Then
-                                        ShpStyle.ShapeStyle = GetTaskShapeStyle(hj_Shp)
+                                        ShpStyle.ShapeStyle = GetTaskShapeStyle(mainShp)
                                     Else
                                         tmpDefaultTaskType = ShpStyle.ShapeStyle
                                     End If
@@ -210,13 +210,13 @@ Partial Public Class Task
                                     ' ",Plane:<n>" added unless the plane is -1. Rebuilding drops
                                     ' any ",Display Dates:" part; that part is added back further
                                     ' down.
-                                    If GetShapePlaneNumber(hj_Shp) = -1 Then
-                                        hj_Shp.Name = "BRASATEC Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
-                                        ",Rectangle - Center," & GetTaskShapeStart(hj_Shp) & "," & GetTaskShapeFinish(hj_Shp)
+                                    If GetShapePlaneNumber(mainShp) = -1 Then
+                                        mainShp.Name = "BRASATEC Task Shape," & GetTaskShapeID(mainShp) & "," & GetTaskShapeType(mainShp) &
+                                        ",Rectangle - Center," & GetTaskShapeStart(mainShp) & "," & GetTaskShapeFinish(mainShp)
                                     Else
-                                        hj_Shp.Name = "BRASATEC Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
-                                        ",Rectangle - Center," & GetTaskShapeStart(hj_Shp) & "," & GetTaskShapeFinish(hj_Shp) &
-                                        ",Plane:" & GetShapePlaneNumber(hj_Shp)
+                                        mainShp.Name = "BRASATEC Task Shape," & GetTaskShapeID(mainShp) & "," & GetTaskShapeType(mainShp) &
+                                        ",Rectangle - Center," & GetTaskShapeStart(mainShp) & "," & GetTaskShapeFinish(mainShp) &
+                                        ",Plane:" & GetShapePlaneNumber(mainShp)
                                     End If
                                     tmpDefaultTaskType = ShpStyle.ShapeStyle
                                 End If
@@ -225,7 +225,7 @@ Partial Public Class Task
                                 If alttype = "milestone" Then
                                     tmpDefaultTaskType = ShpStyle.ShapeStyle
                                     If ShapeStyles.ShapeStyleIsMilestoneShape(tmpDefaultTaskType) = False Then
-                                        ShpStyle.ShapeStyle = GetTaskShapeStyle(hj_Shp)
+                                        ShpStyle.ShapeStyle = GetTaskShapeStyle(mainShp)
                                     End If
                                 Else
                                     tmpDefaultTaskType = ShpStyle.ShapeStyle
@@ -236,55 +236,55 @@ Partial Public Class Task
                                 'problems with the shape name for milestones.  This is why this bit
                                 'of a hack is setup here.
 
-                                If GetShapePlaneNumber(hj_Shp) = -1 Then
+                                If GetShapePlaneNumber(mainShp) = -1 Then
                                     ' Same name layout as above, but using the legend's style, or
                                     ' the shape's own style for milestone alt-types.
-                                    hj_Shp.Name = "BRASATEC Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
-                                    "," & ShpStyle.ShapeStyle & "," & GetTaskShapeStart(hj_Shp) & "," & GetTaskShapeFinish(hj_Shp)
+                                    mainShp.Name = "BRASATEC Task Shape," & GetTaskShapeID(mainShp) & "," & GetTaskShapeType(mainShp) &
+                                    "," & ShpStyle.ShapeStyle & "," & GetTaskShapeStart(mainShp) & "," & GetTaskShapeFinish(mainShp)
                                 Else
-                                    hj_Shp.Name = "BRASATEC Task Shape," & GetTaskShapeID(hj_Shp) & "," & GetTaskShapeType(hj_Shp) &
-                                    "," & ShpStyle.ShapeStyle & "," & GetTaskShapeStart(hj_Shp) & "," & GetTaskShapeFinish(hj_Shp) &
-                                    ",Plane:" & GetShapePlaneNumber(hj_Shp)
+                                    mainShp.Name = "BRASATEC Task Shape," & GetTaskShapeID(mainShp) & "," & GetTaskShapeType(mainShp) &
+                                    "," & ShpStyle.ShapeStyle & "," & GetTaskShapeStart(mainShp) & "," & GetTaskShapeFinish(mainShp) &
+                                    ",Plane:" & GetShapePlaneNumber(mainShp)
                                 End If
                             End If
 
                             'Sets the task style to that of the legend style
-                            ShpStyle.SetShapeStyles(hj_Shp)
+                            ShpStyle.SetShapeStyles(mainShp)
 
                             ' Reference shapes share their task's ID (GetTaskReferenceShapes
                             ' matches on it). Looking one up by ID would therefore return a
                             ' different shape, so reference shapes keep the current reference.
-                            If ShapeIsSSIReferenceShape(hj_Shp) = False Then
-                                hj_Shp = GetTaskShapeByID(Pres, SlideID, hj_Shp.Id)
+                            If ShapeIsSSIReferenceShape(mainShp) = False Then
+                                mainShp = GetTaskShapeByID(Pres, SlideID, mainShp.Id)
                             End If
 
                             ' If the lookup by ID finds nothing, the remaining steps for this
                             ' shape are skipped.
-                            If hj_Shp IsNot Nothing Then
+                            If mainShp IsNot Nothing Then
 
                                 If tmpFrozenState = True Then
-                                    SetFrozenState(hj_Shp, tmpFrozenState)
+                                    SetFrozenState(mainShp, tmpFrozenState)
                                 End If
 
-                                SetDisplayDatesForLegendMatching(hj_Shp,
+                                SetDisplayDatesForLegendMatching(mainShp,
                                     tmpLegendDisplayDates,
                                     tmpLegendDisplayDateFormat)
 
-                                If ShapeIsSSIReferenceShape(hj_Shp) = False _
+                                If ShapeIsSSIReferenceShape(mainShp) = False _
                                 AndAlso alttype = "milestone" Then
                                     ' Puts the legend style back for the next shape in this
                                     ' legend. Reference shapes skip this restore.
                                     ShpStyle.ShapeStyle = tmpDefaultTaskType
                                 End If
 
-                                tmpFontProp.SetTextProperties(hj_Shp)
+                                tmpFontProp.SetTextProperties(mainShp)
 
-                                Dim ts As Shape = ProgressBar.GetTaskProgressBarShape(hj_Shp)
+                                Dim ts As Shape = ProgressBar.GetTaskProgressBarShape(mainShp)
                                 If ts IsNot Nothing Then
                                     ' A progress bar is cut to fit "w/bar" shapes; on every other
                                     ' shape it is reset to a rectangle.
-                                    If hj_Shp.Name.ToLower.Contains("w/bar") Then
-                                        ProgressBar.CutProgressBarShape(hj_Shp, ts)
+                                    If mainShp.Name.ToLower.Contains("w/bar") Then
+                                        ProgressBar.CutProgressBarShape(mainShp, ts)
                                     Else
                                         ts.AutoShapeType = MsoAutoShapeType.msoShapeRectangle
                                     End If
