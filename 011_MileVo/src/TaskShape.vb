@@ -248,7 +248,7 @@ Partial Public Class Task
             If shape.Name.ToLower.Contains("brasatec task shape") Then
                 ' The array grows by one per match and stays Nothing when no shape matches.
                 ReDim Preserve TasksShapesArray(i)
-                TasksShapesArray(i) = CStr(shape.Name)
+                TasksShapesArray(i) = shape.Name
                 i = i + 1
             End If
         Next shape
@@ -274,7 +274,7 @@ Partial Public Class Task
                 ' The type comparison ignores case.
                 If GetTaskShapeSecondaryType(shape).ToLower = TaskShapeType.ToLower Then
                     ReDim Preserve TasksShapesArray(i)
-                    TasksShapesArray(i) = CStr(shape.Name)
+                    TasksShapesArray(i) = shape.Name
                     i = i + 1
                 End If
             End If
@@ -337,7 +337,7 @@ Partial Public Class Task
                     ' Keeps only shapes that are real tasks.
                     If Not TaskShapeIsNotATask(shape) Then
                         ReDim Preserve TasksShapesArray(i)
-                        TasksShapesArray(i) = CStr(shape.Name)
+                        TasksShapesArray(i) = shape.Name
                         i = i + 1
                     End If
                 End If

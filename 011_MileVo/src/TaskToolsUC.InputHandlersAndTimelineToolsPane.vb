@@ -421,8 +421,8 @@ Partial Public Class TaskToolsUC
             panelManualEntry.Visible = True
             ' Positions scale with ScalePct. At 1.25 Left is CInt(13.75) = 14 and Top is
             ' CInt(42.5) = 42, because CInt rounds halves to even.
-            panelManualEntry.Left = CInt(11 * CDbl(Globals.PresentationPro.ScalePct))
-            panelManualEntry.Top = CInt(34 * CDbl(Globals.PresentationPro.ScalePct))
+            panelManualEntry.Left = CInt(11 * Globals.PresentationPro.ScalePct)
+            panelManualEntry.Top = CInt(34 * Globals.PresentationPro.ScalePct)
             panelManualEntry.BringToFront()
 
             panelMSProjectLink.Visible = False
@@ -436,14 +436,14 @@ Partial Public Class TaskToolsUC
                 ' Panel2 height must stay balanced with the other branch: it adds 40 * ScalePct,
                 ' and this removes 40 * ScalePct except on first opening, where the measured panel
                 ' height plus 5 * ScalePct is used. At ScalePct 1.5 the step is 60.
-                basicsSplitContainer.AddPanel2Height(-(panelMSProjectLink.Height + 5 * CDbl(Globals.PresentationPro.ScalePct)))
+                basicsSplitContainer.AddPanel2Height(-(panelMSProjectLink.Height + 5 * Globals.PresentationPro.ScalePct))
             Else
-                basicsSplitContainer.AddPanel2Height(-(40 * CDbl(Globals.PresentationPro.ScalePct)))
+                basicsSplitContainer.AddPanel2Height(-(40 * Globals.PresentationPro.ScalePct))
             End If
 
             ' The extra 30 * ScalePct for milestones is removed here and added back in the link
             ' branch, based on the task type at toggle time.
-            If Trim(cboTaskType.Text.ToLower) = "milestone" Then basicsSplitContainer.AddPanel2Height(-(30 * CDbl(Globals.PresentationPro.ScalePct)))
+            If Trim(cboTaskType.Text.ToLower) = "milestone" Then basicsSplitContainer.AddPanel2Height(-(30 * Globals.PresentationPro.ScalePct))
 
             'Gantt textbox shows, gantt combobox hides
             Me.lblMSPGanttTextField.Visible = False
@@ -458,8 +458,8 @@ Partial Public Class TaskToolsUC
             ComboBoxPopulator.PopulateLegendShapeStyles(cboTaskShapeStyle, cboTaskType.Text)
 
             'Move label and combobox displaying text alignment below the manual entry panel
-            Me.lblBasicsTextAlignment.Top = CInt(Me.panelManualEntry.Top + Me.panelManualEntry.Height + 5 * CDbl(Globals.PresentationPro.ScalePct))
-            Me.cboTextAlignment.Top = CInt(Me.panelManualEntry.Top + Me.panelManualEntry.Height + 5 * CDbl(Globals.PresentationPro.ScalePct))
+            Me.lblBasicsTextAlignment.Top = CInt(Me.panelManualEntry.Top + Me.panelManualEntry.Height + 5 * Globals.PresentationPro.ScalePct)
+            Me.cboTextAlignment.Top = CInt(Me.panelManualEntry.Top + Me.panelManualEntry.Height + 5 * Globals.PresentationPro.ScalePct)
         Else
             panelManualEntry.Visible = False
             panelManualEntry.SendToBack()
@@ -467,12 +467,12 @@ Partial Public Class TaskToolsUC
             panelMSProjectLink.Visible = True
             panelMSProjectLink.BringToFront()
 
-            panelMSProjectLink.Left = CInt(11 * CDbl(Globals.PresentationPro.ScalePct))
-            panelMSProjectLink.Top = CInt(34 * CDbl(Globals.PresentationPro.ScalePct))
+            panelMSProjectLink.Left = CInt(11 * Globals.PresentationPro.ScalePct)
+            panelMSProjectLink.Top = CInt(34 * Globals.PresentationPro.ScalePct)
 
             ' These 40 and 30 amounts must match the ones removed in the manual branch.
-            basicsSplitContainer.AddPanel2Height(40 * CDbl(Globals.PresentationPro.ScalePct))
-            If Trim(Me.cboTaskType.Text.ToLower) = "milestone" Then basicsSplitContainer.AddPanel2Height(30 * CDbl(Globals.PresentationPro.ScalePct))
+            basicsSplitContainer.AddPanel2Height(40 * Globals.PresentationPro.ScalePct)
+            If Trim(Me.cboTaskType.Text.ToLower) = "milestone" Then basicsSplitContainer.AddPanel2Height(30 * Globals.PresentationPro.ScalePct)
 
             Me.lblMSPGanttTextField.Visible = True
             Me.cboMSPGanttTextField.Visible = True
@@ -595,7 +595,7 @@ Public Class TimelineToolsTaskPane
 
         ' This reads the ScalePct already held globally. The host's own SetScalePct runs only when
         ' the host loads. At ScalePct 1.5 the width is 480.
-        Pane.Width = CInt(320 * CDbl(Globals.PresentationPro.ScalePct))
+        Pane.Width = CInt(320 * Globals.PresentationPro.ScalePct)
     End Sub
     Private Sub TimelineToolsTaskPane_VisibleChanged(sender As Object, e As EventArgs) Handles Pane.VisibleChanged
 

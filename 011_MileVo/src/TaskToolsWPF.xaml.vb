@@ -100,11 +100,11 @@ Public Class TaskToolsWPF
 
         cboGanttLineStyle.Text = sets.GanttLineStyle
         cpGanttLineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(sets.GanttLineColorARGB)
-        numGanttLineWeight.Value = CDbl(sets.GanttLineWidth)
+        numGanttLineWeight.Value = sets.GanttLineWidth
         chkAddAddtionalGanttText.IsChecked = False
         cboAdditionGanttTextMSPField.Text = "Duration"
-        numTopMargin.Value = CDbl(sets.TopMargin)
-        numShapeHeight.Value = CDbl(sets.TaskHeight)
+        numTopMargin.Value = sets.TopMargin
+        numShapeHeight.Value = sets.TaskHeight
         chkStartDateLeft.IsChecked = sets.DisplayStartLeft
         chkStartDateRight.IsChecked = sets.DisplayStartRight
         chkFinishDateLeft.IsChecked = sets.DisplayFinishLeft
@@ -221,7 +221,7 @@ Public Class TaskToolsWPF
                 radNotOutline.IsChecked = True
             End If
             cpOutlineColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(legendDefaults.OutlineColorARGB)
-            numOutlineWeight.Value = CDbl(legendDefaults.OutlineWidth)
+            numOutlineWeight.Value = legendDefaults.OutlineWidth
             chkAddBevel.IsChecked = legendDefaults.TopBevel
             chkAddShadow.IsChecked = legendDefaults.shadow
             cpFontColor.CurrentColor = ColorUtilities.ARGBtoSSIColor(legendDefaults.FontColorARGB)
@@ -290,7 +290,7 @@ Public Class TaskToolsWPF
             If shpStyles.HasOutline = True Then
                 radIncludeOutline.IsChecked = True
                 cpOutlineColor.CurrentColor = ColorUtilities.RGBtoSSIColor(shpStyles.OutlineColorRGB)
-                numOutlineWeight.Value = CDbl(shpStyles.ShapeOutlineWeight)
+                numOutlineWeight.Value = shpStyles.ShapeOutlineWeight
             Else
                 radNotOutline.IsChecked = True
             End If
@@ -461,7 +461,7 @@ Public Class TaskToolsWPF
                 radNotOutline.IsChecked = True
             End If
             cpOutlineColor.CurrentColor = ColorUtilities.RGBtoSSIColor(.OutlineColorRGB)
-            numOutlineWeight.Value = CDbl(.ShapeOutlineWeight)
+            numOutlineWeight.Value = .ShapeOutlineWeight
             chkAddBevel.IsChecked = .TopBevel
             chkAddShadow.IsChecked = .Shadow
             cpFontColor.CurrentColor = ColorUtilities.RGBtoSSIColor(.FontColorRGB)
