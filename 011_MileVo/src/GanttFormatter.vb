@@ -147,8 +147,7 @@ Public Class GanttFormatter
     End Sub
     Public Shared Function GetDefaultGanttFormatter() As GanttFormatter
         ' The default spacing is the task top margin times 72, halved. For example, 0.25 gives 9.
-        Dim TheGanttFormatter As New GanttFormatter(Globals.PresentationPro.Defaults.TaskDefaults.TopMargin * 72 / 2, Globals.PresentationPro.Defaults.TaskDefaults.GanttLineStyle, Globals.PresentationPro.Defaults.TaskDefaults.GanttLineWidth, Globals.PresentationPro.Defaults.TaskDefaults.GanttLineColorARGB, "")
-        Return TheGanttFormatter
+        Return New GanttFormatter(Globals.PresentationPro.Defaults.TaskDefaults.TopMargin * 72 / 2, Globals.PresentationPro.Defaults.TaskDefaults.GanttLineStyle, Globals.PresentationPro.Defaults.TaskDefaults.GanttLineWidth, Globals.PresentationPro.Defaults.TaskDefaults.GanttLineColorARGB, "")
     End Function
     Public Shared Function GetGanttLineLeft(existingTimeline As Timeline) As Double
         ' A left margin of at most 72 points (one inch) starts the line at the slide edge. A wider

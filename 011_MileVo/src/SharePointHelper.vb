@@ -53,8 +53,7 @@ Friend Module SharePointHelper
         ' case-sensitive.
         Dim relativePath As String = sharePointUri.AbsolutePath.Replace("/personal/", "").Replace("/documents/", "").Replace("/", "\")
         ' Combine the base local path with the relative path
-        Dim localPath As String = IO.Path.Combine(baseLocalPath, relativePath)
-        Return localPath
+        Return IO.Path.Combine(baseLocalPath, relativePath)
     End Function
 
     ''' <summary>
