@@ -195,10 +195,10 @@ namespace CyraVik.WPF.Extended
 
         private static object CoerceHeadersCollection(DependencyObject sender, object baseValue)
         {
-            var sslLus = sender as SSIDataGrid;
+            var dataGrid = sender as SSIDataGrid;
             // HeadersCollection keeps its value only while IsMapping is true. In every other case
             // it is coerced to null.
-            if (sslLus != null && sslLus.IsMapping)
+            if (dataGrid != null && dataGrid.IsMapping)
             {
                 return baseValue;
             }
@@ -602,10 +602,10 @@ namespace CyraVik.WPF.Extended
         {
             if (ItemsSource != null)
             {
-                var luType = GetListType(ItemsSource);
-                if (luType != null && !TypeHelper.IsSystemType(luType))
+                var itemType = GetListType(ItemsSource);
+                if (itemType != null && !TypeHelper.IsSystemType(itemType))
                 {
-                    ViewModelProperties = luType.GetProperties().ToList();
+                    ViewModelProperties = itemType.GetProperties().ToList();
                 }
             }
         }
@@ -1070,10 +1070,10 @@ namespace CyraVik.WPF.Extended
             if (ItemsSource == null)
                 throw new NullReferenceException("When IsHierarchical is true, you must specify an item source so we can create the name column.");
 
-            var itemSourceLu = ItemsSource.GetType();
-            if (itemSourceLu.IsGenericType && itemSourceLu.GetGenericTypeDefinition().IsAssignableFrom(typeof(ObservableCollection<>)))
+            var itemsSourceType = ItemsSource.GetType();
+            if (itemsSourceType.IsGenericType && itemsSourceType.GetGenericTypeDefinition().IsAssignableFrom(typeof(ObservableCollection<>)))
             {
-                descriptionAttribute = (itemSourceLu.GenericTypeArguments[0]
+                descriptionAttribute = (itemsSourceType.GenericTypeArguments[0]
                                     .GetProperties())?.FirstOrDefault(x => x.Name.Equals(nameof(ISSIHierarchicalItem.Name)));
 
                 if (descriptionAttribute != null)
@@ -1353,12 +1353,12 @@ namespace CyraVik.WPF.Extended
             // blank. The same key is used to store and look up entries in Filters.
             var currentColHeader = string.IsNullOrWhiteSpace(parameter.Column.SortMemberPath.ToString()) ? parameter.Column.Header.ToString() : parameter.Column.SortMemberPath.ToString();
             PropertyInfo boundProperty = null;
-            var itemSourceLu = ItemsSource.GetType();
+            var itemsSourceType = ItemsSource.GetType();
             Type objType = null;
-            if (itemSourceLu.IsGenericType && (itemSourceLu.GetGenericTypeDefinition().IsAssignableFrom(typeof(ObservableCollection<>))
-                            || itemSourceLu.BaseType.GetGenericTypeDefinition().IsAssignableFrom(typeof(ObservableCollection<>))))
+            if (itemsSourceType.IsGenericType && (itemsSourceType.GetGenericTypeDefinition().IsAssignableFrom(typeof(ObservableCollection<>))
+                            || itemsSourceType.BaseType.GetGenericTypeDefinition().IsAssignableFrom(typeof(ObservableCollection<>))))
             {
-                objType = itemSourceLu.GenericTypeArguments[0];
+                objType = itemsSourceType.GenericTypeArguments[0];
                 // The property is matched using Reflection.GetName, not the raw property name, so
                 // the column key has to equal that name.
                 boundProperty = (objType.GetProperties())?.FirstOrDefault(x => Reflection.GetName(x).Equals(currentColHeader));
@@ -1623,11 +1623,11 @@ namespace CyraVik.WPF.Extended
 
         private string getSortPropertyName(DataGridColumn col)
         {
-            var itemSourceLu = ItemsSource.GetType();
+            var itemsSourceType = ItemsSource.GetType();
             PropertyInfo[] propertyInfo =  null;
-            if (itemSourceLu.IsGenericType && itemSourceLu.GetGenericTypeDefinition().IsAssignableFrom(typeof(ObservableCollection<>)))
+            if (itemsSourceType.IsGenericType && itemsSourceType.GetGenericTypeDefinition().IsAssignableFrom(typeof(ObservableCollection<>)))
             {
-                propertyInfo = itemSourceLu.GenericTypeArguments[0].GetProperties();
+                propertyInfo = itemsSourceType.GenericTypeArguments[0].GetProperties();
             }
 
             if (propertyInfo == null)
