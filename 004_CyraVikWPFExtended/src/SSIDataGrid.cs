@@ -1064,7 +1064,7 @@ namespace CyraVik.WPF.Extended
             col.SortMemberPath = col1Header;
             col.CanUserSort = true;
 
-            PropertyInfo descriptionAttribute = null;
+            PropertyInfo nameProperty = null;
             // The name column needs a data source, so that the header can be taken from a
             // Description attribute on the item type's Name property.
             if (ItemsSource == null)
@@ -1073,13 +1073,13 @@ namespace CyraVik.WPF.Extended
             var itemsSourceType = ItemsSource.GetType();
             if (itemsSourceType.IsGenericType && itemsSourceType.GetGenericTypeDefinition().IsAssignableFrom(typeof(ObservableCollection<>)))
             {
-                descriptionAttribute = (itemsSourceType.GenericTypeArguments[0]
+                nameProperty = (itemsSourceType.GenericTypeArguments[0]
                                     .GetProperties())?.FirstOrDefault(x => x.Name.Equals(nameof(ISSIHierarchicalItem.Name)));
 
-                if (descriptionAttribute != null)
+                if (nameProperty != null)
                 {
 
-                    var desc = descriptionAttribute.GetCustomAttribute<DescriptionAttribute>();
+                    var desc = nameProperty.GetCustomAttribute<DescriptionAttribute>();
                     if (desc != null)
                     {
                         col1Header = desc.Description;

@@ -123,10 +123,10 @@ namespace CyraVik.WPF.Extended.LanviZoOffice {
             byte shadedR = ((byte)((sourceColor.Value.Color.R * shade)));
             byte shadedG = ((byte)((sourceColor.Value.Color.G * shade)));
             byte shadedB = ((byte)((sourceColor.Value.Color.B * shade)));
-            SolidColorBrush tintedColor = new SolidColorBrush(Color.FromRgb(shadedR, shadedG, shadedB));
+            SolidColorBrush shadedColor = new SolidColorBrush(Color.FromRgb(shadedR, shadedG, shadedB));
             return new BRASATECColor {
-                Value = tintedColor,
-                Name = tintedColor.ToString()};
+                Value = shadedColor,
+                Name = shadedColor.ToString()};
         }
     }
     
