@@ -73,8 +73,7 @@ namespace CyraVik.WPF.Extended
         {
             // The argument is ignored; header and content of the given TabItem are not carried
             // over.
-            BRASATECTabItem newItem = new ();
-            return newItem;
+            return new BRASATECTabItem();
         }
 
         /// <summary>

@@ -164,8 +164,7 @@ namespace CyraVik.WPF.Extended {
                     if (key != null) {
                         object value = key.GetValue(valueNameToCheck);
                         if (value != null) {
-                            bool result = bool.Parse(value.ToString());
-                            return result;
+                            return bool.Parse(value.ToString());
                         }
                     }
                 }
