@@ -13,8 +13,6 @@ namespace CyraVik.Common.Updates
         public static VSTOInstallerWindowType GetVSTOInstallerWindowType(System.IntPtr handle)
         {
             AutomationElement element = AutomationElement.FromHandle(handle);
-            AutomationElement node = TreeWalker.ControlViewWalker.GetFirstChild(element);
-
             bool IsSuccessful = false;
 
             Stopwatch sw = new Stopwatch();
@@ -27,7 +25,7 @@ namespace CyraVik.Common.Updates
 
             while (waitAtMostFor > sw.Elapsed.TotalSeconds)
             {
-                node = TreeWalker.ControlViewWalker.GetFirstChild(element);
+                AutomationElement node = TreeWalker.ControlViewWalker.GetFirstChild(element);
                 GetNextAutomationElement(node, ref IsSuccessful);
 
                 if (IsSuccessful)
