@@ -121,9 +121,9 @@ namespace ElvaZa.IPMDAR
             GregorianCalendar gc = new GregorianCalendar();
 
             exceptionMonth = GetFirstExceptionMonth(e, start, gc);
-            // A first month earlier than start's month can only come from a December start rolling
-            // into January. Larger periods that cross a year end are not caught by this check.
-            if (start.Month == 12 && exceptionMonth == 1)
+            // A first month earlier than start's month means the first occurrence rolled into the
+            // next year.
+            if (exceptionMonth < start.Month)
             {
                 exceptionYear = start.Year + 1;
             }
@@ -270,7 +270,8 @@ namespace ElvaZa.IPMDAR
             for (int i = 0; i < e.Occurrences; i++)
             {
                 // Steps one year at a time. Period is not used here.
-                DateTime exceptionDate = new DateTime(nextYear + i, (int)e.Month, e.MonthDay);
+                // A day past the month's end, such as February 29, uses the month's last day.
+                DateTime exceptionDate = new DateTime(nextYear + i, (int)e.Month, Math.Min(e.MonthDay, DateTime.DaysInMonth(nextYear + i, (int)e.Month)));
                 returnList.Add(CreateCalendarExceptionObj(e, exceptionDate));
             }
 
@@ -299,9 +300,9 @@ namespace ElvaZa.IPMDAR
             {
                 // Moves back to the first day of the week as set in Project. StartWeekOn counts
                 // from 1 for Sunday while DayOfWeek counts from 0, hence the minus one. If the
-                // week starts Monday and start is a Sunday, the offset is +1, so weekHasBegun
-                // falls after start; the day >= start check below only drops days before start.
-                weekHasBegun = start.AddDays(((int)msp.StartWeekOn - 1) - (int)start.DayOfWeek);
+                // week starts Monday and start is a Sunday, this moves back six days to the Monday
+                // before start; the day >= start check below only drops days before start.
+                weekHasBegun = start.AddDays(-(((int)start.DayOfWeek - ((int)msp.StartWeekOn - 1) + 7) % 7));
             }
             int totalOccurrencesReturned = 0;
             int period = 0;
@@ -371,12 +372,12 @@ namespace ElvaZa.IPMDAR
             else if (eStart.Month == (int)e.Month)
             {
                 int weekOfMonth = GetWeekOfMonthDateIsIn(gc, eStart);
-                // MonthPosition is compared as 0-based (pjFirst + 1 == week 1), so a position
-                // later than start's week row means the occurrence is still ahead this year.
+                // MonthPosition is compared as 0-based (pjFirst + 1 == week 1). Calendar rows do
+                // not match occurrence positions, so each branch lets the day check decide.
                 if (weekOfMonth < (int)e.MonthPosition + 1)
                 {
                     // When start is in the last calendar row of the month, a pjLast rule may still
-                    // fall in this month, so only the weekday decides. The numeric position is not
+                    // fall in this month, so the day check decides. The numeric position is not
                     // enough here.
                     if (GetNumberOfWeeksInMonth(gc, eStart.Year, eStart.Month) == weekOfMonth && e.MonthPosition == PjExceptionPosition.pjLast)
                     {
@@ -384,7 +385,7 @@ namespace ElvaZa.IPMDAR
                     }
                     else
                     {
-                        result = eStart.Year;
+                        result = GetFirstExceptionYearByLookingAtWeekday(e, eStart);
                     }
                 }
                 else if (weekOfMonth == (int)e.MonthPosition + 1)
@@ -393,7 +394,7 @@ namespace ElvaZa.IPMDAR
                 }
                 else
                 {
-                    result = eStart.Year + 1;
+                    result = GetFirstExceptionYearByLookingAtWeekday(e, eStart);
                 }
             }
             else
@@ -406,10 +407,9 @@ namespace ElvaZa.IPMDAR
         private int GetFirstExceptionYearByLookingAtWeekday(Exception e, DateTime eStart)
         {
             int result;
-            System.DayOfWeek dOW = PjExceptionItemToDayOfWeek(e.MonthItem);
-            // Start is in the same week row as the target position. A target weekday on or after
-            // start's weekday is still to come this year; an earlier one has already passed.
-            if (eStart.DayOfWeek <= dOW)
+            // The target date in start's month is still to come this year when it falls on or
+            // after start; an earlier one has already passed.
+            if (FindDay(eStart.Year, eStart.Month, e.MonthItem, e.MonthPosition) >= eStart.Day)
             {
                 result = eStart.Year;
             }
@@ -432,7 +432,7 @@ namespace ElvaZa.IPMDAR
                 }
                 else
                 {
-                    result = eStart.Month;
+                    result = GetFirstExceptionMonthByLookingAtWeekday(e, eStart);
                 }
             }
             else if (weekOfMonth == (int)e.MonthPosition + 1)
@@ -445,16 +445,16 @@ namespace ElvaZa.IPMDAR
                 int daysOfWeek = CountDaysOfWeekInMonth(eStart.Year, eStart.Month, dow);
                 // Start's row is past the position, but when the position equals the number of
                 // times that weekday occurs in the month, it may be the last occurrence and still
-                // ahead. The weekday then decides.
+                // ahead. The day check then decides.
                 if ((int)e.MonthPosition + 1 == daysOfWeek)
                 {
                     result = GetFirstExceptionMonthByLookingAtWeekday(e, eStart);
                 }
                 else
                 {
-                    // Otherwise the first occurrence moves on by one period. Only the month number
-                    // is kept, and line 119 adds a year only in the December to January case.
-                    result = eStart.AddMonths(e.Period).Month;
+                    // Otherwise the day check decides as well, since calendar rows do not match
+                    // occurrence positions.
+                    result = GetFirstExceptionMonthByLookingAtWeekday(e, eStart);
                 }
             }
             return result;
@@ -478,8 +478,7 @@ namespace ElvaZa.IPMDAR
         private int GetFirstExceptionMonthByLookingAtWeekday(Exception e, DateTime eStart)
         {
             int result;
-            System.DayOfWeek dow = PjExceptionItemToDayOfWeek(e.MonthItem);
-            if (eStart.DayOfWeek <= dow)
+            if (FindDay(eStart.Year, eStart.Month, e.MonthItem, e.MonthPosition) >= eStart.Day)
             {
                 result = eStart.Month;
             }
