@@ -72,10 +72,10 @@ namespace TalteRo.ScheduleHealth.General
             switch (at)
             {
 
-                // This branch casts the AuditType value itself to InspectionObjectType, since t
-                // still points at the "AuditType" token here.
+                // This branch reads the stored "InspectionObject" token before creating the audit.
                 case AuditType.UserDefined:
                     //User-Defined audits are the only time we don't automatically create criteria in the factory
+                    t = properties.FirstOrDefault(x => x.Path.Equals("InspectionObject"));
                     result = ScheduleHealthFactory.CreateUserDefinedAudit((InspectionObjectType)t.Value<int>(), new List<SSIAuditCriteria>());
                     break;
                 case AuditType.BRASATECBuiltIn:
