@@ -108,12 +108,13 @@ namespace MibeTra.ViewModels
         }
 
         /// <summary>
-        /// SelectedDateField must be set here, or this throws. It can be null if the saved field
-        /// constant is not in the list.
+        /// SelectedDateField can be null if the saved field constant is not in the list; the saved
+        /// field is then kept as it is.
         /// </summary>
         private void ExecuteOkCommand()
         {
-            _settings.InitialDateField = SelectedDateField.FieldConstant;
+            if (SelectedDateField != null)
+                _settings.InitialDateField = SelectedDateField.FieldConstant;
             _settings.EnableFreeFormDateEntry = EnableFreeFormDateEntry;
 
             // A null result is passed on both OK and Cancel, so the caller cannot tell them apart
