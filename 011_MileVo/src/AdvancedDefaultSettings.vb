@@ -20,7 +20,9 @@ Public Class AdvancedDefaultSettings
     Private Sub SetupDefaultRegistryKeys()
         ' Defaults are written only when the subkey is missing, so values the user already saved
         ' are kept.
-        If My.Computer.Registry.CurrentUser.OpenSubKey(RegistryPath) Is Nothing Then
+        Dim existingKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey(RegistryPath)
+        If existingKey IsNot Nothing Then existingKey.Close()
+        If existingKey Is Nothing Then
             SetupDefaultRegistryKey("AutoShrink", True)
 
         End If
