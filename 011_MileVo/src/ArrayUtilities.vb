@@ -238,6 +238,7 @@ Public Class ArrayUtilities
                         temp = TaskShapes(j)
                         TaskShapes(j) = TaskShapes(i)
                         TaskShapes(i) = temp
+                        dtFinish = Task.GetTaskShapeFinish(TaskShapes(i))
                     End If
                 Next
             Next
