@@ -1389,7 +1389,7 @@ Public Class ComboBoxPopulator
         With box
             .Items.Clear()
             Select Case LegendType.ToLower
-                Case "task", "task complete", "summary"
+                Case "task", "task complete", "summary", "summary complete"
                     .Items.Add("Rectangle")
                     .Items.Add("Rounded Rectangle")
                     .Items.Add("Circles W/Bar")
