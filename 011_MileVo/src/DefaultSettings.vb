@@ -18,6 +18,7 @@ Public MustInherit Class DefaultSettings
         If rootKey Is Nothing Then
             rootKey = My.Computer.Registry.CurrentUser.CreateSubKey(RegistryPath)
         End If
+        If rootKey IsNot Nothing Then rootKey.Close()
 
         If GetRegistryKeyValue(KeyName, "Does not exist") = "Does not exist" Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\" & RegistryPath, KeyName, Setting)
@@ -35,6 +36,7 @@ Public MustInherit Class DefaultSettings
         If rootKey Is Nothing Then
             rootKey = My.Computer.Registry.CurrentUser.CreateSubKey(RegistryPath)
         End If
+        If rootKey IsNot Nothing Then rootKey.Close()
 
         If GetRegistryKeyValue(KeyName, "Does not exist") = "Does not exist" Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\" & RegistryPath, KeyName, Setting)
@@ -48,6 +50,7 @@ Public MustInherit Class DefaultSettings
         If rootKey Is Nothing Then
             rootKey = My.Computer.Registry.CurrentUser.CreateSubKey(RegistryPath)
         End If
+        If rootKey IsNot Nothing Then rootKey.Close()
 
         If GetRegistryKeyValue(KeyName, "Does not exist") = "Does not exist" Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\" & RegistryPath, KeyName, Setting)
@@ -61,6 +64,7 @@ Public MustInherit Class DefaultSettings
         If rootKey Is Nothing Then
             rootKey = My.Computer.Registry.CurrentUser.CreateSubKey(RegistryPath)
         End If
+        If rootKey IsNot Nothing Then rootKey.Close()
 
         If GetRegistryKeyValue(KeyName, "Does not exist") = "Does not exist" Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\" & RegistryPath, KeyName, Setting)
