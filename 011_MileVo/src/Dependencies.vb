@@ -99,10 +99,14 @@ Public Class Dependencies
 
     Private Shared Function GetBeginConnectionSite(dependencyType As String, connectorType As MsoConnectorType, fromShape As OPT.Shape, toShape As OPT.Shape) As Integer
         If ShapeUtilities.ShapeIsGroupedShape(fromShape) = True Then
-            ' Here a bar group always resolves to member 3, whatever the dependency type.
+            ' This is the same member choice CreateDependencyLink makes for the begin.
             If fromShape.Name.ToLower.Contains("w/bar") Then
-                'use the bar graphic from the group, i.e., third shape
-                fromShape = fromShape.GroupItems(3)
+                'use the bar graphic from the group, i.e., second shape on start to start and start to finish, third shape otherwise
+                If dependencyType.ToLower = "start-to-start" Or dependencyType.ToLower = "start-to-finish" Then
+                    fromShape = fromShape.GroupItems(2)
+                Else
+                    fromShape = fromShape.GroupItems(3)
+                End If
             Else
                 'use the main task shape from the group, i.e., first shape
                 fromShape = fromShape.GroupItems(1)
@@ -487,9 +491,13 @@ Public Class Dependencies
             If ShapeUtilities.ShapeIsGroupedShape(FromShape) = True Then
                 'adjust the from the shape if grouped
                 If FromShape.Name.ToLower.Contains("w/bar") Then
-                    ' In this path a bar group always gives member 3 at the begin and member 2 at
-                    ' the end. The helpers then receive the members rather than the groups.
-                    FromShape = FromShape.GroupItems(3)
+                    ' A bar group gives the same members as at creation. The helpers then
+                    ' receive the members rather than the groups.
+                    If GetDependencyLinkType(linkShape).ToLower = "start-to-start" Or GetDependencyLinkType(linkShape).ToLower = "start-to-finish" Then
+                        FromShape = FromShape.GroupItems(2)
+                    Else
+                        FromShape = FromShape.GroupItems(3)
+                    End If
                 Else
                     FromShape = FromShape.GroupItems(1)
                 End If
@@ -497,7 +505,11 @@ Public Class Dependencies
 
             If ShapeUtilities.ShapeIsGroupedShape(ToShape) = True Then
                 If ToShape.Name.ToLower.Contains("w/bar") Then
-                    ToShape = ToShape.GroupItems(2)
+                    If GetDependencyLinkType(linkShape).ToLower = "finish-to-finish" Or GetDependencyLinkType(linkShape).ToLower = "start-to-finish" Then
+                        ToShape = ToShape.GroupItems(3)
+                    Else
+                        ToShape = ToShape.GroupItems(2)
+                    End If
                 Else
                     ToShape = ToShape.GroupItems(1)
                 End If
