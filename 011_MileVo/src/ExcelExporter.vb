@@ -10,7 +10,7 @@ Public Class ExcelExporter
     Public Shared Sub ExportTaskShapesToExcel(ByVal Pres As Microsoft.Office.Interop.PowerPoint.Presentation, ByVal SlideID As Integer)
 
         'Get rid of any non-complying task shapes on this slide
-        Task.CleanTaskShapes(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID)
+        Task.CleanTaskShapes(Pres, SlideID)
 
         'Create a reference to a new Excel Application and create books/sheets like usual
         Dim oExcel As Excel.Application = ExcelUtilities.ExcelHelper.GetExcelApplicationObject()
@@ -109,10 +109,10 @@ Public Class ExcelExporter
 
         'Also, add panes so the top row holding column identifiers does not scroll off the page and also 
         'so you can't mess with the actual top row (and break everything again!)
+        oExcel.ActiveWindow.Split = False
         oExcel.ActiveWindow.SplitRow = 1
         ' With SplitRow = 1, freezing keeps the header row in place while the data rows scroll.
         oExcel.ActiveWindow.FreezePanes = True
-        oExcel.ActiveWindow.Split = False
 
     End Sub
 
