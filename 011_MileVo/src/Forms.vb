@@ -10,7 +10,6 @@ Public Class Forms
     Public AdvancedImportForm As New frmAdvancedMSPImport
     Public DependencyLinksForm As New frmDependencyLinks
     Public Sub New()
-        Me.ProgressBarForm.Dispose()
 
     End Sub
     ''' <summary>
