@@ -99,6 +99,7 @@ Public Class GanttFormatter
         Dim TaskArray As PowerPoint.Shape() = Task.GetTaskShapeArray(Pres, SlideID)
         Dim LowestTaskShape As PowerPoint.Shape = Task.GetOverallLowestTaskShape(Pres, SlideID)
         TaskArray = ArrayUtilities.SortShapeArrayTopToBottom(TaskArray)
+        If TaskArray IsNot Nothing Then
         For i As Integer = 0 To UBound(TaskArray)
             If TaskArray(i).Name.ToLower.Contains("brasatec task shape") AndAlso Task.TaskShapesThatArentTasks.Contains(Task.GetTaskShapePrimaryType(TaskArray(i)), StringComparer.CurrentCultureIgnoreCase) = False AndAlso Task.TaskIsFormattedGantt(TaskArray(i)) = False Then
                 If Task.GetTaskShapeID(TaskArray(i)) <> Task.GetTaskShapeID(LowestTaskShape) Then
@@ -107,6 +108,7 @@ Public Class GanttFormatter
                 GF.SetGanttShape(TaskArray(i))
             End If
         Next
+        End If
     End Sub
 
 
