@@ -18,6 +18,7 @@ Public Class Legend
                 LegendShapeStyles = Globals.PresentationPro.Defaults(legendType).CreateLegendShapeStyleObj(legendShape)
             Catch ex As Exception
                 Globals.PresentationPro.Defaults.AddNewLegendDefaults(legendType)
+                LegendShapeStyles = Globals.PresentationPro.Defaults(legendType).CreateLegendShapeStyleObj(legendShape)
             End Try
         End If
         Select Case legendShape.ToLower
@@ -70,12 +71,13 @@ Public Class Legend
                 CreateLegendShape(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID, legendType, oLegendShape.Left, oLegendShape.Top, oLegendShape.Height, oLegendShape.Width, LegendShapeStyles)
             Else
                 'Grouped shape, recreate the legendshape instead of replacing with the group.
-                CreateLegendShape(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID, legendType, oLegendShape.Left, oLegendShape.Top, oLegendShape.Height, ShapeUtilities.GetMainShape(oLegendShape).Width, LegendShapeStyles)
+                If CreateLegendShape(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID, legendType, oLegendShape.Left, oLegendShape.Top, oLegendShape.Height, ShapeUtilities.GetMainShape(oLegendShape).Width, LegendShapeStyles) IsNot Nothing Then
 
-                ' Arrow under textbox so reposition
-                oLegendShape = ReturnLegendShape(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID, legendType)
-                ' The recreated shape is shifted right by half its height.
-                oLegendShape.Left = oLegendShape.Left + oLegendShape.Height / 2
+                    ' Arrow under textbox so reposition
+                    oLegendShape = ReturnLegendShape(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID, legendType)
+                    ' The recreated shape is shifted right by half its height.
+                    oLegendShape.Left = oLegendShape.Left + oLegendShape.Height / 2
+                End If
             End If
         Else
             If setDefaults Then CreateNewLegendType(legendType)
@@ -124,7 +126,7 @@ Public Class Legend
         Dim aShape As Microsoft.Office.Interop.PowerPoint.Shape = Nothing
         If shp IsNot Nothing Then
             'Need to delete this shape then and add a new one
-            If MsgBox("A legend for " & legendType & " already exists on this slide. Would you like to overwrite it?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.Critical, "BRASATEC Presentation Professional") = MsgBoxResult.Yes Then
+            If MsgBox("A legend for " & legendType & " already exists on this slide. Would you like to overwrite it?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "BRASATEC Presentation Professional") = MsgBoxResult.Yes Then
                 ' Only the old left position is kept. Top, width and height come from the
                 ' arguments.
                 left = shp.Left
