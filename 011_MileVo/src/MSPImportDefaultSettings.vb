@@ -259,10 +259,10 @@ Public Class MSPImportDefaultSettings : Inherits DefaultSettings
         SetupDefaultRegistryKey("MilestoneDisplayText", "Name")
         SetupDefaultRegistryKey("ProgressBarPctCompleteField", "% Complete")
         SetupDefaultRegistryKey("AddLegends", True)
-        SetupDefaultRegistryKey("AddTaskAndMSCompleteLegends", False)
-        SetupDefaultRegistryKey("BLRefTaskText", "BL")
-        SetupDefaultRegistryKey("OtherRefTaskStartField", "Start1")
-        SetupDefaultRegistryKey("OtherRefTaskFinishField", "Finish1")
+        SetupDefaultRegistryKey("AddTaskAndMilestoneCompleteLegends", False)
+        SetupDefaultRegistryKey("BaselineRefTaskText", "BL")
+        SetupDefaultRegistryKey("RefTaskStartField", "Start1")
+        SetupDefaultRegistryKey("RefTaskFinishField", "Finish1")
         SetupDefaultRegistryKey("OtherRefTaskText", "Ref")
         SetupDefaultRegistryKey("BaselineRefMSText", "BL")
         SetupDefaultRegistryKey("DeadlineRefMSText", "DL")
@@ -272,7 +272,7 @@ Public Class MSPImportDefaultSettings : Inherits DefaultSettings
         SetupDefaultRegistryKey("AddOtherRefTasks", False)
         SetupDefaultRegistryKey("AddBaselineRefMSs", False)
         SetupDefaultRegistryKey("AddDeadlineRefMSs", False)
-        SetupDefaultRegistryKey("AddOtherRefMSs", False)
+        SetupDefaultRegistryKey("AddOtherRefMilestones", False)
 
     End Sub
 End Class
