@@ -543,13 +543,14 @@ Public Class MSPImporter
         If _groupAllIntoOneShape = True Then
             Call CreateOneGroupedShape()
         Else
+            _shapeNames = Nothing
             If _matchField.ToLower = "unique id" Or _matchField.ToLower = "category + unique id" Then
                 CreateMSPTaskShapesByID()
             Else
                 CreateMSPTaskShapesByField()
             End If
             If _shapeNames Is Nothing = False AndAlso _samePlane = True Then
-                ' Only the shapes collected during this import are placed on one plane.
+                ' Only the shapes collected for this page are placed on one plane.
                 Dim samePlaneObject As New TaskShapePlane(_pres.Slides.FindBySlideID(_slideID).Shapes.Range(_shapeNames))
                 samePlaneObject.CreatePlane()
             End If
@@ -927,7 +928,7 @@ Public Class MSPImporter
         Dim tempUIDArray() As Integer = Nothing
         progBar.ShowProgressBarForm("Processing...")
 
-        ' Any failure silently ends the remaining groups; the progress form is still closed below.
+        ' Any failure ends the remaining groups and is reported; the progress form is still closed below.
         Try
             For i = 0 To UBound(fieldArr)
                 ' After these calls, tempUIDArray serves as this group's UID list for the
@@ -978,7 +979,7 @@ Public Class MSPImporter
             Next
 
         Catch ex As Exception
-
+            MsgBox("An error occurred while creating the task shapes: " & ex.Message, MsgBoxStyle.Exclamation, "Presentation Professional")
         End Try
         progBar.CloseProgressBarForm()
     End Sub
@@ -1008,7 +1009,7 @@ Public Class MSPImporter
     End Sub
 
     ''' <summary>
-    ''' Any error ends the method silently, keeping whatever shapes were already made.
+    ''' Any error ends the method with a message, keeping whatever shapes were already made.
     ''' </summary>
     Private Sub CreateOneGroupedShape()
         Try
@@ -1050,6 +1051,7 @@ Public Class MSPImporter
                 Call ConvertMultiUIDShapeToMilestones(tskShp)
             End If
         Catch ex As Exception
+            MsgBox("An error occurred while creating the grouped shape: " & ex.Message, MsgBoxStyle.Exclamation, "Presentation Professional")
         End Try
     End Sub
 
