@@ -249,7 +249,7 @@ Public Class MSPUtilities
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function GetSelectedTasksMaxFinish(ByVal PrjApp As NetOffice.MSProjectApi.Application, ByVal FieldName As String, ByVal FieldIdentifier As String, _
-                                                     ByVal UIDArray() As Integer, Optional ByVal FinishField As String = "Finish") As Date
+                                                     ByRef UIDArray() As Integer, Optional ByVal FinishField As String = "Finish") As Date
         Dim task As NetOffice.MSProjectApi.Task
         ' No match gives DateTime.MinValue; any failure gives Now.
         Dim dtStartMin As DateTime = DateTime.MinValue
@@ -289,7 +289,7 @@ Public Class MSPUtilities
     ''' <param name="FinishField">The Ms PRoject Field used for the finish date calculation</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function GetTasksMaxFinish(ByVal Prj As NetOffice.MSProjectApi.Project, ByVal FieldName As String, ByVal FieldIdentifier As String, ByVal ReturnUIDArray() As Integer, _
+    Public Shared Function GetTasksMaxFinish(ByVal Prj As NetOffice.MSProjectApi.Project, ByVal FieldName As String, ByVal FieldIdentifier As String, ByRef ReturnUIDArray() As Integer, _
                                              ByVal LoopUIDs() As Integer, Optional ByVal FinishField As String = "Finish") As Date
         Dim index As Integer
         Dim task As NetOffice.MSProjectApi.Task
@@ -1372,6 +1372,8 @@ Public Class MSPUtilities
         'Up Performance
         OptimizeProjectStart(Prj)
 
+        Try
+
         'Apply Filter
         Prj.Application.SetAutoFilter(FieldName, 2, , Value)
 
@@ -1399,8 +1401,10 @@ Public Class MSPUtilities
         'Show All
         ShowAllTasks(Prj)
 
-        'Up Performance
-        OptimizeProjectEnd(Prj)
+        Finally
+            'Up Performance
+            OptimizeProjectEnd(Prj)
+        End Try
 
         Return UID
 
