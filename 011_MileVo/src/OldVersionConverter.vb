@@ -93,7 +93,7 @@ Public Class OldVersionConverter
         ' False when the user declines or the conversion fails.
         OldVersionConverted = False
         If OldVersionShapesExistOnSlide(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID) Then
-            If MsgBox("Shapes on this slide were created with the old version of Presentation Pro. In order to use the current version, you must convert these shapes. Would you like to continue?", MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question, "Presentation Professional") = MsgBoxResult.Yes Then
+            If MsgBox("Shapes on this slide were created with the old version of Presentation Pro. In order to use the current version, you must convert these shapes. Would you like to continue?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "Presentation Professional") = MsgBoxResult.Yes Then
                 Dim frm As New frmOldVersionConverterWizard
                 frm.ShowCenteredIn(PresentationPro.PPTWindow, True)
                 OldVersionConverted = frm.SuccessfulConversion
@@ -293,14 +293,16 @@ Public Class OldVersionConverter
                     ' must run after the shape has its new name.
                     ConvertProgressBarShape(shp)
                 Else
-                    ' Cancel stops the conversion. A non-numeric entry leaves this shape with its
-                    ' old name.
+                    ' Cancel or a non-numeric entry stops the conversion.
                     If MsgBox("Error - """ & shpUIDs(0) & """ is not a valid Unique ID for the shape """ & shp.TextFrame.TextRange.Text & """. Please enter the Microsoft Project Unique ID you would like to map to this shape.", vbOKCancel + vbCritical + vbQuestion, "BRASATEC Presentation Professional") = MsgBoxResult.Ok Then
                         Dim enteredUID As String = InputBox("Enter the Unique ID that maps to  """ & shp.TextFrame.TextRange.Text & """.", "BRASATEC Presentation Professional")
                         If IsNumeric(enteredUID) Then
                             shpUIDs(0) = enteredUID
                             shp.Name = "BRASATEC Task Shape," & shp.Id & "," & shp.Name & "," & ShapeStyles.GetShapeType(shp) & ",1/1/2019 8:00 AM,2/1/2019 5:00 PM"
                             ConvertProgressBarShape(shp)
+                        Else
+                            MsgBox("Conversion could not be completed.", vbCritical, "BRASATEC Presentation Professional")
+                            _error = True
                         End If
                     Else
                         MsgBox("Conversion could not be completed.", vbCritical, "BRASATEC Presentation Professional")
@@ -325,7 +327,7 @@ Public Class OldVersionConverter
                 If MSPCat <> "" Then shpMSPCat = ",MSP Cat:" & MSPCat
                 shpMatchField = "Unique ID"
                 shpUIDs = GetCategoryUIDs(MSPCat, shpUIDs)
-                If shpUIDs Is Nothing Then
+                If shpUIDs Is Nothing OrElse Not ArrayUtilities.AllItemsInArrayAreInteger(shpUIDs) Then
                     MsgBox("Error - matching Unique IDs could not be found in Project Catergory """ & MSPCat & """ Conversion could not be completed.", vbCritical, "BRASATEC Presentation Professional")
                     _error = True
                 Else
@@ -463,7 +465,7 @@ Public Class OldVersionConverter
             Case MsoAutoShapeType.msoShapeUpArrow
                 GetGroupedShapeType = "Up Arrows W/Bar"
             Case MsoAutoShapeType.msoShapeDownArrow
-                GetGroupedShapeType = "Circles W/Bar"
+                GetGroupedShapeType = "Down Arrows W/Bar"
         End Select
     End Function
 
@@ -561,12 +563,15 @@ Public Class OldVersionConverter
         Else
             fieldName = "Task"
         End If
-        ' With a Unique ID match field, the reference shape's own IDs are compared. Otherwise the
-        ' task's IDs are reused, so every reference shape of that kind matches. The comparison is
+        ' With a Unique ID match field, the reference shape's own IDs are compared. Otherwise a
+        ' reference shape matches only when its alt text equals the task's old alt text, and the
+        ' task's IDs are reused. The comparison is
         ' order-sensitive: "1,2" does not equal "2,1".
         If _slideMatchField.Contains("Unique ID") Then
             uid = Strings.Split(refShp.AlternativeText, ",")
+            If _slideMatchField = "Category + Unique ID" Then uid = GetCategoryUIDs(GetShapeCategory(refShp), uid)
         Else
+            If refShp.AlternativeText <> ogShape.AlternativeText Then Exit Sub
             uid = shpUIDs
         End If
         If Join(uid, ";") = Join(shpUIDs, ";") Then
@@ -625,7 +630,7 @@ Public Class OldVersionConverter
 
     Private Sub ConvertReferenceConnectorLine(OGShp As PowerPoint.Shape, refShp As PowerPoint.Shape, Optional ByVal delete As Boolean = False)
         For Each shp As PowerPoint.Shape In _pres.Slides.FindBySlideID(_slideID).Shapes
-            If shp.Name.ToLower = "line:" Then
+            If shp.Name.ToLower = "line:" AndAlso LineShapeIsReferenceConnector(shp) Then
                 ' Matching is by name, so this runs after refShp has its new name. The connector
                 ' may point either way.
                 If (shp.ConnectorFormat.BeginConnectedShape.Name = OGShp.Name And shp.ConnectorFormat.EndConnectedShape.Name = refShp.Name) Or
@@ -736,7 +741,7 @@ Public Class OldVersionConverter
     Private Sub UpdateDependencyTypes()
         Dim shp As PowerPoint.Shape
         Dim i As Integer
-        For i = 0 To _prjFiles.Length
+        For i = 0 To _prjFiles.Length - 1
             For Each shp In _pres.Slides.FindBySlideID(_slideID).Shapes
                 If Task.GetTaskShapeType(shp).ToLower = "dependency link" Then
                     Try
@@ -794,7 +799,7 @@ Public Class OldVersionConverter
                             shp.Name = shp.Name & ",Display Dates:Finish Date Left,Date Format:" & Task.GetTaskDisplayDateFormat(shp)
                         Case "start date left,finish date right"
                             shp.Name = shp.Name & ",Display Dates:Start Date Left;Finish Date Right,Date Format:" & Task.GetTaskDisplayDateFormat(shp)
-                        Case "finish date left,start date left"
+                        Case "finish date left,start date right"
                             shp.Name = shp.Name & ",Display Dates:Finish Date Left;Start Date Right,Date Format:" & Task.GetTaskDisplayDateFormat(shp)
                     End Select
                 End If
@@ -822,7 +827,7 @@ Public Class OldVersionConverter
         For Each shp In _pres.Slides.FindBySlideID(_slideID).Shapes
             ' Leftover "Line:" and "TextFrame" shapes are those not claimed as Gantt lines, Gantt
             ' text or reference connectors. They are removed along with the queue.
-            If shp.Name = "Line:" Or shp.Name = "TextFrame" Then
+            If (shp.Name = "Line:" Or shp.Name = "TextFrame") AndAlso (_shpsToDelete Is Nothing OrElse Array.IndexOf(_shpsToDelete, shp) < 0) Then
                 AddShapeToDeleteIntoArray(shp)
             End If
         Next
