@@ -55,19 +55,21 @@ Public Class PPTUtilities
     Public Shared Sub SetScalePct(ByVal frm As Windows.Forms.Form)
 
         'Sets the display scale % of the PP Pane so it adjusts for the users settings
-        Dim gr As System.Drawing.Graphics = frm.CreateGraphics
+        Using gr As System.Drawing.Graphics = frm.CreateGraphics
 
-        ' 96 DPI counts as 100%, so a display at 144 DPI gives a ScalePct of 1.5.
-        Globals.PresentationPro.ScalePct = gr.DpiX / 96
+            ' 96 DPI counts as 100%, so a display at 144 DPI gives a ScalePct of 1.5.
+            Globals.PresentationPro.ScalePct = gr.DpiX / 96
+        End Using
 
     End Sub
 
     Public Shared Sub SetScalePct(ByVal frm As Windows.Forms.UserControl)
 
         'Sets the display scale % of the PP Pane so it adjusts for the users settings
-        Dim gr As System.Drawing.Graphics = frm.CreateGraphics
+        Using gr As System.Drawing.Graphics = frm.CreateGraphics
 
-        Globals.PresentationPro.ScalePct = gr.DpiX / 96
+            Globals.PresentationPro.ScalePct = gr.DpiX / 96
+        End Using
 
     End Sub
 
@@ -96,7 +98,9 @@ Public Class PPTUtilities
             ThemeKey = "UI Theme"
         End If
         ' If the theme value is missing from the key, the result is 0.
-        Return CInt(My.Computer.Registry.CurrentUser.OpenSubKey(HKCU_Word_Common).GetValue(ThemeKey, 0))
+        Using key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey(HKCU_Word_Common)
+            Return CInt(key.GetValue(ThemeKey, 0))
+        End Using
     End Function
 
     Public Shared Sub CollectGarbage()
