@@ -189,11 +189,11 @@ Public NotInheritable Class PresentationPro
             ' All three lists are indexed with the same i. This relies on AddNewTaskPanes and
             ' RemoveTaskPanes keeping them the same length and order.
             For i = 0 To _timelineTools.Count - 1
-               ' Compares against _currentPresentation, which was recorded on the previous call,
-               ' not the newly active presentation.
-               If _timelineTools(i).Presentation Is _currentPresentation And _timelineTools(i).Pane.Visible Then _timelineTools(i).TimelineTools.TimelineToolsWPF.LoadTaskPane()
-               If _taskTools(i).Presentation Is _currentPresentation And _taskTools(i).Pane.Visible Then _taskTools(i).TaskTools.TaskToolsWPF.LoadTaskPane()
-               If _swimlaneTools(i).Presentation Is _currentPresentation And _swimlaneTools(i).Pane.Visible Then _swimlaneTools(i).SwimlaneTools.SwimlaneToolsWPF.LoadTaskPane()
+               ' Compares against the newly active presentation, not the one recorded on the
+               ' previous call.
+               If _timelineTools(i).Presentation Is _pptApp.ActivePresentation And _timelineTools(i).Pane.Visible Then _timelineTools(i).TimelineTools.TimelineToolsWPF.LoadTaskPane()
+               If _taskTools(i).Presentation Is _pptApp.ActivePresentation And _taskTools(i).Pane.Visible Then _taskTools(i).TaskTools.TaskToolsWPF.LoadTaskPane()
+               If _swimlaneTools(i).Presentation Is _pptApp.ActivePresentation And _swimlaneTools(i).Pane.Visible Then _swimlaneTools(i).SwimlaneTools.SwimlaneToolsWPF.LoadTaskPane()
             Next
          End If
 
