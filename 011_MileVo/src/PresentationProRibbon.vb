@@ -635,6 +635,8 @@ Public Class PresentationProRibbon
                             ' falls back to the "Task" type and ends the loop.
                             cboLegendType.Text = "Task"
                             ItemAdded = True
+                            cboLegendType_TextChanged(sender, e)
+                            Exit Sub
                         End If
                     Loop Until ItemAdded = True
                 End If
@@ -756,6 +758,7 @@ Public Class PresentationProRibbon
             If Timeline.ReturnTimelineObject(PPTUtilities.GetActivePpt(), PPTUtilities.GetActiveSlideID()) Is Nothing = False Then
                 Dim f As New frmAddOrUpdateStatusDate
                 f.ShowCenteredIn(PresentationPro.PPTWindow, True)
+                f.Dispose()
             Else
                 MsgBox("A timeline must exist on the active slide to add a status date.", vbOKOnly + vbExclamation, "Presentation Professional")
             End If
@@ -842,8 +845,8 @@ Public Class PresentationProRibbon
 #Region "Timelines and Tasks"
 
     Private Sub grpLegends_DialogLauncherClick(sender As Object, e As RibbonControlEventArgs) Handles grpLegends.DialogLauncherClick
-        Dim f As New frmLegendDefualtOptions
         If IsCyraVikIsOkayToUse() = True Then
+            Dim f As New frmLegendDefualtOptions
             f.ShowCenteredIn(PresentationPro.PPTWindow, True)
             f.Dispose()
         End If
