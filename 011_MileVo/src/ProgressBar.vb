@@ -148,7 +148,7 @@ Public Class ProgressBar
 
 
             REM GET PCT CPT TEXT ALIGNMENT AND APPLY TO TEXT, CONTENT AND ALIGNMENT WILL BE APPLIED
-            If _pctCptTextAlignment.ToLower <> "none" Then
+            If pbShp IsNot Nothing AndAlso _pctCptTextAlignment.ToLower <> "none" Then
                 ' In auto-calc mode GetPctComplete has already overwritten _pctComplete, so the
                 ' text and the name both show the calculated value.
                 pbShp.TextFrame.TextRange.Text = _pctComplete & "%"
@@ -223,6 +223,7 @@ Public Class ProgressBar
                     REM GET SHAPE TO RIGHT OF PARENT
                     Dim secondShp As Shape = PasteOuterShape(parentTaskShape, False)
                     secondShp.Name = "copied2"
+                    Dim lastId As Integer = (From shp As Shape In parentTaskShape.Presentation.Slides.FindBySlideID(parentTaskShape.SlideID).Shapes Select shp.Id).Max()
 
                     REM SUBTRACT THE COPIED LEFT AND RIGHT SHAPES FROM THE PROGRESS BAR SHAPE
                     parentTaskShape.Presentation.Slides.FindBySlideID(parentTaskShape.SlideID) _
@@ -232,17 +233,17 @@ Public Class ProgressBar
                     REM RENAME THE NEWLY CREATED MERGED SHAPE BACK TO THE NAME THE PROGRESS BAR SHAPE HAD
                     REM NEED LINQ HERE
                     Dim query As IEnumerable(Of Shape) = From shp As Shape In parentTaskShape.Presentation.Slides.FindBySlideID(parentTaskShape.SlideID).Shapes
-                                Where shp.Name.Contains("Freeform")
+                                Where shp.Name.Contains("Freeform") AndAlso shp.Id > lastId
                                 Order By shp.Id Descending
                                 Select shp
 
                     ' The merge leaves a new shape whose name contains "Freeform" and gives no
-                    ' handle to it, so the one with the highest Id on the slide is taken as the
-                    ' newest. This relies on the merge having produced such a shape.
+                    ' handle to it, so the newest one created by the merge is taken. If the merge
+                    ' leaves no such shape, Nothing is returned.
                     Dim finalSHp As Shape = query.FirstOrDefault
                     ' This restores the name saved before the merge so the task ID and percentage
                     ' can still be read from the new shape.
-                    finalSHp.Name = tempName
+                    If finalSHp IsNot Nothing Then finalSHp.Name = tempName
 
                     REM RETURN MERGE SHAPE
                     Return finalSHp
@@ -256,7 +257,7 @@ Public Class ProgressBar
 
         End If
 
-        ' Nothing is returned only when either argument is Nothing. And evaluates both checks.
+        ' Nothing is also returned when either argument is Nothing. And evaluates both checks.
         Return Nothing
 
     End Function
@@ -479,9 +480,9 @@ Public Class ProgressBar
         Dim txtArr As String() = Split(ProgBarShape.Name, ",")
 
         Try
-            ' Only 1 to 100 is written. A calculated 0, a negative value or anything above 100
+            ' Only 0 to 100 is written. A negative value or anything above 100
             ' leaves the name's earlier percentage in place.
-            If NewPctComplete > 0 And NewPctComplete <= 100 Then
+            If NewPctComplete >= 0 And NewPctComplete <= 100 Then
                 txtArr(3) = NewPctComplete
                 ProgBarShape.Name = Join(txtArr, ",")
             End If
@@ -630,7 +631,7 @@ Public Class ProgressBar
             txtAlign = TextTools.GetShapeTextAlignment(pb)
 
             REM SIZE PROGRESS BAR IN PCT COMPLETE
-            pb.Width = taskShape.Width * (ProgressBar.GetProgressBarPctComplete(pb) / 100)
+            pb.Width = Math.Max(0, ProgressBar.GetProgressBarWidth(parentShape, ProgressBar.GetProgressBarPctComplete(pb)))
 
             REM MOVE PROGRESS BAR TO THE LEFT INLINE WITH THE LEFT EDGE OF THE MAIN TASK SHAPE
             pb.Left = taskShape.Left
@@ -640,9 +641,10 @@ Public Class ProgressBar
             If parentShape.Name.ToLower.Contains("w/bar") Then
                 ' Here "w/bar" in the parent's name decides the cut, not HasGroupedItems as at
                 ' creation. The width set above is the name's percentage times the main shape
-                ' width, e.g. 200 pt at 40 gives 80 pt, with no clipped-task adjustment.
+                ' width, e.g. 200 pt at 40 gives 80 pt, with the clipped-task adjustment used at creation.
                 pb = ProgressBar.CutProgressBarShape(parentShape, pb)
             End If
+            If pb Is Nothing Then Exit Sub
 
             REM RESTORE TEXT ALIGNMENT
             TextTools.SetTextAlignment(txtAlign, pb)
