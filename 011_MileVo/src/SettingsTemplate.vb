@@ -20,7 +20,7 @@ Public Class SettingsTemplate
 
     ''' <summary>
     ''' Asks again until the name has no dot and no forward or back slash, then returns it with
-    ''' .json added.
+    ''' .json added. A cancelled or blank entry returns an empty string.
     ''' </summary>
     Public Shared Function GetValidSettingsTemplateName() As String
 
@@ -30,6 +30,8 @@ Public Class SettingsTemplate
 
         Do
             enteredTemplateName = InputBox("Please enter a name for your settings template.", "Save Settings Template")
+
+            If String.IsNullOrWhiteSpace(enteredTemplateName) Then Return String.Empty
 
             ' Or evaluates all three tests. Dots are refused so that the .json added below stays
             ' the only extension.
@@ -109,21 +111,29 @@ Public Class SettingsTemplate
     End Sub
 
     ''' <summary>
-    ''' An unsafe path returns False before the registry is touched. After that point the
-    ''' default-settings subkeys are deleted before the file is read, so any failure returns False
-    ''' with those keys already gone.
+    ''' An unsafe path returns False before the registry is touched. After that point the file is
+    ''' read and parsed before the default-settings subkeys are deleted, so a read or parse failure
+    ''' returns False with those keys intact; a later failure returns False with them gone.
     ''' </summary>
     Public Shared Function DeSerializeSettingsTemplate(ByVal filePath As String) As Boolean
 
         If Not IsPathSafe(filePath) Then Return False
+
+        Dim serializedSettings As String
+
+        Try
+            serializedSettings = System.IO.File.ReadAllText(filePath)
+            ' Parsed without building the settings objects, whose setters write to the registry.
+            Linq.JToken.Parse(serializedSettings)
+        Catch ex As Exception
+            Return False
+        End Try
 
         ' This call sits outside the Try, so an exception from the registry deletes reaches the
         ' caller instead of becoming False.
         DeleteDefaultSettingsRegistryKeys()
 
         Try
-
-            Dim serializedSettings As String = System.IO.File.ReadAllText(filePath)
             ' Defaults is replaced as a whole. Anything absent from the JSON comes from the new
             ' object rather than the previous settings.
             Globals.PresentationPro.Defaults = JsonConvert.DeserializeObject(Of PresentationProDefaultSettings)(serializedSettings)
