@@ -604,8 +604,7 @@ Public Class ShapeStyles : Implements IDisposable
         If _legendShape IsNot Nothing Then
             If _shapeStyle.ToLower.Contains("w/bar") Then
                 ' The end-cap part is chosen from the task style stored in the target's name. If
-                ' nothing matches, legendShp stays Nothing, PickUp throws, and the exception is
-                ' swallowed before Apply runs.
+                ' nothing matches, the target is the center bar and takes the center part.
                 Select Case True
                     Case Task.GetTaskShapeStyle(shp).ToLower.Contains("center")
                         legendShp = Legend.GetGroupedLegendPart(_legendShape, "center")
@@ -613,6 +612,8 @@ Public Class ShapeStyles : Implements IDisposable
                         legendShp = Legend.GetGroupedLegendPart(_legendShape, "left")
                     Case Task.GetTaskShapeStyle(shp).ToLower.Contains("right")
                         legendShp = Legend.GetGroupedLegendPart(_legendShape, "right")
+                    Case Else
+                        legendShp = Legend.GetGroupedLegendPart(_legendShape, "center")
                 End Select
                 Try
                     legendShp.PickUp()
@@ -753,6 +754,8 @@ Public Class ShapeStyles : Implements IDisposable
                 shptype = Office.MsoAutoShapeType.msoShapeUpArrow
             Case "down arrow"
                 shptype = Office.MsoAutoShapeType.msoShapeDownArrow
+            Case Else
+                shptype = Office.MsoAutoShapeType.msoShapeDiamond
         End Select
         Return shptype
     End Function
