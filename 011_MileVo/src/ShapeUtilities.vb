@@ -69,17 +69,20 @@ Public Class ShapeUtilities
                 retVal = PPTUtilities.GetActiveSlideID()
             End If
         Catch ex As Exception
-            retVal = PPTUtilities.GetActiveSlideID()
+            retVal = 0
         End Try
         If retVal = 0 Then
             For Each pres As PowerPoint.Presentation In Globals.PresentationPro.PPTApp.Presentations
                 For i As Integer = 1 To pres.Slides.Count
-                    If pres.Slides(i).Shapes(Shp.Name) IsNot Nothing Then
-                        retVal = pres.Slides(i).SlideID
-                        ' Pushes the counter past the slide count to end the inner loop. This
-                        ' relies on presentations having fewer than 10000 slides.
-                        i = 10000
-                    End If
+                    Try
+                        If pres.Slides(i).Shapes(Shp.Name) IsNot Nothing Then
+                            retVal = pres.Slides(i).SlideID
+                            ' Pushes the counter past the slide count to end the inner loop. This
+                            ' relies on presentations having fewer than 10000 slides.
+                            i = 10000
+                        End If
+                    Catch ex As Exception
+                    End Try
                 Next
                 If retVal <> 0 Then Exit For
             Next
