@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Interop.PowerPoint
 ''' <summary>
@@ -39,6 +40,9 @@ Public Class StatusLine
     'Returns:   
     '******************************************************************************
     Public Shared Sub AddStatusLine(ByVal StatusDate As Date, ByVal StatusLineStyle As String, ByVal StatusLineWidth As Double, ByVal StatusLineColorRGB As Integer)
+        AddStatusLine(PPTUtilities.GetActivePpt(), PPTUtilities.GetActiveSlideID(), StatusDate, StatusLineStyle, StatusLineWidth, StatusLineColorRGB)
+    End Sub
+    Private Shared Sub AddStatusLine(ByVal Pres As Presentation, ByVal SlideID As Integer, ByVal StatusDate As Date, ByVal StatusLineStyle As String, ByVal StatusLineWidth As Double, ByVal StatusLineColorRGB As Integer)
         Dim tl As Timeline
         Dim slidebottomlocation As Double
         Dim statuslineshape As Shape
@@ -47,11 +51,11 @@ Public Class StatusLine
         Dim statuslinedashstyle As MsoLineDashStyle = MsoLineDashStyle.msoLineDash
         Dim statusxloc As Double = 0.0
         'get timeline object
-        tl = Timeline.ReturnTimelineObject(PPTUtilities.GetActivePpt(), PPTUtilities.GetActiveSlideID())
+        tl = Timeline.ReturnTimelineObject(Pres, SlideID)
         'make sure there is a timeline to work with
         If tl IsNot Nothing Then
             'find the status line shape
-            For Each shp In PPTUtilities.GetActivePpt().Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes
+            For Each shp In Pres.Slides.FindBySlideID(SlideID).Shapes
                 If shp.Name.ToLower.Contains("brasatec status line shape") Then
                     ' Only the first matching shape is removed. Exit For also stops the loop from
                     ' running on after a shape was deleted from it.
@@ -75,12 +79,12 @@ Public Class StatusLine
             statusxloc = Task.GetTaskLeft(tl, StatusDate)
 
             'get the slide height
-            If tl.HasVerticalGrid = True Then slidebottomlocation = tl.VerticalGridHeight Else slidebottomlocation = PPTUtilities.GetActivePpt().PageSetup.SlideHeight - 36
+            If tl.HasVerticalGrid = True Then slidebottomlocation = tl.VerticalGridHeight Else slidebottomlocation = Pres.PageSetup.SlideHeight - 36
             ' The old line is already deleted here. The line runs from the bottom of the timescale
             ' down to the grid height, or to 36 points above the slide bottom.
             Try
                 'Add status line from top to bottom of slide
-                statuslineshape = PPTUtilities.GetActivePpt().Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes.AddLine(statusxloc, tl.TimescaleShapesBottomLocation, statusxloc, slidebottomlocation)
+                statuslineshape = Pres.Slides.FindBySlideID(SlideID).Shapes.AddLine(statusxloc, tl.TimescaleShapesBottomLocation, statusxloc, slidebottomlocation)
                 'set line style
                 statuslineshape.Line.DashStyle = statuslinedashstyle
                 'set line width
@@ -88,7 +92,7 @@ Public Class StatusLine
                 'set line color
                 statuslineshape.Line.ForeColor.RGB = StatusLineColorRGB
                 'name the line so we can find it later
-                statuslineshape.Name = "BRASATEC Status Line Shape," & StatusDate
+                statuslineshape.Name = "BRASATEC Status Line Shape," & StatusDate.ToString("s", CultureInfo.InvariantCulture)
                 'bring the line to the front
                 statuslineshape.ZOrder(MsoZOrderCmd.msoBringToFront)
             Catch ex As Exception
@@ -115,7 +119,9 @@ Public Class StatusLine
             Try
                 ' The text after the first comma is converted to a Date. A name with no comma
                 ' throws here and yields the default Date.
-                returndate = shpnamearray(1)
+                If Not Date.TryParseExact(shpnamearray(1), "s", CultureInfo.InvariantCulture, DateTimeStyles.None, returndate) Then
+                    returndate = shpnamearray(1)
+                End If
             Catch ex As Exception
                 returndate = Nothing
             End Try
@@ -164,8 +170,8 @@ Public Class StatusLine
 
         If statusline IsNot Nothing Then
             ' The arguments are read before AddStatusLine deletes the old shape, so they come from
-            ' the existing line. AddStatusLine draws on the active slide, not on Pres and SlideID.
-            AddStatusLine(GetStatusLineDate(statusline), GetStatusLineStyle(statusline), statusline.Line.Weight, statusline.Line.ForeColor.RGB)
+            ' the existing line. AddStatusLine draws on Pres and SlideID.
+            AddStatusLine(Pres, SlideID, GetStatusLineDate(statusline), GetStatusLineStyle(statusline), statusline.Line.Weight, statusline.Line.ForeColor.RGB)
         End If
 
     End Sub
