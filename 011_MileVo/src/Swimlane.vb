@@ -119,7 +119,7 @@ Public Class Swimlane
 
     Private Shared Function GetLeftMarginReferencePoint(ByVal swimlaneShp As PowerPoint.Shape, ByVal existingTimeline As Timeline) As Single
         ' This excludes the rectangle, text box and group that share this lane's ID.
-        Dim sameLevelSwimlaneShapeArray As PowerPoint.Shape() = GetSwimlaneShapeArray(existingTimeline.Presentation, existingTimeline.SlideID).Where(Function(sl) GetSwimalneShapeID(sl) <> Swimlane.GetSwimalneShapeID(swimlaneShp)).ToArray()
+        Dim sameLevelSwimlaneShapeArray As PowerPoint.Shape() = GetSwimlaneShapeArray(ShapeUtilities.GetShapePresentation(swimlaneShp), ShapeUtilities.GetShapeSlideID(swimlaneShp)).Where(Function(sl) GetSwimalneShapeID(sl) <> Swimlane.GetSwimalneShapeID(swimlaneShp)).ToArray()
         Dim foundSwimlaneLevel As Boolean = False
         Dim leftMarginReferencePoint As Single
         ' Without a nested lane, the text stops at the timeline's left margin, or at 72 points
