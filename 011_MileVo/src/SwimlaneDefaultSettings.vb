@@ -85,7 +85,7 @@ Public Class SwimlaneDefaultSettings
 
     Public Property FontSize As Double
         Get
-            Return GetRegistryKeyValue("FontSize", Color.Black.ToArgb)
+            Return GetRegistryKeyValue("FontSize", 12.0)
         End Get
         Set(value As Double)
             SaveRegistryKeyValue("FontSize", value)
