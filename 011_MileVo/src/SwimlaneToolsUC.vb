@@ -71,6 +71,7 @@ Public Class SwimlaneToolsUC
         ' Scale factor relative to the 96 DPI baseline. At 144 DPI it is 1.5, and every scaled
         ' pixel offset in this control is multiplied by it.
         Globals.PresentationPro.ScalePct = gr.DpiX / 96
+        gr.Dispose()
 
         'Bring cards to front
         spltBasics.BringToFront()
@@ -190,6 +191,7 @@ Public Class SwimlaneToolsUC
                 'Get color
                 lblFontColor.BackColor = frmColorPicker.lblSelectedColor.BackColor
         End Select
+        frmColorPicker.Dispose()
     End Sub
 
     Private Sub btnMake_Click(sender As Object, e As EventArgs) Handles btnMake.Click
