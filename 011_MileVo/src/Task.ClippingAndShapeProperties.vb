@@ -295,14 +295,14 @@ Partial Public Class Task
         If DisplayStartLeft = True And DisplayFinishLeft = False Then
             If MainTaskShape.TextFrame.TextRange.Text.Trim().StartsWith("(" & Format(GetTaskShapeStart(TaskShape), DateFormat) & ")") = False Then
                 MainTaskShape.TextFrame.TextRange.Text = "(" & Format(GetTaskShapeStart(TaskShape), DateFormat) & ")" & " " & MainTaskShape.TextFrame.TextRange.Text
-                currentDatesLeft = "Start Date Left" & ";"
             End If
+            currentDatesLeft = "Start Date Left" & ";"
         End If
         If DisplayFinishLeft = True And DisplayStartLeft = False Then
             If MainTaskShape.TextFrame.TextRange.Text.Trim().StartsWith("(" & Format(GetTaskShapeFinish(TaskShape), DateFormat) & ")") = False Then
                 MainTaskShape.TextFrame.TextRange.Text = "(" & Format(GetTaskShapeFinish(TaskShape), DateFormat) & ")" & " " & MainTaskShape.TextFrame.TextRange.Text
-                currentDatesLeft = "Finish Date Left" & ";"
             End If
+            currentDatesLeft = "Finish Date Left" & ";"
         End If
         ' currentDatesRight collects the left result first, and currentDatesLeft is then reused
         ' for the right side. The result reads like "Start Date Left;Finish Date Right".
@@ -316,14 +316,14 @@ Partial Public Class Task
         If DisplayStartRight = True And DisplayFinishRight = False Then
             If MainTaskShape.TextFrame.TextRange.Text.Trim().EndsWith("(" & Format(GetTaskShapeStart(TaskShape), DateFormat) & ")") = False Then
                 MainTaskShape.TextFrame.TextRange.Text = MainTaskShape.TextFrame.TextRange.Text & " " & "(" & Format(GetTaskShapeStart(TaskShape), DateFormat) & ")"
-                currentDatesLeft = "Start Date Right"
             End If
+            currentDatesLeft = "Start Date Right"
         End If
         If DisplayFinishRight = True And DisplayStartRight = False Then
             If MainTaskShape.TextFrame.TextRange.Text.Trim().EndsWith("(" & Format(GetTaskShapeFinish(TaskShape), DateFormat) & ")") = False Then
                 MainTaskShape.TextFrame.TextRange.Text = MainTaskShape.TextFrame.TextRange.Text & " " & "(" & Format(GetTaskShapeFinish(TaskShape), DateFormat) & ")"
-                currentDatesLeft = "Finish Date Right"
             End If
+            currentDatesLeft = "Finish Date Right"
         End If
         If currentDatesLeft = "" Then
             currentDatesRight += "No Date Right"
