@@ -467,6 +467,8 @@ Partial Public Class Task
                 ' slot is used. With two existing references, the first free slot among bottom,
                 ' top and middle is used.
                 Select Case taskRefShpCnt
+                    Case 0
+                        taskRefShpPos = 1
                     Case 1
                         ' Tops are rounded to 2 decimals so that floating-point drift in positions
                         ' does not defeat the match.
