@@ -265,17 +265,17 @@ Partial Public Class Task
 
     Private Shared Function TaskTypeCanBeUpdated(ByVal NewType As String) As Boolean
 
-        ' Contains is case-sensitive. Text with no "/", "\" or "," passes. Text with any of them
-        ' passes only if it also contains "/Milestone", "/SMilestone" or "/FMilestone", e.g.
-        ' "Design/Milestone". A Nothing value throws.
+        ' Contains is case-sensitive. Text with no "/", "\" or "," passes. Text with "," never
+        ' passes. Text with "/" or "\" passes only if it also contains "/Milestone", "/SMilestone"
+        ' or "/FMilestone", e.g. "Design/Milestone". A Nothing value throws.
         If NewType.Contains("/") = False And _
            NewType.Contains("\") = False And _
            NewType.Contains(",") = False Then
             Return True
         Else
-            If NewType.Contains("/Milestone") = False _
+            If NewType.Contains(",") Or (NewType.Contains("/Milestone") = False _
             And NewType.Contains("/SMilestone") = False _
-            And NewType.Contains("/FMilestone") = False Then
+            And NewType.Contains("/FMilestone") = False) Then
                 'no actual milestone type is used... it's simply a task set as a milestone...
                 Return False
             Else
@@ -816,7 +816,7 @@ Partial Public Class Task
             oGanttTaskTextBox = (From shp As PowerPoint.Shape In oPres.Slides.FindBySlideID(SlideID).Shapes.Cast(Of Object)() _
                                  Where shp.Name.ToLower.Contains("brasatec task shape,") _
                                  AndAlso shp.Name.ToLower.Contains(",gantt text") _
-                                 AndAlso shp.Name.Contains(intShapeTaskID) _
+                                 AndAlso shp.Name.Split(","c)(1) = CStr(intShapeTaskID) _
                                  Select shp).FirstOrDefault
 
         End Try
