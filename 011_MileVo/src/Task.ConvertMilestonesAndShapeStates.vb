@@ -115,6 +115,10 @@ Partial Public Class Task
         ' Shapes that are not editable are left untouched.
         If Task.TaskShapeIsEditable(shp) = False Then Return
         For i = 0 To 1
+            blnStartDateLeft = False
+            blnStartDateRight = False
+            blnFinishDateLeft = False
+            blnFinishDateRight = False
             If i = 1 Then
                 If Task.TaskIsFormattedGantt(shp) = True Then
                     shp = Task.GetGanttTaskTextBox(shp)
