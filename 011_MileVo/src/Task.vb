@@ -248,7 +248,7 @@ Partial Public Class Task
                 ' on the same day still gets one day's share. Each day adds 1/n of a month
                 ' increment, where n is the length of the month that day falls in. For example, an
                 ' increment width of 62 gives each January day 2 points.
-                For x As Long = 1 To DateAndTime.DateDiff(DateInterval.Day, TaskStart, DateAndTime.DateAdd(DateInterval.Day, 1, TaskFinish))
+                For x As Long = 0 To DateAndTime.DateDiff(DateInterval.Day, TaskStart, TaskFinish)
                     Select Case DateAndTime.DateAdd(DateInterval.Day, x, TaskStart).Month
                         Case 1, 3, 5, 7, 8, 10, 12
                             TaskWidth += (SmallestIncrementWidth / 31)
@@ -266,7 +266,7 @@ Partial Public Class Task
             Case DateInterval.Quarter
                 ' Q1 has 90 days, or 91 when the year divides by 4; Q2 has 91 days and Q3 and Q4
                 ' have 92.
-                For x As Long = 1 To DateAndTime.DateDiff(DateInterval.Day, TaskStart, DateAndTime.DateAdd(DateInterval.Day, 1, TaskFinish))
+                For x As Long = 0 To DateAndTime.DateDiff(DateInterval.Day, TaskStart, TaskFinish)
                     Select Case DateUtilities.GetQuarter(DateAndTime.DateAdd(DateInterval.Day, x, TaskStart))
                         Case 1
                             If DateAndTime.DateAdd(DateInterval.Day, x, TaskStart).Year Mod 4 = 0 Then
@@ -283,7 +283,7 @@ Partial Public Class Task
 
             Case DateInterval.Year
                 ' Years divisible by 4 are split into 366 day slots and all other years into 365.
-                For x As Long = 1 To DateAndTime.DateDiff(DateInterval.Day, TaskStart, DateAndTime.DateAdd(DateInterval.Day, 1, TaskFinish))
+                For x As Long = 0 To DateAndTime.DateDiff(DateInterval.Day, TaskStart, TaskFinish)
                     If DateAndTime.DateAdd(DateInterval.Day, x, TaskStart).Year Mod 4 = 0 Then
                         TaskWidth += (SmallestIncrementWidth / 366)
                     Else
@@ -375,10 +375,10 @@ Partial Public Class Task
                         Case DateInterval.Year
                             If TaskStart.Year = CurrentTimelineDate.Year Then
                                 If TaskStart.Year Mod 4 = 0 Then
-                                    ' The offset here is DayOfYear multiplied by the slot width.
-                                    TaskLeft = shape.Left + (existingTimeline.SmallestIncrementWidth / 366) * TaskStart.DayOfYear
+                                    ' The offset here is DayOfYear less one multiplied by the slot width.
+                                    TaskLeft = shape.Left + (existingTimeline.SmallestIncrementWidth / 366) * (TaskStart.DayOfYear - 1)
                                 Else
-                                    TaskLeft = shape.Left + (existingTimeline.SmallestIncrementWidth / 365) * TaskStart.DayOfYear
+                                    TaskLeft = shape.Left + (existingTimeline.SmallestIncrementWidth / 365) * (TaskStart.DayOfYear - 1)
                                 End If
                                 Exit For
                             End If
