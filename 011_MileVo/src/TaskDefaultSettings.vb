@@ -16,7 +16,7 @@ Public Class TaskDefaultSettings
     End Property
     Public Property TextAlignment As String
         Get
-            Return GetRegistryKeyValue("TextAlignment", "Center")
+            Return GetRegistryKeyValue("TextAlignment", "Auto")
         End Get
         Set(value As String)
             SaveRegistryKeyValue("TextAlignment", value)
