@@ -12,10 +12,12 @@ Partial Public Class Task
 
     Public Shared Function GetReferenceConnectorShape(ByVal ReferenceMilestoneShape As PowerPoint.Shape) As PowerPoint.Shape
         Try
-            ' Any connector on the slide whose name starts with "straight connector" matches, not
-            ' only one tied to this milestone. Every failure returns Nothing.
+            ' Only a connector whose name starts with "straight connector" and which is glued to
+            ' this milestone at either end matches. Every failure returns Nothing.
             Dim ReferenceConnectorShapes = From shp In ShapeUtilities.GetShapePresentation(ReferenceMilestoneShape).Slides.FindBySlideID(ShapeUtilities.GetShapeSlideID(ReferenceMilestoneShape)).Shapes.ToList
-                                           Where shp.Name.ToLower Like "straight connector*"
+                                           Where shp.Name.ToLower Like "straight connector*" AndAlso shp.Connector = MsoTriState.msoTrue AndAlso
+                                                 ((shp.ConnectorFormat.BeginConnected = MsoTriState.msoTrue AndAlso shp.ConnectorFormat.BeginConnectedShape.Id = ReferenceMilestoneShape.Id) OrElse
+                                                  (shp.ConnectorFormat.EndConnected = MsoTriState.msoTrue AndAlso shp.ConnectorFormat.EndConnectedShape.Id = ReferenceMilestoneShape.Id))
 
             If ReferenceConnectorShapes.Any Then
 
@@ -311,9 +313,9 @@ Partial Public Class Task
 
         ' Get Array of Shapes On A Plane And Store Shape Names In An Array
         For Each taskShp In pres.Slides.FindBySlideID(slideID).Shapes
-            ' This does not check the frozen state. A frozen shape with the same plane number is
-            ' collected into the plane here.
-            If taskShp.Name.ToLower.Contains("brasatec task shape") AndAlso Not TaskShapeIsNotATask(taskShp) AndAlso GetShapePlaneNumber(taskShp) = planeNum Then
+            ' Frozen shapes are skipped, so a frozen shape with the same plane number stays out
+            ' of the plane.
+            If taskShp.Name.ToLower.Contains("brasatec task shape") AndAlso Not TaskShapeIsNotATask(taskShp) AndAlso Not GetFrozenState(taskShp) AndAlso GetShapePlaneNumber(taskShp) = planeNum Then
                 ReDim Preserve PlaneShps(shpCount)
                 PlaneShps(shpCount) = taskShp.Name
                 shpCount += 1
@@ -333,6 +335,7 @@ Partial Public Class Task
         Dim PlaneNum As Integer
         Dim ArrayCnt As Integer = 0
         Dim NumberOfPlanes As Integer = 0
+        Planes(0) = -1
 
         For CHK As Integer = 0 To UBound(mainTasks)
 
