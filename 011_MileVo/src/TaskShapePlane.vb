@@ -68,12 +68,10 @@ Public Class TaskShapePlane
         Get
             Dim shpList = _shps.ToList
             Dim minLeft = shpList.Min(Function(x) x.Left)
-            ' the right edge comes from the shape with the greatest Left, e.g. Left 10 Width 30
+            ' the right edge is the greatest Left + Width of any shape, e.g. Left 10 Width 30
             ' and Left 50 Width 20 give 70 - 10 = 60
-            Dim maxRight = shpList.OrderBy(Function(shp) shp.Left) _
-            .Select(Function(shp) shp) _
-            .Last
-            Return CSng((maxRight.Left + maxRight.Width) - minLeft)
+            Dim maxRight = shpList.Max(Function(shp) shp.Left + shp.Width)
+            Return CSng(maxRight - minLeft)
         End Get
     End Property
 
