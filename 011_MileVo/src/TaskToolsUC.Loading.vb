@@ -10,6 +10,7 @@ Partial Public Class TaskToolsUC
         g = Me.CreateGraphics
         ' Scale factor relative to 96 DPI. For example, 144 DPI gives 1.5.
         Globals.PresentationPro.ScalePct = g.DpiX / 96
+        g.Dispose()
 
         ' These calls set the z-order from first to last, which leaves btnMake on top of the
         ' panels.
@@ -56,7 +57,7 @@ Partial Public Class TaskToolsUC
         cboMSPNameField.Text = Globals.PresentationPro.Defaults.MSPImportDefaults.TaskDisplayText
         ComboBoxPopulator.PopulateMSPTextDisplayOptions(cboMSPGanttTextField)
         cboMSPGanttTextField.Text = "Duration"
-        radWaterfall.Checked = Globals.PresentationPro.Defaults.TaskDefaults.DisplayGantt
+        If Globals.PresentationPro.Defaults.TaskDefaults.DisplayGantt Then radDisplayGantt.Checked = True Else radWaterfall.Checked = True
         displaySplitContainer.CollapsePanel2()
         ' NumericUpDown throws if the stored default is outside the control's range.
         numUpDownTopMargin.Value = CDec(Globals.PresentationPro.Defaults.TaskDefaults.TopMargin)
@@ -426,10 +427,12 @@ Partial Public Class TaskToolsUC
             numUpDownHeight.Value = CDec(Math.Round((lowestTaskOfSelectedType.Height / 72), 2))
             cboTaskShapeStyle.Text = Task.GetTaskShapeStyle(lowestTaskOfSelectedType)
             Try
-                ' If reading the gradient stops throws, solid fill is chosen. A count of 0 leaves
-                ' the fill choice as it was.
+                ' If reading the gradient stops throws, solid fill is chosen. A count of 0 also
+                ' chooses solid fill.
                 If Task.GetGroupedTaskMainShape(lowestTaskOfSelectedType).Fill.GradientStops.Count > 0 Then
                     radGradientFill.Checked = True
+                Else
+                    radSolidFill.Checked = True
                 End If
             Catch ex As Exception
                 radSolidFill.Checked = True
