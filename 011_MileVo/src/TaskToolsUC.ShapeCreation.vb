@@ -287,8 +287,8 @@ Partial Public Class TaskToolsUC
                                     End If
 
                                     If advOps.ProgBar.PctComplete > 100 Then
-                                        taskPct = CStr(100)
-                                        'If taskPct is greater than 100, set it to 100
+                                        advOps.ProgBar.PctComplete = 100
+                                        'If the pct complete value is greater than 100, set it to 100
                                     End If
 
                                 Catch ex As Exception
@@ -309,8 +309,8 @@ Partial Public Class TaskToolsUC
                         ' Builds the link text. Semicolons separate IDs and commas separate
                         ' sections. Example: UIDs 4 and 7 with code field Text1 give "MSP
                         ' UIDs:4;7,MSP MF:Unique ID,MSP CF:Text1".
-                        For i = 0 To UBound(uniqueids)
-                            shp.AlternativeText = shp.AlternativeText & uniqueids(i) & ";"
+                        For i = 0 To UBound(finaluids)
+                            shp.AlternativeText = shp.AlternativeText & finaluids(i) & ";"
                         Next
                         ' Drops the trailing ";" left by the loop.
                         shp.AlternativeText = Strings.Left(shp.AlternativeText, shp.AlternativeText.Length - 1)
@@ -712,8 +712,8 @@ Partial Public Class TaskToolsUC
                                     End If
 
                                     If advOps.ProgBar.PctComplete > 100 Then
-                                        taskPct = CStr(100)
-                                        'If taskPct is greater than 100, set it to 100
+                                        advOps.ProgBar.PctComplete = 100
+                                        'If the pct complete value is greater than 100, set it to 100
                                     End If
 
                                 Catch ex As Exception
@@ -771,8 +771,8 @@ Partial Public Class TaskToolsUC
 
                         ' Same link-text format as in ReturnNewMSPLinkedTaskShape.
                         _existingTask.AlternativeText = "MSP UIDs:"
-                        For i = 0 To UBound(uniqueids)
-                            _existingTask.AlternativeText = _existingTask.AlternativeText & uniqueids(i) & ";"
+                        For i = 0 To UBound(finaluids)
+                            _existingTask.AlternativeText = _existingTask.AlternativeText & finaluids(i) & ";"
                         Next
                         _existingTask.AlternativeText = Strings.Left(_existingTask.AlternativeText, _existingTask.AlternativeText.Length - 1)
                         _existingTask.AlternativeText = _existingTask.AlternativeText & ",MSP MF:Unique ID,MSP CF:" & cboMSPCodeField.Text
