@@ -382,19 +382,18 @@ Public Class TaskToolsWPF
 
         aryRefTasks = Task.GetTaskReferenceShapes(_existingTask)
         If aryRefTasks IsNot Nothing Then
-            Try
-                ' i still holds 0 here, so the connector looked up is the one named "BRASATEC Task
-                ' Shape,<task ID>,Reference Connector,<Id of the first reference shape>". That
-                ' single result sets the connector flag for every reference milestone in the loop
-                ' below. A missing name throws and leaves refConnector as Nothing.
-                refConnector = PPTUtilities.GetActivePpt.Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes("BRASATEC Task Shape," & Task.GetTaskShapeID(_existingTask) & ",Reference Connector," & aryRefTasks(i).Id)
-            Catch ex As Exception
-                refConnector = Nothing
-            End Try
-
-
             Dim ub As Integer = UBound(aryRefTasks)
             For i = 0 To ub
+                Try
+                    ' The connector looked up is the one named "BRASATEC Task Shape,<task ID>,
+                    ' Reference Connector,<Id of reference shape i>". That result sets the
+                    ' connector flag for this reference milestone. A missing name throws and
+                    ' leaves refConnector as Nothing.
+                    refConnector = PPTUtilities.GetActivePpt.Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes("BRASATEC Task Shape," & Task.GetTaskShapeID(_existingTask) & ",Reference Connector," & aryRefTasks(i).Id)
+                Catch ex As Exception
+                    refConnector = Nothing
+                End Try
+
                 Select Case Task.GetTaskShapePrimaryType(aryRefTasks(i)).ToLower
                     Case "baseline reference task"
                         _advOps.HasBaselineRefTask = True
@@ -1034,7 +1033,7 @@ Public Class TaskToolsWPF
                     End If
 
                     If _advOps.ProgBar.PctComplete < 1 Then _advOps.HasProgressBar = False
-                    If _advOps.ProgBar.PctComplete > 100 Then pctCompleteString = 100
+                    If _advOps.ProgBar.PctComplete > 100 Then _advOps.ProgBar.PctComplete = 100
                 Catch ex As Exception
                     _advOps.HasProgressBar = False
                 End Try
@@ -1104,9 +1103,9 @@ Public Class TaskToolsWPF
 
 
         With _advOps
-            ' Only the exact type "Milestone" takes the milestone reference fields. Combined types
-            ' such as "Task/Milestone" take the task ones.
-            If taskType.ToLower = "milestone" Then
+            ' The type "Milestone" and combined types such as "Task/Milestone" take the milestone
+            ' reference fields. Other types take the task ones.
+            If taskType.ToLower = "milestone" OrElse taskType.ToLower.EndsWith("/milestone") Then
                 If .HasBaselineRefMilestone = True Then AddToMSPDateArray(arrDates, dateCount, prj, validUIDs, min, "BaselineFinish")
                 If .HasDeadlineRefMilestone = True Then AddToMSPDateArray(arrDates, dateCount, prj, validUIDs, min, "Deadline")
                 If .HasOtherRefMilestone = True Then AddToMSPDateArray(arrDates, dateCount, prj, validUIDs, min, .OtherRefMSDateField)
@@ -1296,10 +1295,10 @@ Public Class TaskToolsWPF
                 returnIDs = MSPUtilities.GetValidUniqueIDs(prj, uidInts)
                 Dim invalidIDs() As Integer = MSPUtilities.GetInvalidUniqueIDs(prj, uidInts)
 
-                If returnIDs IsNot Nothing And returnIDs.Length > 0 Then
+                If returnIDs IsNot Nothing AndAlso returnIDs.Length > 0 Then
                     Dim result As Integer = vbNo
 
-                    If invalidIDs IsNot Nothing And invalidIDs.Length > 0 Then
+                    If invalidIDs IsNot Nothing AndAlso invalidIDs.Length > 0 Then
                         result = MsgBox("the following unique IDs could not be found in the project " & cboMSProjectFileNames.Text & vbNewLine & vbNewLine &
                                         String.Join(",", invalidIDs) & vbNewLine & vbNewLine &
                                         "Start and finish dates will be determined by the unique IDs that were found. would you like to continue?",
