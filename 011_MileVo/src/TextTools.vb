@@ -10,9 +10,10 @@ Public Class TextTools
         Dim rmarg As Double = 0
         Dim aln As PowerPoint.PpParagraphAlignment = PowerPoint.PpParagraphAlignment.ppAlignCenter
         Try
-            ' A failure on any shape ends the loop, and the exception is swallowed. Later shapes
-            ' in the selection stay unchanged.
+            ' A failure on one shape skips that shape, and the exception is swallowed. Later shapes
+            ' in the selection are still processed.
             For Each shp In ShapeUtilities.GetSelectedShapes()
+                Try
                 shp = GetCorrectShape(shp)
                 Select Case direction.ToLower
                     Case "left" 'set text to left of textbox
@@ -46,6 +47,8 @@ Public Class TextTools
                 ' Wrap is turned off so the label lays out on one line beyond the shape rather
                 ' than inside the space left between the margins.
                 shp.TextFrame.WordWrap = Microsoft.Office.Core.MsoTriState.msoFalse
+                Catch ex As Exception
+                End Try
             Next
         Catch ex As Exception
         End Try
@@ -147,7 +150,7 @@ Public Class TextTools
             Case "reference task", "baseline reference task", "other reference task"
                 'send the text to the bottom area of the swimlane.
                 SetTextAlignment("Bottom", shp)
-            Case "reference milestone", "baseline referene milestone", "deadline reference milestone", "other reference milestone"
+            Case "reference milestone", "baseline reference milestone", "deadline reference milestone", "other reference milestone"
                 'Put text at an appropriate point for a reference artifact.
                 SetTextAlignment(GetRecommendedTextDirectionFromTimeline(shp), shp)
             Case "progress bar"
@@ -263,6 +266,7 @@ Public Class TextTools
 
         Try
             For Each shp In ShapeUtilities.GetSelectedShapes()
+                Try
                 shp = GetCorrectShape(shp)
                 Select Case direction.ToLower
                     ' Moving text changes only one margin. Afterwards GetShapeTextAlignment no
@@ -292,6 +296,8 @@ Public Class TextTools
                             shp.Top = shp.Top + (1.8 / pcnt)
                         End If
                 End Select
+                Catch ex As Exception
+                End Try
             Next
         Catch ex As Exception
         End Try
