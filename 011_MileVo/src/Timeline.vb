@@ -348,42 +348,42 @@ Public Class Timeline
                     ' M and d accept one or two digits, so the unpadded month and day from the
                     ' concatenation parse.
                     Return DateTime.ParseExact("12/31/" & _finish.Year & " 23:59", "M/d/yyyy HH:mm", _
-                                                                  CultureInfo.CurrentCulture)
+                                                                  CultureInfo.InvariantCulture)
                 Case "Quarterly"
                     Select Case GetQuarter(_finish.Month)
                         Case 1
                             Return DateTime.ParseExact("3/31/" & _finish.Year & " 23:59", "M/d/yyyy HH:mm", _
-                                                                      CultureInfo.CurrentCulture)
+                                                                      CultureInfo.InvariantCulture)
                         Case 2
                             Return DateTime.ParseExact("6/30/" & _finish.Year & " 23:59", "M/d/yyyy HH:mm", _
-                                                                      CultureInfo.CurrentCulture)
+                                                                      CultureInfo.InvariantCulture)
                         Case 3
                             Return DateTime.ParseExact("9/30/" & _finish.Year & " 23:59", "M/d/yyyy HH:mm", _
-                                                                      CultureInfo.CurrentCulture)
+                                                                      CultureInfo.InvariantCulture)
                         Case 4
                             Return DateTime.ParseExact("12/31/" & _finish.Year & " 23:59", "M/d/yyyy HH:mm", _
-                                                                      CultureInfo.CurrentCulture)
+                                                                      CultureInfo.InvariantCulture)
                     End Select
                 Case "Quarterly & Monthly", "Monthly"
                     Select Case _finish.Month
                         Case 1, 3, 5, 7, 8, 10, 12
                             Return DateTime.ParseExact(_finish.Month & "/31/" & _finish.Year & " 23:59", "M/d/yyyy HH:mm", _
-                                                                      CultureInfo.CurrentCulture)
+                                                                      CultureInfo.InvariantCulture)
                         Case 4, 6, 9, 11
                             Return DateTime.ParseExact(_finish.Month & "/30/" & _finish.Year & " 23:59", "M/d/yyyy HH:mm", _
-                                                                      CultureInfo.CurrentCulture)
+                                                                      CultureInfo.InvariantCulture)
                         Case 2
                             If _finish.Year Mod 4 = 0 Then
                                 Return DateTime.ParseExact(_finish.Month & "/29/" & _finish.Year & " 23:59", "M/d/yyyy HH:mm", _
-                                                                                      CultureInfo.CurrentCulture)
+                                                                                      CultureInfo.InvariantCulture)
                             Else
                                 Return DateTime.ParseExact(_finish.Month & "/28/" & _finish.Year & " 23:59", "M/d/yyyy HH:mm", _
-                                                                                      CultureInfo.CurrentCulture)
+                                                                                      CultureInfo.InvariantCulture)
                             End If
                     End Select
                 Case "Monthly & Daily", "Daily"
                     Return DateTime.ParseExact(_finish.Month & "/" & _finish.Day & "/" & _finish.Year & " 23:59", "M/d/yyyy HH:mm", _
-                                                          CultureInfo.CurrentCulture)
+                                                          CultureInfo.InvariantCulture)
                 Case "Daily & Hourly", "Hourly"
                     Dim formatstring As String
                     ' Hours below 10 are written without a leading zero, and HH in ParseExact
@@ -394,7 +394,7 @@ Public Class Timeline
                         formatstring = "M/d/yyyy HH:mm"
                     End If
                     Return DateTime.ParseExact(_finish.Month & "/" & _finish.Day & "/" & _finish.Year & " " & _finish.Hour & ":59", formatstring, _
-                                                          CultureInfo.CurrentCulture)
+                                                          CultureInfo.InvariantCulture)
             End Select
         End Get
         Set(value As Date)
@@ -678,24 +678,24 @@ Public Class Timeline
         'For instance, this rutine changes a timeline that starts 5/23/2012, monthly, to 5/1/2012 in order to make the increments line up.
         Select Case _timelineFormat
             Case "Yearly"
-                startDt = DateTime.ParseExact("01/01/" & _start.Year, "MM/dd/yyyy", CultureInfo.CurrentCulture)
+                startDt = DateTime.ParseExact("01/01/" & _start.Year, "MM/dd/yyyy", CultureInfo.InvariantCulture)
             Case "Quarterly"
                 Select Case startDt.Month
                     Case 1 To 3
-                        startDt = DateTime.ParseExact("01/01/" & _start.Year, "MM/dd/yyyy", CultureInfo.CurrentCulture)
+                        startDt = DateTime.ParseExact("01/01/" & _start.Year, "MM/dd/yyyy", CultureInfo.InvariantCulture)
                     Case 4 To 6
-                        startDt = DateTime.ParseExact("04/01/" & _start.Year, "MM/dd/yyyy", CultureInfo.CurrentCulture)
+                        startDt = DateTime.ParseExact("04/01/" & _start.Year, "MM/dd/yyyy", CultureInfo.InvariantCulture)
                     Case 7 To 9
-                        startDt = DateTime.ParseExact("07/01/" & _start.Year, "MM/dd/yyyy", CultureInfo.CurrentCulture)
+                        startDt = DateTime.ParseExact("07/01/" & _start.Year, "MM/dd/yyyy", CultureInfo.InvariantCulture)
                     Case 10 To 12
-                        startDt = DateTime.ParseExact("10/01/" & _start.Year, "MM/dd/yyyy", CultureInfo.CurrentCulture)
+                        startDt = DateTime.ParseExact("10/01/" & _start.Year, "MM/dd/yyyy", CultureInfo.InvariantCulture)
                 End Select
             Case "Quarterly & Monthly", "Monthly"
-                startDt = DateTime.ParseExact(_start.Month & "/01/" & _start.Year, "M/dd/yyyy", CultureInfo.CurrentCulture)
+                startDt = DateTime.ParseExact(_start.Month & "/01/" & _start.Year, "M/dd/yyyy", CultureInfo.InvariantCulture)
             Case "Monthly & Weekly"
             Case "Weekly"
             Case "Monthly & Daily", "Daily"
-                startDt = DateTime.ParseExact(_start.Month & "/" & _start.Day & "/" & _start.Year & " 0:00", "M/d/yyyy H:mm", CultureInfo.CurrentCulture)
+                startDt = DateTime.ParseExact(_start.Month & "/" & _start.Day & "/" & _start.Year & " 0:00", "M/d/yyyy H:mm", CultureInfo.InvariantCulture)
             Case "Daily & Hourly", "Hourly"
                 Dim mins As String
                 If _start.Minute < 10 Then
@@ -704,7 +704,7 @@ Public Class Timeline
                 Else
                     mins = _start.Minute
                 End If
-                startDt = DateTime.ParseExact(_start.Month & "/" & _start.Day & "/" & _start.Year & " " & _start.Hour & ":" & mins, "M/d/yyyy H:mm", CultureInfo.CurrentCulture)
+                startDt = DateTime.ParseExact(_start.Month & "/" & _start.Day & "/" & _start.Year & " " & _start.Hour & ":" & mins, "M/d/yyyy H:mm", CultureInfo.InvariantCulture)
 
         End Select
 
@@ -1871,7 +1871,7 @@ Public Class Timeline
                     tempTL = "Quarterly & Monthly"
                 End If
                 newTimeline = New Timeline(Start, Finish, def.LeftMargin * 72, def.RightMargin * 72, def.TopMargin * 72, _
-                                           def.IncrementHeight * 72, def.AddYearLabels, "Quarterly & Monthly", def.ContrastingShades, _
+                                           def.IncrementHeight * 72, def.AddYearLabels, tempTL, def.ContrastingShades, _
                                            def.QuarterFormat, def.MonthFormat, def.DayFormat, def.HourFormat, _
                                            def.AddVerticalGrid, def.VerticalGridHeight, GetRecommendedGridlineFrequency(FentaLin.Timeline.TimelineFormat.QuarterlyAndMonthly), _
                                            ColorUtilities.ARGBToRGB(def.GridColorARGB), GetExistingTimelineLegendShapeStyles())
