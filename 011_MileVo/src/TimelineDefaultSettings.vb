@@ -34,7 +34,7 @@ Public Class TimelineDefaultSettings
     End Property
     Public Property MonthFormat As String
         Get
-            Return GetRegistryKeyValue("MonthFormat", "MM -number")
+            Return GetRegistryKeyValue("MonthFormat", "MM - number")
         End Get
         Set(value As String)
             SaveRegistryKeyValue("MonthFormat", value)
@@ -50,7 +50,7 @@ Public Class TimelineDefaultSettings
     End Property
     Public Property HourFormat As String
         Get
-            Return GetRegistryKeyValue("HourFormat", "MMM-d")
+            Return GetRegistryKeyValue("HourFormat", If(CultureInfo.CurrentCulture.Name = "en-US", "hh:00", "HH:00"))
         End Get
         Set(value As String)
             SaveRegistryKeyValue("HourFormat", value)
