@@ -35,6 +35,7 @@ Public Class TimelineToolsUC
         ' DPI relative to the 96 DPI baseline, e.g. 144 DPI gives 1.5. Every scaled offset in this
         ' class depends on this value being set before the layout code below runs.
         Globals.PresentationPro.ScalePct = gfx.DpiX / 96
+        gfx.Dispose()
 
         'POPULATE FORM VALUES
         ComboBoxPopulator.PopulateCBTimelineFormat(cboTimelineFormat)
@@ -346,8 +347,7 @@ Public Class TimelineToolsUC
 
     ''' <summary>
     ''' Snaps the picker dates to the chosen scale before checking them. Each assignment changes the
-    ''' pickers, so dt_ValueChanged runs for each one. Date literals are written in month/day/year
-    ''' order.
+    ''' pickers, so dt_ValueChanged runs for each one.
     ''' </summary>
     Private Function TimelineInputIsOkay() As Boolean
 
@@ -358,47 +358,47 @@ Public Class TimelineToolsUC
         ' Yearly runs from 1 January of the start year to 31 December of the finish year.
         Select Case cboTimelineFormat.Text.ToLower
             Case "yearly"
-                dtStart.Value = "01/01/" & dtStart.Value.Year
-                dtFinish.Value = "12/31/" & dtFinish.Value.Year
+                dtStart.Value = New Date(dtStart.Value.Year, 1, 1)
+                dtFinish.Value = New Date(dtFinish.Value.Year, 12, 31)
             ' The start moves to the first day of its quarter and the finish to the last day of
             ' its quarter, e.g. 15 May becomes 1 April and 3 August becomes 30 September.
             Case "quarterly"
                 Select Case dtStart.Value.Month
                     Case 1 To 3
-                        dtStart.Value = "01/01/" & dtStart.Value.Year
+                        dtStart.Value = New Date(dtStart.Value.Year, 1, 1)
                     Case 4 To 6
-                        dtStart.Value = "04/01/" & dtStart.Value.Year
+                        dtStart.Value = New Date(dtStart.Value.Year, 4, 1)
                     Case 7 To 9
-                        dtStart.Value = "07/01/" & dtStart.Value.Year
+                        dtStart.Value = New Date(dtStart.Value.Year, 7, 1)
                     Case 10 To 12
-                        dtStart.Value = "10/01/" & dtStart.Value.Year
+                        dtStart.Value = New Date(dtStart.Value.Year, 10, 1)
                 End Select
 
                 Select Case dtFinish.Value.Month
                     Case 1 To 3
-                        dtFinish.Value = "03/31/" & dtFinish.Value.Year
+                        dtFinish.Value = New Date(dtFinish.Value.Year, 3, 31)
 
                     Case 4 To 6
-                        dtFinish.Value = "06/30/" & dtFinish.Value.Year
+                        dtFinish.Value = New Date(dtFinish.Value.Year, 6, 30)
 
                     Case 7 To 9
-                        dtFinish.Value = "09/30/" & dtFinish.Value.Year
+                        dtFinish.Value = New Date(dtFinish.Value.Year, 9, 30)
 
                     Case 10 To 12
-                        dtFinish.Value = "12/31/" & dtFinish.Value.Year
+                        dtFinish.Value = New Date(dtFinish.Value.Year, 12, 31)
                 End Select
             ' The finish uses the 28th because every month has one.
             Case "quarterly & monthly", "monthly"
-                dtStart.Value = dtStart.Value.Month & "/01/" & dtStart.Value.Year
-                dtFinish.Value = dtFinish.Value.Month & "/28/" & dtFinish.Value.Year
+                dtStart.Value = New Date(dtStart.Value.Year, dtStart.Value.Month, 1)
+                dtFinish.Value = New Date(dtFinish.Value.Year, dtFinish.Value.Month, 28)
             ' Covers whole days, from midnight at the start to 11:59 PM at the finish.
             Case "monthly & daily", "daily"
-                dtStart.Value = dtStart.Value.Month & "/" & dtStart.Value.Day & "/" & dtStart.Value.Year & " 12:00 AM"
-                dtFinish.Value = dtFinish.Value.Month & "/" & dtFinish.Value.Day & "/" & dtFinish.Value.Year & " 11:59 PM"
+                dtStart.Value = New Date(dtStart.Value.Year, dtStart.Value.Month, dtStart.Value.Day, 0, 0, 0)
+                dtFinish.Value = New Date(dtFinish.Value.Year, dtFinish.Value.Month, dtFinish.Value.Day, 23, 59, 0)
             ' The start is set on the hour and the finish at minute 59 of its hour.
             Case "daily & hourly", "hourly"
-                dtStart.Value = dtStart.Value.Month & "/" & dtStart.Value.Day & "/" & dtStart.Value.Year & " " & dtStart.Value.Hour & ":00"
-                dtFinish.Value = dtFinish.Value.Month & "/" & dtFinish.Value.Day & "/" & dtFinish.Value.Year & " " & dtFinish.Value.Hour & ":59"
+                dtStart.Value = New Date(dtStart.Value.Year, dtStart.Value.Month, dtStart.Value.Day, dtStart.Value.Hour, 0, 0)
+                dtFinish.Value = New Date(dtFinish.Value.Year, dtFinish.Value.Month, dtFinish.Value.Day, dtFinish.Value.Hour, 59, 0)
         End Select
 
         'VALIDATE INPUT
@@ -855,7 +855,7 @@ Public Class TimelineToolsUC
                 cboHourFormat.Enabled = True
                 chkYearLabels.Enabled = True
             Case Else
-                cboQuarterFormat.BackColor = System.Drawing.ColorTranslator.FromHtml("#FF9999")
+                cboTimelineFormat.BackColor = System.Drawing.ColorTranslator.FromHtml("#FF9999")
         End Select
     End Sub
 
