@@ -541,6 +541,7 @@ Partial Public Class TaskToolsUC
         Dim frm As New frmDisplayExamples
 
         frm.ShowDialog()
+        frm.Dispose()
 
 
     End Sub
