@@ -86,10 +86,12 @@ Public Class UCSplitContainer
         If Not (_container.Parent.GetType() Is GetType(TaskToolsUC)) And Not (_container.Parent.GetType() Is GetType(SwimlaneToolsUC)) And Not (_container.Parent.GetType() Is GetType(TimelineToolsUC)) Then
             ' In a nested timeline section, checkboxes beside it move too, except chkFollowLegend.
             If _container.Parent.Parent.Parent.Parent.Parent.Name = "TimelineToolsUC" Then
-                For Each Ctrl As Control In CType(container.Parent.Parent.Parent.Parent, SplitContainer).Panel2.Controls
+                Dim checkPanel As Control = CType(container.Parent.Parent.Parent.Parent, SplitContainer).Panel2
+                Dim sectionTop As Integer = checkPanel.PointToClient(container.Parent.PointToScreen(container.Location)).Y
+                For Each Ctrl As Control In checkPanel.Controls
                     If InStr(Ctrl.GetType().ToString(), "CheckBox") Then
                         If Ctrl.Name <> "chkFollowLegend" Then
-                            If Ctrl.Top > container.Top Then
+                            If Ctrl.Top > sectionTop Then
                                 Ctrl.Top += height
                             End If
                         End If
