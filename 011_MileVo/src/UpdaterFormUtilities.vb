@@ -48,6 +48,7 @@ Public Class UpdaterFormUtilities
         ' Layout sizes are written for 96 DPI and multiplied by this factor; at 144 DPI it is 1.5,
         ' so the 200 wide text box becomes 300.
         Globals.PresentationPro.ScalePct = (g.DpiX / 96)
+        g.Dispose()
 
         taskShapeArray = Task.GetOnlyMainTaskShapeArray(GetActivePpt, GetActiveSlideID)
 
@@ -86,6 +87,7 @@ Public Class UpdaterFormUtilities
         End Try
 
         Dim j = UBound(taskShapeArray)
+        _rowCount = 0
         counter = 0
         Do While counter <= j
             AddNewControls(currentTop, taskShapeArray(counter), existingTimeline)
@@ -254,6 +256,7 @@ Public Class UpdaterFormUtilities
                     ' With no project object the update ends here, before any shape text or dates
                     ' are written.
                     If msProject Is Nothing Then
+                        _numBlankUIDs = 0
                         Exit Sub
                     End If
 
