@@ -8,7 +8,7 @@ Public Class WPFHelper
 
 	Public Shared Sub LoadColorPicker(cp As CyraVik.WPF.Extended.LanviZo)
 
-		Dim oSld As Microsoft.Office.Interop.PowerPoint.Slide = GetActivePpt.Slides(1)
+		Dim oSld As Microsoft.Office.Interop.PowerPoint.Slide = If(GetActivePpt.Slides.Count > 0, GetActivePpt.Slides(1), Nothing)
 		' Only the first design's slide master supplies the theme, so other designs are
 		' ignored.
 		Dim oTheme As Microsoft.Office.Core.Theme = GetActivePpt.Designs(1).SlideMaster.Theme
@@ -58,10 +58,10 @@ Public Class WPFHelper
 
 	Public Shared Sub SetWhiteForeground(UserControl As System.Windows.Media.Visual)
 		For Each v As Visual In UserControl.GetChildren(True)
-			' Select Case True runs only the first matching case, so a visual matching
-			' "textblock" is never tested against the later cases.
+			' Select Case True runs only the first matching case, so a TextBlock
+			' is never tested against the later cases.
 			Select Case True
-				Case v.ToString.ToLower.Contains("textblock")
+				Case TypeOf v Is TextBlock
 					CType(v, TextBlock).Foreground = New SolidColorBrush(Media.Colors.White)
 				Case v.ToString.ToLower.Contains("radio")
 					CType(v, RadioButton).Foreground = New SolidColorBrush(Media.Colors.White)
