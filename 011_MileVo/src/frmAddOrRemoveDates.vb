@@ -139,7 +139,7 @@ Public Class frmAddOrRemoveDates
                         mainShape.TextFrame.TextRange.Text = Task.GetTaskMainText(mainShape)
 
                         'Exception:  If main text is blank and we are adding a date to both sides, then we need to add a dash as a placeholder to allow left/right progress markers.
-                        If mainShape.TextFrame.TextRange.Text = "" And displayStartLeft And displayFinishRight Then
+                        If mainShape.TextFrame.TextRange.Text = "" And (displayStartLeft Or displayFinishLeft) And (displayStartRight Or displayFinishRight) Then
                             mainShape.TextFrame.TextRange.Text = "-"
                         End If
 
