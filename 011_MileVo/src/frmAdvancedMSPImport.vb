@@ -149,6 +149,9 @@ Public Class frmAdvancedMSPImport
         chkAddRefTasks_CheckedChanged(chkAddOtherRefTasks, Nothing)
         chkAddOtherRefMSs_CheckedChanged(chkAddBaselineRefMSs, Nothing)
         chkImportAsMilestones_CheckedChanged(chkImportAsMilestones, Nothing)
+        chkAddBaselineRefTasks_CheckedChanged(chkAddBaselineRefTasks, Nothing)
+        chkAddBaselineRefMSs_CheckedChanged(chkAddBaselineRefMSs, Nothing)
+        chkAddDeadlineRefMSs_CheckedChanged(chkAddDeadlineRefMSs, Nothing)
 
     End Sub
 
