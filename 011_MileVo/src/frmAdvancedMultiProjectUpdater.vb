@@ -58,6 +58,7 @@ Public Class frmAdvancedMultiProjectUpdater
         MsgBox("Update complete", vbInformation, "BRASATEC Presentation Professional")
 
         Call SetControlsBusyStatus(False)
+        Call chkReadMSP_CheckedChanged(chkReadMSP, EventArgs.Empty)
     End Sub
 
     Private Sub btnBrowse_Click(sender As Object, e As EventArgs) Handles btnBrowse.Click
