@@ -43,8 +43,9 @@ Public Class frmAdvancedTaskOptions
         End If
 
         Dim refTaskDateIsInvalid = False
-        If (dtRefTaskFinish.Value < dtRefTaskStart.Value) Then
+        If (chkAddRefTask.Checked AndAlso dtRefTaskFinish.Value < dtRefTaskStart.Value) Then
             refTaskDateIsInvalid = True
+            isValid = False
         End If
 
         If isValid = False Then
