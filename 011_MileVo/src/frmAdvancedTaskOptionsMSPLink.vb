@@ -105,7 +105,7 @@ Public Class frmAdvancedTaskOptionsMSPLink
                 Dim startFinishFields() As String = Split(Me.cboOtherRefTaskDateFields.Text, "/")
                 .HasOtherRefTask = True
                 .OtherRefTaskStartField = startFinishFields(0)
-                .OtherRefTaskFinishField = startFinishFields(1)
+                If startFinishFields.Length > 1 Then .OtherRefTaskFinishField = startFinishFields(1)
                 .OtherRefTaskShapeStyle = Me.cboOtherRefTaskShapeStyle.Text
                 .OtherRefTaskRelativeSizePercentage = CInt(Me.numOtherRefTaskRelSize.Value)
                 .OtherRefTaskShapeColorRGB = Me.cpOtherRefTaskColor.CurrentColor.RGB
@@ -163,7 +163,7 @@ Public Class frmAdvancedTaskOptionsMSPLink
         ComboBoxPopulator.PopulateCBTextAlignment(Me.cboBaselineRefMSTextAlignment)
         ComboBoxPopulator.PopulateCBTextAlignment(Me.cboOtherRefTaskTextAlignment)
         ComboBoxPopulator.PopulateCBTextAlignment(Me.cboDeadlineRefMSTextAlignment)
-        ComboBoxPopulator.PopulateCBTextAlignment(Me.cboOtherRefTaskTextAlignment)
+        ComboBoxPopulator.PopulateCBTextAlignment(Me.cboOtherRefMSTextAlignment)
 
         Call ComboBoxPopulator.PopulateMSPPctCompleteOptions(Me.cboProjectPctCompleteField)
         Call ComboBoxPopulator.PopulateMSPStartFinishFields(Me.cboOtherRefTaskDateFields)
