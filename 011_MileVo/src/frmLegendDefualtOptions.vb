@@ -159,14 +159,19 @@ Public Class frmLegendDefualtOptions
             ' Saves every legend type, not only the visible one, because each type's edits are
             ' kept in memory until now. A failure on one type is skipped so the rest are still
             ' saved.
+            Dim allSaved As Boolean = True
             For i = 0 To Me.cboLegendType.Items.Count - 1
                 Try
                     Globals.PresentationPro.Defaults(Me.cboLegendType.Items(i)).SaveRegistryValues()
                 Catch ex As Exception
-
+                    allSaved = False
                 End Try
             Next
-            MsgBox("All default legend settings saved.", MsgBoxStyle.Information, "Presentation Professional")
+            If allSaved Then
+                MsgBox("All default legend settings saved.", MsgBoxStyle.Information, "Presentation Professional")
+            Else
+                MsgBox("Some default legend settings could not be saved.", MsgBoxStyle.Exclamation, "Presentation Professional")
+            End If
         Else
             MsgBox("Invalid input detected. Please correct input and try agian. Controls with " & _
                    "invalid input will be highlighted red.", MsgBoxStyle.Exclamation, "Presentation Professional")
@@ -358,7 +363,7 @@ Public Class frmLegendDefualtOptions
             ' without adding a type.
             If newLegendName = "" Then
                 goodNewLegendName = True
-            ElseIf newLegendName.Length < 50 And Not newLegendName.Contains("/") And Not newLegendName.Contains(",") Then
+            ElseIf newLegendName.Length <= 50 And Not newLegendName.Contains("/") And Not newLegendName.Contains(",") Then
 
                 ' Duplicate names are matched without regard to case, so "task" is rejected when
                 ' "Task" exists.
