@@ -11,6 +11,10 @@ Public Class frmShapeTextTools
     ''' While False, cboDisplayOnly text changes do not rebuild the task list.
     ''' </summary>
     Private _update As Boolean = True
+    ''' <summary>
+    ''' True once the list columns have been scaled to the display DPI.
+    ''' </summary>
+    Private _columnsScaled As Boolean = False
 
     Private Sub frmShapeTextTools_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         PopulateDisplayTypes()
@@ -24,9 +28,12 @@ Public Class frmShapeTextTools
         ' At 144 DPI this gives 1.5, so a 230 pixel column becomes 345.
         Globals.PresentationPro.ScalePct = (g.DpiX / 96)
         g.Dispose()
-        For i = 0 To Me.lsvTasks.Columns.Count - 1
-            Me.lsvTasks.Columns(i).Width = Me.lsvTasks.Columns(i).Width * Globals.PresentationPro.ScalePct
-        Next
+        If Not _columnsScaled Then
+            For i = 0 To Me.lsvTasks.Columns.Count - 1
+                Me.lsvTasks.Columns(i).Width = Me.lsvTasks.Columns(i).Width * Globals.PresentationPro.ScalePct
+            Next
+            _columnsScaled = True
+        End If
         Try
             ' Only the Clear is guarded, so setting Text to "All" below still fires TextChanged
             ' and fills the list.
@@ -179,8 +186,10 @@ Public Class frmShapeTextTools
         Dim supShp As PowerPoint.Shape
         For Each supShp In PPTUtilities.GetActivePpt.Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes
             If supShp.Name.ToLower.Contains("reference connector") Then
-                If supShp.ConnectorFormat.BeginConnectedShape.Name = ogShp.Name Or _
-                   supShp.ConnectorFormat.EndConnectedShape.Name = ogShp.Name Then
+                If (supShp.ConnectorFormat.BeginConnected = Microsoft.Office.Core.MsoTriState.msoTrue AndAlso _
+                    supShp.ConnectorFormat.BeginConnectedShape.Name = ogShp.Name) OrElse _
+                   (supShp.ConnectorFormat.EndConnected = Microsoft.Office.Core.MsoTriState.msoTrue AndAlso _
+                    supShp.ConnectorFormat.EndConnectedShape.Name = ogShp.Name) Then
                     supShp.Delete()
                     ' Only the first matching connector is removed.
                     Exit For
