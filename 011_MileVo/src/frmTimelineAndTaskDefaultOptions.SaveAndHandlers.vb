@@ -114,9 +114,9 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
         If Not InputValidation.InputIsNumeric(cboSwimlaneFontSize.Text) Then
             userInputIsOkay = False
         Else
-            ' Only negative sizes fail here, so 0 and 0.5 pass. The TextChanged handler marks
+            ' Sizes below 1 fail here, such as 0 or 0.5. The TextChanged handler marks
             ' anything below 1 red.
-            If CDbl(cboSwimlaneFontSize.Text) < 0 Then
+            If CDbl(cboSwimlaneFontSize.Text) < 1 Then
                 userInputIsOkay = False
                 ' A failure here also marks the box red, as the TextChanged handler does.
                 cboSwimlaneFontSize.BackColor = Drawing.ColorTranslator.FromHtml("#FF9999")
@@ -343,7 +343,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
             Me.cboImportCodingField.Text = "Auto"
             Me.cboImportCodingField.Enabled = False
             Me.chkImportAddCompleteLegends.Checked = False
-            Me.chkImportAddCompleteLegends.Enabled = True
+            Me.chkImportAddCompleteLegends.Enabled = False
         End If
         ' The sender is matched by its Name string, so renaming cboTimelineFormat silently turns
         ' off the gridline refresh.
@@ -435,7 +435,10 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
         sf.Alignment = StringAlignment.Center
         sf.LineAlignment = StringAlignment.Center
         ' The text is centered in the tab rectangle from GetTabRect rather than in e.Bounds.
-        g.DrawString(tp.Text, f, br, tabRect, New StringFormat(sf))
+        g.DrawString(tp.Text, f, br, tabRect, sf)
+        sf.Dispose()
+        f.Dispose()
+        br.Dispose()
     End Sub
 
     Private Sub btnSeeExamples_Click(sender As Object, e As EventArgs) Handles btnSeeExamples.Click
@@ -449,7 +452,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
 
             Exit Sub
         End If
-        ' Sizes below 1, such as 0 or 0.5, are shown red here. InputIsOkay only rejects negative
+        ' Sizes below 1, such as 0 or 0.5, are shown red here. InputIsOkay rejects the same
         ' sizes.
         If CDbl(cboSwimlaneFontSize.Text) < 1 Then
             cboSwimlaneFontSize.BackColor = Drawing.ColorTranslator.FromHtml("#FF9999")
