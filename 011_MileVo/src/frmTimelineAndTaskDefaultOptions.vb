@@ -92,7 +92,8 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
         WPFHelper.LoadColorPicker(Me.cpBLRefMSColor)
         WPFHelper.LoadColorPicker(Me.cpDeadlineRefMSColor)
         WPFHelper.LoadColorPicker(Me.cpOtherRefMSColor)
-        WPFHelper.LoadColorPicker(Me.cpOtherRefMSColor)
+        'progress bar fill color picker
+        WPFHelper.LoadColorPicker(Me.cpProgressBarColor)
         'status line color picker
         WPFHelper.LoadColorPicker(Me.cpStatusLineColor)
     End Sub
