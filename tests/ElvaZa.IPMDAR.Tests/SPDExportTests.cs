@@ -105,6 +105,73 @@ namespace ElvaZa.IPMDAR.Tests
             Assert.Equal(shifts.Count, shifts.Select(w => w.ToString()).Distinct().Count());
         }
 
+        /// <summary>
+        /// Makes the sample calendar's one exception recur as the test sets it up, exports, and gives the dates written.
+        /// The sample is closed unsaved afterwards, so the next test reads it anew.
+        /// </summary>
+        string[] ExceptionDates(Action<Microsoft.Office.Interop.MSProject.Exception> setUp)
+        {
+            Application msp = null;
+            var rows = Export((s, app) =>
+            {
+                s.ExportOption = OperationOption.AllTasks;
+                s.CreateCalendarExceptionsFile = true;
+                setUp(app.ActiveProject.Calendar.Exceptions[1]);
+                msp = app;
+            }, "CalendarExceptions");
+            msp.FileCloseEx(PjSaveType.pjDoNotSave);
+            return rows.Select(r => ((DateTime)r["ExceptionDate"]).ToString("yyyy-MM-dd")).ToArray();
+        }
+
+        // A yearly exception on February 29 falls on February 28 in the years between, and the calendar still exports.
+        [Fact]
+        public void YearlyExceptionOnFebruary29_FallsOnThe28thInOtherYears()
+        {
+            var dates = ExceptionDates(e =>
+            {
+                e.Type = PjExceptionType.pjYearlyMonthDay;
+                e.Start = new DateTime(2024, 1, 1);
+                e.Month = PjMonth.pjFebruary;
+                e.MonthDay = 29;
+                e.Occurrences = 2;
+            });
+
+            Assert.Equal(new[] { "2024-02-29", "2025-02-28" }, dates);
+        }
+
+        // June 2024 begins on a Saturday: from Sunday the 2nd, the first Monday is the 3rd, though it lies in the month's second row.
+        [Fact]
+        public void MonthlyFirstMonday_StartsWithTheFirstMondayAfterStart()
+        {
+            var dates = ExceptionDates(e =>
+            {
+                e.Type = PjExceptionType.pjMonthlyPositional;
+                e.Start = new DateTime(2024, 6, 2);
+                e.MonthItem = PjExceptionItem.pjItemMonday;
+                e.MonthPosition = PjExceptionPosition.pjFirst;
+                e.Occurrences = 3;
+            });
+
+            Assert.Equal(new[] { "2024-06-03", "2024-07-01", "2024-08-05" }, dates);
+        }
+
+        // Every second month from November 20, when November's first Monday has passed, begins in January of the next year.
+        [Fact]
+        public void MonthlyExceptionRollingPastDecember_MovesToTheNextYear()
+        {
+            var dates = ExceptionDates(e =>
+            {
+                e.Type = PjExceptionType.pjMonthlyPositional;
+                e.Start = new DateTime(2024, 11, 20);
+                e.MonthItem = PjExceptionItem.pjItemMonday;
+                e.MonthPosition = PjExceptionPosition.pjFirst;
+                e.Period = 2;
+                e.Occurrences = 2;
+            });
+
+            Assert.Equal(new[] { "2025-01-06", "2025-03-03" }, dates);
+        }
+
         // The workbook gives each list section a sheet of its own rows.
         [Fact]
         public void ExcelExport_WritesEachSectionsOwnRows()
