@@ -49,4 +49,12 @@ Public Class TimelineAndDisplayTests
         Assert.DoesNotContain(slide.Shapes.Cast(Of PowerPoint.Shape), Function(s) s.Name.Contains(",Gantt "))
     End Sub
 
+    <Fact>
+    Public Sub SuggestsTheSavedQuarterlyFormatForAThreeYearSpan()
+        Dim slide = AddIn.Start()
+        AddIn.Pro.Defaults.TimelineDefaults.TimelineFormat = "Quarterly"
+        Dim suggested = MileVo.Timeline.ReturnSuggestedTimeline(slide.Presentation, slide.SlideID, #1/15/2025#, #12/15/2027#)
+        Assert.Equal("Quarterly", suggested.TimelineFormat)
+    End Sub
+
 End Class
