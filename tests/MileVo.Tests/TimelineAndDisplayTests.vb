@@ -57,4 +57,22 @@ Public Class TimelineAndDisplayTests
         Assert.Equal("Quarterly", suggested.TimelineFormat)
     End Sub
 
+    <Fact>
+    Public Sub PutsATaskOnAYearlyTimelineAtItsDayOfTheYear()
+        Dim slide = AddIn.Start() : AddIn.Import(slide)
+        Dim pres = slide.Presentation, id = slide.SlideID
+        Dim old = MileVo.Timeline.ReturnTimelineObject(pres, id)
+        MileVo.Timeline.DestroyTimeline(pres, id)
+        Dim made As New MileVo.Timeline(old.Start, old.Finish, old.LeftMargin, old.RightMargin, old.TopMargin, old.IncrementHeight, old.HasYearLabels,
+                                        "Yearly", old.HasContrastingShades, old.QuarterFormat, old.MonthFormat, old.DayFormat, old.HourFormat, old.HasVerticalGrid,
+                                        CStr(old.VerticalGridHeight / 72), old.GLFrequency, old.GridLineColorRGB, New MileVo.ShapeStyles(AddIn.LegendOf(slide, "Timeline")))
+        made.CreateTimeline(pres, id)
+        MileVo.Task.UpdateAllTaskShapesToTimeline(made)
+
+        ' Backend runs from 17 to 30 January 2025: 16 day slots in, 14 slots wide.
+        Dim backend = AddIn.Named(slide, "Backend"), slot = made.SmallestIncrementWidth / 365
+        Assert.Equal(made.LeftMargin + 16 * slot, backend.Left, 0.5)
+        Assert.Equal(14 * slot, backend.Width, 0.5)
+    End Sub
+
 End Class
