@@ -23,6 +23,18 @@ Public Class StatusAndProgressTests
         Assert.Equal(#1/21/2025#, MileVo.StatusLine.GetStatusLineDate(line))
     End Sub
 
+    <Fact>
+    Public Sub RedrawsTheStatusLineOfTheSlideAskedForNotOfTheActiveOne()
+        Dim first = AddIn.Start() : AddIn.Import(first)
+        MileVo.StatusLine.AddStatusLine(#1/21/2025#, "Solid", 1, 0)
+        Dim second = AddIn.Start() : AddIn.Import(second)
+        MileVo.StatusLine.AddStatusLine(#1/10/2025#, "Solid", 1, 0)
+
+        MileVo.StatusLine.ReDrawStatusLine(first.Presentation, first.SlideID)
+        Assert.Equal(#1/21/2025#, MileVo.StatusLine.GetStatusLineDate(MileVo.StatusLine.GetStatusLineShape(first.Presentation, first.SlideID)))
+        Assert.Equal(#1/10/2025#, MileVo.StatusLine.GetStatusLineDate(MileVo.StatusLine.GetStatusLineShape(second.Presentation, second.SlideID)))
+    End Sub
+
     ''' <summary>Bars of 20% on Backend (17 to 30 January) and Frontend (21 to 30 January), a status line on 24 January.</summary>
     Private Shared Function WithProgressBars() As PowerPoint.Slide
         Dim slide = AddIn.Start() : AddIn.Import(slide)
