@@ -257,7 +257,7 @@ Public Class OldVersionConverter
                     Try
                         ' If reading the status date throws, the status line is queued for
                         ' deletion instead.
-                        shp.Name = "BRASATEC Status Line Shape," & prj.StatusDate
+                        shp.Name = "BRASATEC Status Line Shape," & If(TypeOf prj.StatusDate Is Date, CDate(prj.StatusDate).ToString("s", Globalization.CultureInfo.InvariantCulture), prj.StatusDate)
                     Catch ex As Exception
                         AddShapeToDeleteIntoArray(shp)
                     End Try
