@@ -24,4 +24,21 @@ Public Class SettingsTemplateTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub KeepsTheSettingsWhenATemplateFileIsNotValidJson()
+        AddIn.Start()
+        Dim file = Path.Combine(Path.GetTempPath(), "Broken.json")
+        Dim margin = AddIn.Pro.Defaults.TimelineDefaults.LeftMargin
+        Try
+            AddIn.Pro.Defaults.TimelineDefaults.LeftMargin = 1.75
+            IO.File.WriteAllText(file, "{""TimelineDefaults"": {""LeftMargin"": 0.5,")
+
+            Assert.False(MileVo.SettingsTemplate.DeSerializeSettingsTemplate(file))
+            Assert.Equal(1.75, AddIn.Pro.Defaults.TimelineDefaults.LeftMargin)
+        Finally
+            IO.File.Delete(file)
+            AddIn.Pro.Defaults.TimelineDefaults.LeftMargin = margin
+        End Try
+    End Sub
+
 End Class
