@@ -28,4 +28,16 @@ Public Class LegendTests
         Assert.NotEqual(RGB(200, 0, 0), AddIn.Named(slide, "Build").Fill.ForeColor.RGB)
     End Sub
 
+    <Fact>
+    Public Sub AddsALegendForATypeThatHasNoDefaultsYet()
+        Dim slide = AddIn.Start() : AddIn.Import(slide)
+        Try
+            MileVo.Legend.AddLegend("Gate", "Rectangle", Nothing)
+            Assert.Equal("Gate", AddIn.LegendOf(slide, "Gate").TextFrame.TextRange.Text)
+        Finally
+            ' The new type stays in the registry's list of legend types: take it out again.
+            AddIn.Pro.Defaults("Gate")?.RemoveLegendTypeFromRegistry()
+        End Try
+    End Sub
+
 End Class
