@@ -380,8 +380,10 @@ Public Class LegendDefaultSettings
 
 		' Defaults are written only when the type's key does not exist yet, so values a user has
 		' saved are never overwritten.
-		If My.Computer.Registry.CurrentUser.OpenSubKey("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings\" & _legendType) Is Nothing Then
-			My.Computer.Registry.CurrentUser.CreateSubKey("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings\" & _legendType)
+		Dim typeKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings\" & _legendType)
+		If typeKey IsNot Nothing Then typeKey.Close()
+		If typeKey Is Nothing Then
+			My.Computer.Registry.CurrentUser.CreateSubKey("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings\" & _legendType).Close()
 
 			My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings\" & _legendType, "_gradientFill", False)
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings\" & _legendType, "_mainShapeARGB", _mainShapeARGB)
@@ -530,8 +532,7 @@ Public Class LegendDefaultSettings
 		Next i
 
 		' Makes sure the parent key exists before LegendTypes is written under it.
-		If My.Computer.Registry.CurrentUser.OpenSubKey("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings") Is Nothing Then _
-				My.Computer.Registry.CurrentUser.CreateSubKey("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings")
+		My.Computer.Registry.CurrentUser.CreateSubKey("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings").Close()
 
 		If Not TypeFound Then
 			My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings", "LegendTypes", legendTypes & "," & LegendType)

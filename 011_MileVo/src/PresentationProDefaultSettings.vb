@@ -158,8 +158,8 @@ Public Class PresentationProDefaultSettings
 
        Public Sub New()
 		' Both registry paths exist before any legend reads its values.
-		RegistryHelper.CreateRegistryPath("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings")
-		RegistryHelper.CreateRegistryPath($"{Globals.PresentationPro.BRASATECApp.BaseRegistryPath}\Default Settings\Default Legend Settings")
+		RegistryHelper.CreateRegistryPath("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings").Close()
+		RegistryHelper.CreateRegistryPath($"{Globals.PresentationPro.BRASATECApp.BaseRegistryPath}\Default Settings\Default Legend Settings").Close()
 
            Dim i As Integer
            Dim LegendTypes() As String = LegendDefaultSettings.LegendTypesArray
