@@ -577,7 +577,7 @@ Public Class PresentationProRibbon
 
         cboLegendShape.Items.Clear()
         Select Case cboLegendType.Text
-            Case "Task", "Summary", "Task Complete"
+            Case "Task", "Summary", "Task Complete", "Summary Complete"
                 CreateRibbonDropDownItems("Rectangle")
                 CreateRibbonDropDownItems("Rounded Rectangle")
                 CreateRibbonDropDownItems("Circles W/Bar")
