@@ -294,7 +294,7 @@ Public Class OldVersionConverter
                     ConvertProgressBarShape(shp)
                 Else
                     ' Cancel or a non-numeric entry stops the conversion.
-                    If MsgBox("Error - """ & shpUIDs(0) & """ is not a valid Unique ID for the shape """ & shp.TextFrame.TextRange.Text & """. Please enter the Microsoft Project Unique ID you would like to map to this shape.", vbOKCancel + vbCritical + vbQuestion, "BRASATEC Presentation Professional") = MsgBoxResult.Ok Then
+                    If MsgBox("Error - """ & shpUIDs(0) & """ is not a valid Unique ID for the shape """ & shp.TextFrame.TextRange.Text & """. Please enter the Microsoft Project Unique ID you would like to map to this shape.", vbOKCancel + vbQuestion, "BRASATEC Presentation Professional") = MsgBoxResult.Ok Then
                         Dim enteredUID As String = InputBox("Enter the Unique ID that maps to  """ & shp.TextFrame.TextRange.Text & """.", "BRASATEC Presentation Professional")
                         If IsNumeric(enteredUID) Then
                             shpUIDs(0) = enteredUID

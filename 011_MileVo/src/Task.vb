@@ -162,7 +162,7 @@ Partial Public Class Task
         Dim CreatedTaskShape As PowerPoint.Shape = Nothing
 
         If exists Is Nothing Then
-            Dim answer = MsgBox("A timeline does not exist on this slide for task shapes to be put on. Would you like to create one?", MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Presentation Professional")
+            Dim answer = MsgBox("A timeline does not exist on this slide for task shapes to be put on. Would you like to create one?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Presentation Professional")
             If answer = MsgBoxResult.Yes Then
                 exists = Timeline.ReturnSuggestedTimeline(Pres, SlideID, TaskStart, TaskFinish)
                 exists.CreateTimeline(Pres, SlideID)

@@ -398,7 +398,7 @@ Public Class frmLegendDefualtOptions
         If Me.cboLegendType.Text.ToLower <> "task" And Me.cboLegendType.Text.ToLower <> "summary" And Me.cboLegendType.Text.ToLower <> "milestone" And _
             Me.cboLegendType.Text.ToLower <> "timeline" And Me.cboLegendType.Text.ToLower <> "task complete" And Me.cboLegendType.Text.ToLower <> "summary complete" And _
             Me.cboLegendType.Text.ToLower <> "milestone complete" Then
-            If MsgBox("Are you sure you want to remove the legend type " & Me.cboLegendType.Text & " from memory?", vbCritical Or vbYesNo Or vbQuestion, "Presentation Professional") = vbYes Then
+            If MsgBox("Are you sure you want to remove the legend type " & Me.cboLegendType.Text & " from memory?", vbYesNo Or vbQuestion, "Presentation Professional") = vbYes Then
                 Globals.PresentationPro.Defaults(Me.cboLegendType.Text).RemoveLegendTypeFromRegistry()
                 Me.cboLegendType.Items.Remove(Me.cboLegendType.Text)
                 ' Switching back to Task runs the color capture while _currentLegendType still
