@@ -35,4 +35,19 @@ Public Class DatesAndLinksTests
         Assert.Equal("Finish-to-Start", MileVo.Dependencies.GetDependencyLinkType(link))
     End Sub
 
+    <Fact>
+    Public Sub ReconnectingAStartToFinishLinkKeepsItsEndsOnTheBarCapsItWasDrawnTo()
+        Dim slide = AddIn.Start() : AddIn.Import(slide)
+        Dim styles As New MileVo.ShapeStyles("Circles W/Bar", False, RGB(0, 0, 255), RGB(0, 0, 255), RGB(0, 0, 255), False, 0, 1, False, False, 0, 10, "Center", False, False, False)
+        Dim from = MileVo.Task.CreateTaskShape(slide.Presentation, slide.SlideID, "Task", #1/20/2025 8:00AM#, #1/24/2025 5:00PM#, "Later", 0.1, 0.15, styles)
+        Dim [to] = MileVo.Task.CreateTaskShape(slide.Presentation, slide.SlideID, "Task", #1/13/2025 8:00AM#, #1/17/2025 5:00PM#, "Earlier", 0.1, 0.15, styles)
+        MileVo.Dependencies.CreateDependencyLink(from, [to], "Start-to-Finish", RGB(255, 0, 0), 2)
+        Dim link = slide.Shapes.Cast(Of Microsoft.Office.Interop.PowerPoint.Shape).Single(Function(s) s.Name.Contains(",Dependency Link,"))
+        MileVo.Dependencies.ReconnectDependencyLines(slide.Presentation, slide.SlideID)
+
+        ' The start cap (member 2) of the predecessor, the finish cap (member 3) of the successor.
+        Assert.Equal(from.GroupItems(2).Id, link.ConnectorFormat.BeginConnectedShape.Id)
+        Assert.Equal([to].GroupItems(3).Id, link.ConnectorFormat.EndConnectedShape.Id)
+    End Sub
+
 End Class
