@@ -209,6 +209,7 @@ Public Class UpdaterFormUtilities
             If _updaterFrm.GetType.ToString.ToLower.Contains("multiproject") Then 'do something special for multiproject
                 ' When every row has a blank UID box, or reading is off, no project file is opened
                 ' and shapes are updated from the dialog values alone.
+                Try
                 If _numBlankUIDs <> _rowCount And readMSP Then  'Only select and open MSP if the user needs to read MSP to update shapes
 
                     Dim k As Integer = _updaterFrm.lstProjectFiles.items.count - 1, i As Integer = 0
@@ -229,13 +230,15 @@ Public Class UpdaterFormUtilities
                             ' Each file runs a full pass, including the timeline rescale;
                             ' _minStart and _maxFinish are not reset between files, so the range
                             ' grows to cover every file read so far.
+                            Try
                             UpdateTaskShapesByProject(prjUpdater)
-
+                            Finally
                             ' Only files this loop opened are closed; a file the user already had
                             ' open stays open.
                             If prjIsAlreadyOpen = False And prjUpdater IsNot Nothing Then
                                 prjUpdater.CloseProjectFile()
                             End If
+                            End Try
                         Else
                             MsgBox(String.Format("{0} could not be found. Could it have been moved, deleted, or renamed?", _updaterFrm.lstProjectFiles.items(i)), MsgBoxStyle.Exclamation, "Presentation Professional")
                         End If
@@ -244,11 +247,13 @@ Public Class UpdaterFormUtilities
                 Else
                     UpdateTaskShapesByProject(Nothing)
                 End If
+                Finally
                 ' prjUpdater holds the last file's updater here and is used only to shut Project
                 ' down if it was not running when the update began.
                 If prjIsOpen = False And prjUpdater IsNot Nothing Then
                     prjUpdater.CloseMSProject()
                 End If
+                End Try
             Else
                 If _numBlankUIDs <> _rowCount And readMSP Then  'Only select and open MSP if the user needs to read MSP to update shapes
                     msProject = MSPUtilities.GetProjectObjectFromSelectedProject(_updaterFrm.cboMSPFilePath.Text)
@@ -264,12 +269,14 @@ Public Class UpdaterFormUtilities
                 Else
                     prjUpdater = Nothing
                 End If
+                Try
                 UpdateTaskShapesByProject(prjUpdater)
-
+                Finally
                 If prjIsOpen = False And prjUpdater IsNot Nothing Then
                     prjUpdater.CloseProjectFile()
                     prjUpdater.CloseMSProject()
                 End If
+                End Try
             End If
 
         Else

@@ -50,15 +50,16 @@ Public Class frmAdvancedMultiProjectUpdater
         Call SetControlsBusyStatus(True)
 
         Cursor.Current = Cursors.WaitCursor
-
+        Try
         _updaterFrmControler.UpdateTaskShapes(chkReadMSP.Checked)
 
         Cursor.Current = Cursors.Default
 
         MsgBox("Update complete", vbInformation, "BRASATEC Presentation Professional")
-
+        Finally
         Call SetControlsBusyStatus(False)
         Call chkReadMSP_CheckedChanged(chkReadMSP, EventArgs.Empty)
+        End Try
     End Sub
 
     Private Sub btnBrowse_Click(sender As Object, e As EventArgs) Handles btnBrowse.Click

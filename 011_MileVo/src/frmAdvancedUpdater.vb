@@ -30,8 +30,11 @@ Public Class frmAdvancedUpdater
 
     Private Sub btnUpdateTaskShapes_Click(sender As Object, e As EventArgs) Handles btnUpdateTaskShapes.Click
         SetControlsBusyStatus(True)
+        Try
         _updaterFrmControler.UpdateTaskShapes(chkReadMSP.Checked)
+        Finally
         SetControlsBusyStatus(False)
+        End Try
     End Sub
 
     Private Sub btnShowAdvancedMSPUpdateOptions_Click(sender As Object, e As EventArgs) Handles btnShowAdvancedMSPUpdateOptions.Click
