@@ -34,4 +34,26 @@ Public Class OldVersionConverterTests
         Assert.Equal(AddIn.Project.ActiveProject.Tasks.UniqueID(7).Finish, MileVo.Task.GetTaskShapeFinish(shape))
     End Sub
 
+    <Fact>
+    Public Sub ConvertsAnOldMilestoneWithItsBaselineBesideItsGanttLine()
+        Dim slide = AddIn.Start()
+        ' An old milestone (Unique ID 5) with its Gantt line below it, and its baseline milestone tied to it by a connector line.
+        Dim milestone = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeDiamond, 400, 100, 18, 18)
+        milestone.Name = "Milestone" : milestone.AlternativeText = "5" : milestone.TextFrame.TextRange.Text = "Design Review"
+        slide.Shapes.AddLine(72, 120, 648, 120).Name = "Line:"
+        Dim baseline = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeDiamond, 380, 130, 18, 18)
+        baseline.Name = "Milestone-BL" : baseline.AlternativeText = "5"
+        Dim connector = slide.Shapes.AddConnector(Microsoft.Office.Core.MsoConnectorType.msoConnectorStraight, 0, 0, 0, 0)
+        connector.ConnectorFormat.BeginConnect(milestone, 3) : connector.ConnectorFormat.EndConnect(baseline, 1)
+        connector.Name = "Line:"
+
+        Dim convert As New MileVo.OldVersionConverter(slide.Presentation, slide.SlideID, "Unique ID", "Auto", {AddIn.Project.ActiveProject.FullName})
+        AddIn.WithMSProject(Sub() convert.ConvertTaskShapes())
+
+        Assert.False(convert.ConverterError)
+        Assert.Equal(milestone.Id & ",Baseline Reference Milestone", String.Join(",", baseline.Name.Split(","c), 1, 2))
+        Assert.Equal("Reference Connector", MileVo.Task.GetTaskShapeType(connector))
+        Assert.False(MileVo.OldVersionConverter.OldVersionShapesExistOnSlide(slide.Presentation, slide.SlideID))
+    End Sub
+
 End Class
