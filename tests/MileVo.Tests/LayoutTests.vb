@@ -30,4 +30,16 @@ Public Class LayoutTests
         Assert.Equal({"Project Start", "Requirements", "Architecture", "Design"}, rows.Take(4).Select(Function(s) s.TextFrame.TextRange.Text).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub SortsARowOfTwoTasksByItsLatestFinish()
+        Dim slide = AddIn.Start() : AddIn.Import(slide)
+        ' Design (Jan 6-16) and Requirements (Jan 6-10) share a row, which ends after Architecture (Jan 13-15).
+        AddIn.SelectTasks(slide, "Design", "Requirements")
+        Call New MileVo.TaskShapePlane(MileVo.Task.GetOnlySelectedMainTaskShapeRange()).CreatePlane()
+        MileVo.Task.OrderShapePlanesby(slide.Presentation, slide.SlideID, True)
+
+        Assert.Equal(AddIn.Named(slide, "Design").Top, AddIn.Named(slide, "Requirements").Top, 1)
+        Assert.True(AddIn.Named(slide, "Architecture").Top < AddIn.Named(slide, "Design").Top)
+    End Sub
+
 End Class
