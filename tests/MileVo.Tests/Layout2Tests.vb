@@ -18,6 +18,20 @@ Public Class Layout2Tests
     End Sub
 
     <Fact>
+    Public Sub LeavesAFrozenTaskOfAPlaneWhereItIsWhenSpacing()
+        Dim slide = AddIn.Start() : AddIn.Import(slide)
+        AddIn.SelectTasks(slide, "Test")
+        Modals.Answering(Sub() MileVo.Task.SetSelectedShapesFrozenState(True))
+        AddIn.SelectTasks(slide, "Backend", "Test")
+        Call New MileVo.TaskShapePlane(MileVo.Task.GetOnlySelectedMainTaskShapeRange()).CreatePlane()
+        Dim frozenTop = AddIn.Named(slide, "Test").Top
+        MileVo.Task.EvenVertialSpacingToTheEndOfTimelineGrid(slide.Presentation, slide.SlideID)
+
+        Assert.Equal(frozenTop, AddIn.Named(slide, "Test").Top)
+        Assert.NotEqual(frozenTop, AddIn.Named(slide, "Backend").Top)
+    End Sub
+
+    <Fact>
     Public Sub UnalignsTheSelectedTaskFromItsPlane()
         Dim slide = AddIn.Start() : AddIn.Import(slide)
         AddIn.SelectTasks(slide, "Backend", "Test")
