@@ -63,6 +63,7 @@ Public Class frmShapeTextTools
         lsvTasks.Items.Clear()
         ' When nothing matches, one empty slot is left but the list has no rows to reach it.
         ReDim _shapeArray(0)
+        If taskShapesArray Is Nothing Then Exit Sub
         For Each shp In taskShapesArray
             ' Gantt bars, reference connectors and dependency links are never listed.
             If Not shp.Name.ToLower.Contains("gantt") And _
