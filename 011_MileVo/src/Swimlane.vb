@@ -55,10 +55,11 @@ Public Class Swimlane
         Try
             Dim swimlaneWidth As Double
             ' Only when both values are zero are the top and height derived from the selection.
-            ' Otherwise the top margin is an offset below the timescale.
+            ' Otherwise the top margin is an offset below the timescale, or below the slide's top
+            ' edge when there is no timeline.
             If _swimlaneTopMargin = 0 And _swimlaneHeight = 0 Then
                 GetSwimlaneTopAndHeight(existingTimeline)
-            Else
+            ElseIf existingTimeline IsNot Nothing Then
                 _swimlaneTopMargin = existingTimeline.TimescaleShapesBottomLocation + _swimlaneTopMargin
             End If
 
