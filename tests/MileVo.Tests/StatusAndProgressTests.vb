@@ -72,6 +72,17 @@ Public Class StatusAndProgressTests
     End Sub
 
     <Fact>
+    Public Sub MarksABarOnTrackAtZeroWhenTheStatusDateIsBeforeItsTask()
+        Dim slide = WithProgressBars()
+        MileVo.StatusLine.AddStatusLine(#1/20/2025 5:00PM#, "Solid", 1, 0)
+        Assert.True(MileVo.ProgressBar.ForceProgressBarsToStatusLine(slide.Presentation, slide.SlideID, True))
+
+        ' Frontend starts on 21 January, after the status date.
+        Assert.Equal(0, MileVo.ProgressBar.GetProgressBarPctComplete(BarOf(slide, "Frontend")))
+        Assert.Equal(0, BarOf(slide, "Frontend").Width, 2)
+    End Sub
+
+    <Fact>
     Public Sub ColoursEveryGanttLineInThePickedColour()
         Dim slide = AddIn.Start() : AddIn.Import(slide)
         MileVo.GanttFormatter.FormattAllTasksAsGantt(slide.Presentation, slide.SlideID)
