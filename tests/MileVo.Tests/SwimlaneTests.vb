@@ -24,4 +24,19 @@ Public Class SwimlaneTests
         Assert.True(lane.ZOrderPosition < backend.ZOrderPosition)
     End Sub
 
+    <Fact>
+    Public Sub AddsALaneWithItsTextOnASlideWithoutATimeline()
+        Dim slide = AddIn.Start()
+        Dim styles As New MileVo.ShapeStyles("Rectangle", False, 0, RGB(220, 230, 240), 0, True, 0, 1, False, False, 0, 12, "Center", False, False, False)
+        Assert.Equal("", Modals.Answering(Sub()
+                                              Dim made As New MileVo.Swimlane(slide.Presentation, slide.SlideID, "Build", False, 0.5, styles)
+                                          End Sub))
+
+        ' Without a timeline the text box stops one inch from the slide's left edge.
+        Dim lane = slide.Shapes.Cast(Of PowerPoint.Shape).Single(Function(s) s.Name.StartsWith("BRASATEC Swimlane Shape"))
+        Dim caption = lane.GroupItems(2)
+        Assert.Equal("Build", caption.TextFrame.TextRange.Text)
+        Assert.Equal(72, caption.Left + caption.Width, 1)
+    End Sub
+
 End Class
