@@ -235,16 +235,16 @@ Partial Public Class TaskToolsUC
 
         If refTaskShps Is Nothing = False Then
             Dim refLineShp As PPT.Shape
-            Try
-                ' The connector is found by name, in the form "BRASATEC Task Shape,<task ID>,Reference
-                ' Connector,<ID of the first reference shape>". A missing name throws and leaves
-                ' refLineShp as Nothing. This one lookup sets the connector flag for every
-                ' milestone type below.
-                refLineShp = PPTUtilities.GetActivePpt.Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes("BRASATEC Task Shape," & Task.GetTaskShapeID(_existingTask) & ",Reference Connector," & refTaskShps(0).Id)
-            Catch ex As Exception
-                refLineShp = Nothing
-            End Try
             For i As Integer = 0 To UBound(refTaskShps)
+                Try
+                    ' The connector is found by name, in the form "BRASATEC Task Shape,<task ID>,Reference
+                    ' Connector,<ID of reference shape i>". A missing name throws and leaves
+                    ' refLineShp as Nothing. This lookup sets the connector flag for this reference
+                    ' milestone.
+                    refLineShp = PPTUtilities.GetActivePpt.Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes("BRASATEC Task Shape," & Task.GetTaskShapeID(_existingTask) & ",Reference Connector," & refTaskShps(i).Id)
+                Catch ex As Exception
+                    refLineShp = Nothing
+                End Try
                 Select Case Task.GetTaskShapePrimaryType(refTaskShps(i)).ToLower
                     Case "baseline reference task"
                         advOps.HasBaselineRefTask = True
