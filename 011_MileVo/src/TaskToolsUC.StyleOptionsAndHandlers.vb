@@ -224,6 +224,7 @@ Partial Public Class TaskToolsUC
                 frmColorPicker.ShowDialog()
                 lblRightShapeFillColor.BackColor = frmColorPicker.lblSelectedColor.BackColor
         End Select
+        frmColorPicker.Dispose()
     End Sub
 
     Private Sub cboTaskType_TextChanged(sender As Object, e As EventArgs) Handles cboTaskType.TextChanged
