@@ -355,6 +355,7 @@ Public Class frmAdvancedMSPImport
         'Creates the show examples form.
         Dim dlg As New frmDisplayExamples
         dlg.ShowCenteredIn(Me, True)
+        dlg.Dispose()
     End Sub
 
 

@@ -444,6 +444,7 @@ Partial Public Class frmTimelineAndTaskDefaultOptions
     Private Sub btnSeeExamples_Click(sender As Object, e As EventArgs) Handles btnSeeExamples.Click
         Dim examples As New frmDisplayExamples
         examples.ShowCenteredIn(Me, True)
+        examples.Dispose()
     End Sub
 
     Private Sub cboSwimlaneFontSize_TextChanged(sender As Object, e As EventArgs) Handles cboSwimlaneFontSize.TextChanged
