@@ -869,8 +869,8 @@ Public Class PresentationProRibbon
     End Sub
 
     Private Sub grpTimelinesAndTasks_DialogLauncherClick(sender As Object, e As RibbonControlEventArgs) Handles grpTimelinesAndTasks.DialogLauncherClick
-        Dim f As New frmTimelineAndTaskDefaultOptions
         If IsCyraVikIsOkayToUse() Then
+            Dim f As New frmTimelineAndTaskDefaultOptions
             f.ShowDialog(PresentationPro.PPTWindow)
             f.Dispose()
         End If
