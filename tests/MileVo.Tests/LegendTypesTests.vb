@@ -33,6 +33,19 @@ Public Class LegendTypesTests
     End Sub
 
     <Fact>
+    Public Sub CancellingTheCustomLegendNameListsOnlyTheTaskShapes()
+        AddIn.Start()
+        Dim ribbon As New MileVo.PresentationProRibbon()
+        ribbon.PopulateLegendTypes()
+        Dim types = Combo(ribbon, "cboLegendType"), shapes = Combo(ribbon, "cboLegendShape")
+        Modals.Answering(Sub() types.ChangeText("Add custom legend type..."), Sub(prompt) prompt.DialogResult = System.Windows.Forms.DialogResult.Cancel)
+
+        Assert.Equal("Task", types.Text)
+        Assert.Equal(9, shapes.Items.Count)
+        Assert.DoesNotContain("Diamond", shapes.Items.Select(Function(i) i.Label))
+    End Sub
+
+    <Fact>
     Public Sub DrawsANewLegendWithTheSavedDefaultsOfItsType()
         Dim slide = AddIn.Start() : AddIn.Import(slide)
         ' The dialog's controls write to the type's defaults; Accept saves every type.
