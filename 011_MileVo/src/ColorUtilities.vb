@@ -104,7 +104,7 @@ Public Class ColorUtilities
         Dim byteColor() As Byte = BitConverter.GetBytes(ARGBInt)
 
         ' The ARGB bytes are little-endian, so byte 3 is alpha and byte 0 is blue.
-        Return New System.Windows.Media.SolidColorBrush(System.Windows.Media.Color.FromArgb(CByte(byteColor(3)), CByte(byteColor(2)), CByte(byteColor(1)), CByte(byteColor(0))))
+        Return New System.Windows.Media.SolidColorBrush(System.Windows.Media.Color.FromArgb(byteColor(3), byteColor(2), byteColor(1), byteColor(0)))
     End Function
 
     Public Shared Function ARGBtoSSIColor(ARGBInt As Integer) As BRASATECColor

@@ -38,9 +38,9 @@ Partial Public Class Task
             ' "w/bar" styles are recorded in the name as "Rectangle - Center", so the style field
             ' can differ from the style applied below. Name fields are comma separated (ID, type,
             ' style, start, finish), so a comma in any value shifts every later field.
-            TaskShp.Name = "BRASATEC Task Shape," & CStr(TaskShp.Id) & "," & taskType & "," & "Rectangle - Center" & "," & CStr(taskStart) & "," & CStr(taskfinish)
+            TaskShp.Name = "BRASATEC Task Shape," & CStr(TaskShp.Id) & "," & taskType & "," & "Rectangle - Center" & "," & taskStart & "," & taskfinish
         Else
-            TaskShp.Name = "BRASATEC Task Shape," & CStr(TaskShp.Id) & "," & taskType & "," & TaskShpStyles.ShapeStyle & "," & CStr(taskStart) & "," & CStr(taskfinish)
+            TaskShp.Name = "BRASATEC Task Shape," & CStr(TaskShp.Id) & "," & taskType & "," & TaskShpStyles.ShapeStyle & "," & taskStart & "," & taskfinish
         End If
         TaskShpStyles.SetShapeStyles(TaskShp)
     End Sub

@@ -54,9 +54,9 @@ Partial Public Class Task
                         ' finish field. A single value such as "Finish" is returned for both. When
                         ' several entries match, the last one wins.
                         If GetStartField Then
-                            DateField = CStr(Enumerable.FirstOrDefault(strArr))
+                            DateField = Enumerable.FirstOrDefault(strArr)
                         Else
-                            DateField = CStr(Enumerable.LastOrDefault(strArr))
+                            DateField = Enumerable.LastOrDefault(strArr)
                         End If
                     End If
                 End If
