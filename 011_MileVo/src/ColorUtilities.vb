@@ -117,8 +117,7 @@ Public Class ColorUtilities
 
     Public Shared Function RGBtoSSIColor(RGBInt As Integer) As BRASATECColor
         Dim mySSIColor As New BRASATECColor
-        Dim ARGBInt As Integer = RGBtoARGB(RGBInt)
-        mySSIColor.Value = ARGBtoSolidColorBrush(ARGBInt)
+        mySSIColor.Value = ARGBtoSolidColorBrush(RGBtoARGB(RGBInt))
 
         Return mySSIColor
     End Function

@@ -358,9 +358,7 @@ Public Class MSPImporter
     End Function
 
     Private Function GetDateFieldString(tempT As MSProjectApi.Task) As String
-        Dim taskType$
-        taskType = MSPUtilities.GetTaskType(tempT, "Auto", False, True)
-        Return GetDateFieldString(taskType)
+        Return GetDateFieldString(MSPUtilities.GetTaskType(tempT, "Auto", False, True))
     End Function
 
     Private Function GetDateFieldString(taskType As String) As String
@@ -818,8 +816,7 @@ Public Class MSPImporter
 
     Private Sub AddProgressBarToTaskImportedTask(TaskShape As Microsoft.Office.Interop.PowerPoint.Shape, Pct As String)
         ' Tasks drawn with a milestone shape get no progress bar.
-        Dim ShapeStyle As String = Task.GetTaskShapeStyle(TaskShape)
-        If Not ShapeStyles.ShapeStyleIsMilestoneShape(ShapeStyle) Then
+        If Not ShapeStyles.ShapeStyleIsMilestoneShape(Task.GetTaskShapeStyle(TaskShape)) Then
             ' Strip one trailing "%" before converting. Example: "45%" becomes 45 and gets a bar;
             ' 0 and values above 100 get none. CInt throws on text that is not numeric.
             If Pct.Contains("%") Then Pct = Left(Pct, Pct.Length - 1)

@@ -198,8 +198,7 @@ Public Class MSPUpdater
             ' Any failure reading the project category is treated as a mismatch, and the shape is
             ' skipped.
             Try
-                Dim prjCat As String = Trim(GetProjectCategory(_prj).ToLower)
-                If prjCat <> Trim(Category.ToLower) Then
+                If Trim(GetProjectCategory(_prj).ToLower) <> Trim(Category.ToLower) Then
                     Exit Sub
                 End If
             Catch
@@ -240,8 +239,7 @@ Public Class MSPUpdater
                             'UPDATE THE TASK SHAPE FROM THE LOOKUP CODE FIELD IF ONE WAS SPECIFIED BY THE USER
                             If _advUpdateOps.UpdateTaskTypes Then
                                 'Following method added because Summary Complete was changing Type from code field.
-                                Dim newTaskType As String = GetTaskType(_prj.Tasks.UniqueID(UIDs(0)), codeField, False, True)
-                                UpdateTaskShapeType(TaskShape, newTaskType)
+                                UpdateTaskShapeType(TaskShape, GetTaskType(_prj.Tasks.UniqueID(UIDs(0)), codeField, False, True))
 
                                 ' This keeps the milestone marker when the code field yields a
                                 ' different type. For example, type X becomes "X/Milestone".

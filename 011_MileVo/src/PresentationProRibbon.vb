@@ -660,8 +660,7 @@ Public Class PresentationProRibbon
 
         ' Looks up the stored defaults by the exact legend type text. A custom type gets its
         ' defaults at the step above, before this lookup runs.
-        Dim txt As String = Globals.PresentationPro.Defaults.LegendDefaults(cboLegendType.Text).LegendShapeStyle
-        cboLegendShape.Text = txt
+        cboLegendShape.Text = Globals.PresentationPro.Defaults.LegendDefaults(cboLegendType.Text).LegendShapeStyle
     End Sub
 
     Private Sub CreateRibbonDropDownItems(lbl As String)

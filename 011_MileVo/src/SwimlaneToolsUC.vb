@@ -166,9 +166,7 @@ Public Class SwimlaneToolsUC
 
         ' The branch is chosen by the button's Name string. Renaming any of these buttons makes no
         ' Case match and the click does nothing.
-        Dim senderString As String = DirectCast(sender, Button).Name
-
-        Select Case senderString
+        Select Case DirectCast(sender, Button).Name
             Case "btnSelectFillColor"
                 'Show ColorPicker
                 frmColorPicker.lblSelectedColor.BackColor = lblFillColor.BackColor
