@@ -67,9 +67,8 @@ Public Class Dependencies
     End Sub
 
     Private Shared Function GetConnectorType(dependencyType As String, fromShape As OPT.Shape, toShape As OPT.Shape) As MsoConnectorType
-        ' 2 is msoConnectorElbow and 1 is msoConnectorStraight, and the String is converted back
-        ' to MsoConnectorType on return. A dependency type not matched below keeps the elbow.
-        Dim ConnType As String = 2
+        ' A dependency type not matched below keeps the elbow.
+        Dim ConnType As MsoConnectorType = MsoConnectorType.msoConnectorElbow
         ' Positions are measured on the shapes Task.GetGroupedTaskMainShape returns, not on the
         ' bar members used for attachment.
         fromShape = Task.GetGroupedTaskMainShape(fromShape)
@@ -81,17 +80,17 @@ Public Class Dependencies
                 ' predecessor finishes, and also on any overlap. Example: from Left 100, Width 50
                 ' finishes at 150; to Left 151 gives 1 and is straight, while to Left 160 gives 10
                 ' and gets an elbow.
-                If toShape.Left - (fromShape.Left + fromShape.Width) <= 1 Then ConnType = 1
+                If toShape.Left - (fromShape.Left + fromShape.Width) <= 1 Then ConnType = MsoConnectorType.msoConnectorStraight
             Case "finish-to-finish"
                 ' Negative differences also pass, so a successor that finishes before the
                 ' predecessor gets a straight connector.
-                If toShape.Left + toShape.Width - (fromShape.Left + fromShape.Width) <= 1 Then ConnType = 1
+                If toShape.Left + toShape.Width - (fromShape.Left + fromShape.Width) <= 1 Then ConnType = MsoConnectorType.msoConnectorStraight
             Case "start-to-start"
-                If toShape.Left - fromShape.Left <= 1 Then ConnType = 1
+                If toShape.Left - fromShape.Left <= 1 Then ConnType = MsoConnectorType.msoConnectorStraight
             Case "start-to-finish"
                 ' Math.Abs makes this symmetric. Example: from Left 200 with to Left 150, Width 50
                 ' gives 0 and is straight; with to Width 40 it gives 10 and gets an elbow.
-                If Math.Abs(fromShape.Left - (toShape.Left + toShape.Width)) <= 1 Then ConnType = 1
+                If Math.Abs(fromShape.Left - (toShape.Left + toShape.Width)) <= 1 Then ConnType = MsoConnectorType.msoConnectorStraight
         End Select
 
         Return ConnType
