@@ -9,16 +9,16 @@ Partial Public Class Task
         ' Zero doubles as "none found", so a task shape with Top 0 is never picked up.
         Dim LowestTopValue As Double = 0
         Dim LowestHeightValue As Double = 0
-        Dim LoweShp As Shape
+        Dim shp As Shape
 
         Dim LowestTopAbsValue As Double = 0
 
-        For Each LoweShp In ExistingTimeline.Presentation.Slides.FindBySlideID(ExistingTimeline.SlideID).Shapes
-            If LoweShp.Name.ToLower.Contains("brasatec task shape") Then
+        For Each shp In ExistingTimeline.Presentation.Slides.FindBySlideID(ExistingTimeline.SlideID).Shapes
+            If shp.Name.ToLower.Contains("brasatec task shape") Then
                 ' Picks the shape with the greatest Top, not the greatest bottom edge.
-                If LoweShp.Top > LowestTopValue Then
-                    LowestTopValue = LoweShp.Top
-                    LowestHeightValue = LoweShp.Height
+                If shp.Top > LowestTopValue Then
+                    LowestTopValue = shp.Top
+                    LowestHeightValue = shp.Height
                 End If
             End If
         Next
@@ -461,16 +461,16 @@ Partial Public Class Task
             If shp.Name.ToLower.Contains("brasatec task shape") _
                 AndAlso Not TaskShapesThatDontHaveDates.Contains(Task.GetTaskShapePrimaryType(shp), StringComparer.CurrentCultureIgnoreCase) Then
 
-                Dim startDate As Date
+                Dim finishDate As Date
                 ' Start milestones carry their date in the start field, so it stands in for the
                 ' finish.
                 If GetTaskShapeSecondaryType(shp).ToLower.Contains("smilestone") = False Then
-                    startDate = GetTaskShapeFinish(shp)
+                    finishDate = GetTaskShapeFinish(shp)
                 Else
-                    startDate = GetTaskShapeStart(shp)
+                    finishDate = GetTaskShapeStart(shp)
                 End If
-                If startDate > maxDate Then
-                    maxDate = startDate
+                If finishDate > maxDate Then
+                    maxDate = finishDate
                 End If
             End If
         Next

@@ -25,7 +25,7 @@ Partial Public Class Task
         Dim mainShp As Shape = Nothing
         Dim sameStyleTasks() As String = Nothing
         Dim sameStyleIdx As Integer = 0
-        Dim departID As Integer
+        Dim taskID As Integer
         Dim tmpDefaultTaskType As String = "Rectangle"
         Dim tmpLegendDisplayDates As String = ""
         Dim tmpLegendDisplayDateFormat As String = ""
@@ -66,11 +66,11 @@ Partial Public Class Task
                             ' The task ID is captured before Ungroup so the main shape can be
                             ' found again by ID afterwards. If Ungroup fails, the error is
                             ' swallowed and MainStartFinSameTask stays as tempShp.
-                            departID = GetTaskShapeID(tempShp)
+                            taskID = GetTaskShapeID(tempShp)
                             Try
                                 'Ungroups the chevron so the date shape is not resized
                                 tempShp.Ungroup()
-                                MainStartFinSameTask = GetTaskShapeByID(Pres, SlideID, departID)
+                                MainStartFinSameTask = GetTaskShapeByID(Pres, SlideID, taskID)
                             Catch ex As Exception
                             End Try
                         End If
@@ -89,9 +89,9 @@ Partial Public Class Task
                                 ReDim Preserve sameStyleTasks(sameStyleIdx)
                                 sameStyleTasks(sameStyleIdx) = MainStartFinSameTask.GroupItems(3).Name
                                 sameStyleIdx += 1
-                                departID = GetTaskShapeID(tempShp)
+                                taskID = GetTaskShapeID(tempShp)
                                 MainStartFinSameTask.Ungroup()
-                                MainStartFinSameTask = GetTaskShapeByID(Pres, SlideID, departID)
+                                MainStartFinSameTask = GetTaskShapeByID(Pres, SlideID, taskID)
                             Catch ex As Exception
                             End Try
                         End If
@@ -114,12 +114,12 @@ Partial Public Class Task
             If sameStyleTasks IsNot Nothing Then
                 ' Selects the queued shapes by name in a single Range call, so the names must be
                 ' unique on the slide.
-                Dim ll As List(Of Shape) = Extentions.ToList(Pres.Slides.FindBySlideID(SlideID).Shapes.Range(sameStyleTasks))
-                For Each tempShp In ll
+                Dim queuedShapes As List(Of Shape) = Extentions.ToList(Pres.Slides.FindBySlideID(SlideID).Shapes.Range(sameStyleTasks))
+                For Each tempShp In queuedShapes
                     tempShp.Delete()
                     ReleaseComObject(tempShp)
                 Next
-                ll = Nothing
+                queuedShapes = Nothing
             End If
 
             ' Initializes the timer bar.
@@ -279,14 +279,14 @@ Partial Public Class Task
 
                                 tmpFontProp.SetTextProperties(mainShp)
 
-                                Dim ts As Shape = ProgressBar.GetTaskProgressBarShape(mainShp)
-                                If ts IsNot Nothing Then
+                                Dim progressBarShp As Shape = ProgressBar.GetTaskProgressBarShape(mainShp)
+                                If progressBarShp IsNot Nothing Then
                                     ' A progress bar is cut to fit "w/bar" shapes; on every other
                                     ' shape it is reset to a rectangle.
                                     If mainShp.Name.ToLower.Contains("w/bar") Then
-                                        ProgressBar.CutProgressBarShape(mainShp, ts)
+                                        ProgressBar.CutProgressBarShape(mainShp, progressBarShp)
                                     Else
-                                        ts.AutoShapeType = MsoAutoShapeType.msoShapeRectangle
+                                        progressBarShp.AutoShapeType = MsoAutoShapeType.msoShapeRectangle
                                     End If
                                 End If
 

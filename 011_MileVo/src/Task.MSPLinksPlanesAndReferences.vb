@@ -169,17 +169,17 @@ Partial Public Class Task
     End Function
 
     Public Shared Function GetShapePlaneNumber(TaskShape As PowerPoint.Shape) As Integer
-        Dim AltTextSplit() As String
+        Dim nameSplit() As String
         Dim n As Integer
         Dim PlaneNum As Integer = -1
         ' The plane number is stored in the shape's Name, not its alt text. -1 means the name has
         ' no plane entry.
-        AltTextSplit = Split(TaskShape.Name, ",")
-        For n = 0 To UBound(AltTextSplit)
-            If AltTextSplit(n).ToLower.Contains("plane:") Then
+        nameSplit = Split(TaskShape.Name, ",")
+        For n = 0 To UBound(nameSplit)
+            If nameSplit(n).ToLower.Contains("plane:") Then
                 ' The 6-character tag is skipped, so "Plane:3" gives 3. CInt throws on a
                 ' non-numeric value, and the exception is not caught here.
-                PlaneNum = CInt(Mid(AltTextSplit(n), 7))
+                PlaneNum = CInt(Mid(nameSplit(n), 7))
             End If
         Next
         Return PlaneNum
@@ -195,21 +195,21 @@ Partial Public Class Task
 
     Public Shared Sub UpdateShapePlaneNumber(TaskShape As PowerPoint.Shape, PlaneNum As Integer)
         Try
-            Dim AltTextSplit() As String = Split(TaskShape.Name, ",")
-            For n = 0 To UBound(AltTextSplit)
-                If AltTextSplit(n).ToLower.Contains("plane:") Then
+            Dim nameSplit() As String = Split(TaskShape.Name, ",")
+            For n = 0 To UBound(nameSplit)
+                If nameSplit(n).ToLower.Contains("plane:") Then
                     ' Zero or a negative number blanks the entry, and ResetTaskShapeName drops
                     ' blank entries, so the plane number is removed. Only the first matching entry
                     ' is touched, and any error leaves the method silently.
                     If PlaneNum > 0 Then
-                        AltTextSplit(n) = "Plane:" & PlaneNum
+                        nameSplit(n) = "Plane:" & PlaneNum
                     Else
-                        AltTextSplit(n) = ""
+                        nameSplit(n) = ""
                     End If
                     Exit For
                 End If
             Next
-            Task.ResetTaskShapeName(TaskShape, AltTextSplit)
+            Task.ResetTaskShapeName(TaskShape, nameSplit)
         Catch ex As Exception
             'DON'T DO ANYTHING
         End Try

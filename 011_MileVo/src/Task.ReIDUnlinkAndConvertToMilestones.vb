@@ -241,7 +241,7 @@ Partial Public Class Task
             ' Non-task types and plain milestones fall through and are returned unchanged.
             If ShapeIsSSITaskShape(TaskShape) And TaskShapeIsNotATask(TaskShape) = False And Not (GetTaskShapeSecondaryType(TaskShape).ToLower() = "milestone" Or GetTaskShapeSecondaryType(TaskShape).ToLower() = "milestone complete") Then
 
-                Dim TLineShape As Timeline = Timeline.ReturnTimelineObject(TaskShape.Presentation, TaskShape.SlideID)
+                Dim taskTimeline As Timeline = Timeline.ReturnTimelineObject(TaskShape.Presentation, TaskShape.SlideID)
 
                 Dim TaskShapeMilestoneType As String
                 If finish Then
@@ -321,9 +321,9 @@ Partial Public Class Task
 
                 ' Without a timeline on the slide, neither the milestone nor its new references
                 ' are repositioned.
-                If TLineShape IsNot Nothing Then
-                    AdjustTaskToTimeline(TLineShape, TaskShape)
-                    refShapeList.ForEach(Sub(refT) AdjustTaskToTimeline(TLineShape, refT))
+                If taskTimeline IsNot Nothing Then
+                    AdjustTaskToTimeline(taskTimeline, TaskShape)
+                    refShapeList.ForEach(Sub(refT) AdjustTaskToTimeline(taskTimeline, refT))
                 End If
 
 

@@ -463,7 +463,7 @@ Partial Public Class Task
         Dim i As Integer
         Dim DateStartIndex As Integer = -1
         Dim DateEndIndex As Integer = -1
-        Dim strDate As Date
+        Dim blockDate As Date
         Dim HasADate As Boolean = False
         Dim TextStartIndex As Integer = -1
         Dim oPres As PowerPoint.Presentation = ShapeUtilities.GetShapePresentation(TextShape)
@@ -490,7 +490,7 @@ Partial Public Class Task
                 Try
                     ' Same slicing as in GetTaskMainText: only the characters between the
                     ' parentheses are parsed.
-                    strDate = CType(Mid(MainShape.TextFrame.TextRange.Text, DateStartIndex + 2, DateEndIndex - DateStartIndex - 1), Date)
+                    blockDate = CType(Mid(MainShape.TextFrame.TextRange.Text, DateStartIndex + 2, DateEndIndex - DateStartIndex - 1), Date)
                     HasADate = True
 
                 Catch ex As Exception
@@ -511,7 +511,7 @@ Partial Public Class Task
                         ' text is converted back to a Date for the comparison. The test is
                         ' therefore against the date as shown, not the full stored date. Any date
                         ' block that does not match the start is labelled as the finish.
-                        If strDate = Format(GetTaskShapeStart(TaskShape), GetTaskDisplayDateFormat(MainShape)) Then
+                        If blockDate = Format(GetTaskShapeStart(TaskShape), GetTaskDisplayDateFormat(MainShape)) Then
                             ' The result is "start date left," or "finish date left," optionally
                             ' followed by the right part, e.g. "start date left,finish date
                             ' right". A left-only result keeps its trailing comma, and text with
@@ -524,7 +524,7 @@ Partial Public Class Task
                         TextStartIndex = DateEndIndex + 2
                     Else
                         'date was found on the end of the string
-                        If strDate = Format(GetTaskShapeStart(TaskShape), GetTaskDisplayDateFormat(MainShape)) Then
+                        If blockDate = Format(GetTaskShapeStart(TaskShape), GetTaskDisplayDateFormat(MainShape)) Then
                             GetTaskDisplayDates = GetTaskDisplayDates & "start date right"
                         Else
                             GetTaskDisplayDates = GetTaskDisplayDates & "finish date right"
