@@ -362,23 +362,23 @@ Public Class MSPImporter
     End Function
 
     Private Function GetDateFieldString(taskType As String) As String
-        Dim strDefaultDateFormat As String
+        Dim dateFields As String
 
         Select Case taskType.ToLower
             Case "summary"
-                strDefaultDateFormat = _summaryDateFields
+                dateFields = _summaryDateFields
             Case "milestone"
-                strDefaultDateFormat = _milestoneDateField
+                dateFields = _milestoneDateField
             Case Else
-                strDefaultDateFormat = _taskDateFields
+                dateFields = _taskDateFields
         End Select
 
         ' A shape built from several tasks (all in one shape, or grouped by a field other than
         ' unique ID) always uses the summary date fields.
-        If _groupAllIntoOneShape Then strDefaultDateFormat = _summaryDateFields
-        If _matchField.ToLower <> "unique id" And _matchField.ToLower <> "category + unique id" Then strDefaultDateFormat = _summaryDateFields
+        If _groupAllIntoOneShape Then dateFields = _summaryDateFields
+        If _matchField.ToLower <> "unique id" And _matchField.ToLower <> "category + unique id" Then dateFields = _summaryDateFields
 
-        Return strDefaultDateFormat
+        Return dateFields
     End Function
 
     Private Function GetRefExtremeDate(start As Boolean) As Date
@@ -800,18 +800,18 @@ Public Class MSPImporter
     End Function
 
     Private Sub SetMilestoneStylesForDualTypes(tskShp As Microsoft.Office.Interop.PowerPoint.Shape)
-        Dim shtStyle As String
+        Dim legendType As String
         Dim prjDefs = Globals.PresentationPro.Defaults
-        shtStyle = "Milestone"
+        legendType = "Milestone"
         ' Prefer the primary type's own style when it is already a milestone shape; otherwise use
         ' the generic Milestone style and its font settings.
-        If ShapeStyles.ShapeStyleIsMilestoneShape(prjDefs.LegendDefaults(Task.GetTaskShapePrimaryType(tskShp)).LegendShapeStyle) = True Then shtStyle = Task.GetTaskShapePrimaryType(tskShp)
-        Task.UpdateTaskShapeStyle(tskShp, prjDefs.LegendDefaults(shtStyle).LegendShapeStyle)
-        tskShp.TextFrame.TextRange.Font.Size = prjDefs.LegendDefaults(shtStyle).FontSize
-        tskShp.TextFrame.TextRange.Font.Bold = prjDefs.LegendDefaults(shtStyle).FontBold
-        tskShp.TextFrame.TextRange.Font.Italic = prjDefs.LegendDefaults(shtStyle).FontItalic
-        tskShp.TextFrame.TextRange.Font.Underline = prjDefs.LegendDefaults(shtStyle).FontUnderline
-        tskShp.TextFrame.TextRange.Font.Color.RGB = ColorUtilities.ARGBToRGB(prjDefs.LegendDefaults(shtStyle).FontColorARGB)
+        If ShapeStyles.ShapeStyleIsMilestoneShape(prjDefs.LegendDefaults(Task.GetTaskShapePrimaryType(tskShp)).LegendShapeStyle) = True Then legendType = Task.GetTaskShapePrimaryType(tskShp)
+        Task.UpdateTaskShapeStyle(tskShp, prjDefs.LegendDefaults(legendType).LegendShapeStyle)
+        tskShp.TextFrame.TextRange.Font.Size = prjDefs.LegendDefaults(legendType).FontSize
+        tskShp.TextFrame.TextRange.Font.Bold = prjDefs.LegendDefaults(legendType).FontBold
+        tskShp.TextFrame.TextRange.Font.Italic = prjDefs.LegendDefaults(legendType).FontItalic
+        tskShp.TextFrame.TextRange.Font.Underline = prjDefs.LegendDefaults(legendType).FontUnderline
+        tskShp.TextFrame.TextRange.Font.Color.RGB = ColorUtilities.ARGBToRGB(prjDefs.LegendDefaults(legendType).FontColorARGB)
     End Sub
 
     Private Sub AddProgressBarToTaskImportedTask(TaskShape As Microsoft.Office.Interop.PowerPoint.Shape, Pct As String)
@@ -833,16 +833,16 @@ Public Class MSPImporter
     Private Sub AddReferenceTaskToImportedTask(TaskShape As Microsoft.Office.Interop.PowerPoint.Shape, ByVal start As Date, finish As Date, refType As TaskReferenceType)
         Dim tempTaskShape As Microsoft.Office.Interop.PowerPoint.Shape
         Dim tempShapeText As String
-        Dim tempBaselineStart As String
-        Dim tempBaselineFinish As String
+        Dim startField As String
+        Dim finishField As String
         If refType = TaskReferenceType.Baseline Then
             tempShapeText = Me._additionalShapeOptions.BaselineRefTaskText
-            tempBaselineStart = "BaselineStart"
-            tempBaselineFinish = "BaselineFinish"
+            startField = "BaselineStart"
+            finishField = "BaselineFinish"
         Else
             tempShapeText = Me._additionalShapeOptions.OtherRefTaskText
-            tempBaselineStart = Me._additionalShapeOptions.OtherRefTaskStartField
-            tempBaselineFinish = Me._additionalShapeOptions.OtherRefTaskFinishField
+            startField = Me._additionalShapeOptions.OtherRefTaskStartField
+            finishField = Me._additionalShapeOptions.OtherRefTaskFinishField
         End If
         ' A MaxValue start or MinValue finish means no reference dates were found, and nothing is
         ' drawn.
@@ -853,7 +853,7 @@ Public Class MSPImporter
             AddDates(tempTaskShape)
             ' Records the source fields so the reference bar can be traced back to its Project
             ' fields.
-            tempTaskShape.AlternativeText = "MSP SF:" & tempBaselineStart & ",MSP FF:" & tempBaselineFinish
+            tempTaskShape.AlternativeText = "MSP SF:" & startField & ",MSP FF:" & finishField
             If Me._addLegends = True Then AddReferenceShapeLegend(tempTaskShape, refShapeStyles)
         End If
     End Sub

@@ -555,7 +555,7 @@ Public Class MSPUpdater
         Dim Shps(2) As PowerPoint.Shape
         Dim msp As String = ""
 
-        Dim refShp As PowerPoint.Shape
+        Dim connectorShp As PowerPoint.Shape
         Dim dDate As Date
 
         'Populate the RefShp array with reference shapes.
@@ -589,8 +589,8 @@ Public Class MSPUpdater
                 ' below. Inactive ones are kept and updated in place.
                 If .HasBaselineRefMilestone Then
                     If Not Shps(0) Is Nothing Then
-                        refShp = GetReferenceConnectorShape(Shps(0))
-                        If Not refShp Is Nothing Then refShp.Delete()
+                        connectorShp = GetReferenceConnectorShape(Shps(0))
+                        If Not connectorShp Is Nothing Then connectorShp.Delete()
                         Shps(0).Delete()
                         Shps(0) = Nothing
                     End If
@@ -598,8 +598,8 @@ Public Class MSPUpdater
 
                 If .HasDeadlineRefMilestone Then
                     If Not Shps(1) Is Nothing Then
-                        refShp = GetReferenceConnectorShape(Shps(1))
-                        If Not refShp Is Nothing Then refShp.Delete()
+                        connectorShp = GetReferenceConnectorShape(Shps(1))
+                        If Not connectorShp Is Nothing Then connectorShp.Delete()
                         Shps(1).Delete()
                         Shps(1) = Nothing
                     End If
@@ -607,8 +607,8 @@ Public Class MSPUpdater
 
                 If .HasOtherRefMilestone Then
                     If Not Shps(2) Is Nothing Then
-                        refShp = GetReferenceConnectorShape(Shps(2))
-                        If Not refShp Is Nothing Then refShp.Delete()
+                        connectorShp = GetReferenceConnectorShape(Shps(2))
+                        If Not connectorShp Is Nothing Then connectorShp.Delete()
                         Shps(2).Delete()
                         Shps(2) = Nothing
                     End If
@@ -848,8 +848,8 @@ Public Class MSPUpdater
     End Sub
 
     Private Sub UpdateDisplayDates(ByVal shp As PowerPoint.Shape)
-        Dim DoLeft As Boolean = False
-        Dim DoRight As Boolean = False
+        Dim SDLeft As Boolean = False
+        Dim SDRight As Boolean = False
         Dim FDRight As Boolean = False
         Dim FDLeft As Boolean = False
 
@@ -860,26 +860,26 @@ Public Class MSPUpdater
             ' Values not listed leave both flags False, so no date is shown on that side.
             Select Case GetTaskLeftDisplayDate(shp).ToLower
                 Case "start date left"
-                    DoLeft = True
+                    SDLeft = True
                     FDLeft = False
                 Case "finish date left"
                     FDLeft = True
-                    DoLeft = False
+                    SDLeft = False
             End Select
 
             Select Case GetTaskRightDisplayDate(shp).ToLower
                 Case "start date right"
-                    DoRight = True
+                    SDRight = True
                     FDRight = False
                 Case "finish date right"
                     FDRight = True
-                    DoRight = False
+                    SDRight = False
             End Select
 
             ' The text is rebuilt from the main text before dates are added, rather than added to
             ' the previous text. An error skips the rest of this shape's display-date update.
             GetGroupedTaskMainShape(shp).TextFrame.TextRange.Text = GetTaskMainText(shp)
-            AddTaskDates(shp, DoLeft, FDLeft, DoRight, FDRight, GetTaskDisplayDateFormat(shp))
+            AddTaskDates(shp, SDLeft, FDLeft, SDRight, FDRight, GetTaskDisplayDateFormat(shp))
         Catch
         End Try
     End Sub

@@ -216,27 +216,27 @@ Public Class MSPUtilities
 
     Public Shared Function GetSelectedTasksMaxFinish(ByVal PrjApp As NetOffice.MSProjectApi.Application, ByVal FieldName As String, ByVal FieldIdentifier As String, Optional ByVal FinishField As String = "Finish") As Date
         Dim task As NetOffice.MSProjectApi.Task
-        ' dtStartMin holds the running latest finish here. It starts at DateTime.MinValue, so an
-        ' empty selection or no match returns MinValue, and any failure returns Now.
-        Dim dtStartMin As DateTime = DateTime.MinValue
-        Dim dtTaskStart As DateTime
+        ' The running latest finish starts at DateTime.MinValue, so an empty selection or no match
+        ' returns MinValue, and any failure returns Now.
+        Dim dtMaxFinish As DateTime = DateTime.MinValue
+        Dim dtTaskFinish As DateTime
 
         Try
             For Each task In PrjApp.ActiveSelection.Tasks
                 If task IsNot Nothing Then
-                    dtTaskStart = GetTaskDate(task, FinishField)
+                    dtTaskFinish = GetTaskDate(task, FinishField)
                     ' Both sides of And are evaluated for every task; a finish only counts when
                     ' the field matches.
-                    If task.GetField(PrjApp.FieldNameToFieldConstant(FieldName)) = FieldIdentifier And dtTaskStart > dtStartMin Then
-                        dtStartMin = dtTaskStart
+                    If task.GetField(PrjApp.FieldNameToFieldConstant(FieldName)) = FieldIdentifier And dtTaskFinish > dtMaxFinish Then
+                        dtMaxFinish = dtTaskFinish
                     End If
                 End If
             Next
         Catch ex As Exception
-            dtStartMin = Now
+            dtMaxFinish = Now
         End Try
 
-        Return dtStartMin
+        Return dtMaxFinish
     End Function
     ''' <summary>
     '''  Get a Max Finish date for a task that meets the requirements of the field name and filed identifier and which is selected
@@ -252,9 +252,9 @@ Public Class MSPUtilities
                                                      ByRef UIDArray() As Integer, Optional ByVal FinishField As String = "Finish") As Date
         Dim task As NetOffice.MSProjectApi.Task
         ' No match gives DateTime.MinValue; any failure gives Now.
-        Dim dtStartMin As DateTime = DateTime.MinValue
+        Dim dtMaxFinish As DateTime = DateTime.MinValue
         Dim i As Integer = 0
-        Dim dtTaskStart As DateTime
+        Dim dtTaskFinish As DateTime
 
         Try
             For Each task In PrjApp.ActiveSelection.Tasks
@@ -264,18 +264,18 @@ Public Class MSPUtilities
                         UIDArray(i) = task.UniqueID
                         i += 1
 
-                        dtTaskStart = GetTaskDate(task, FinishField)
-                        If dtTaskStart > dtStartMin Then
-                            dtStartMin = dtTaskStart
+                        dtTaskFinish = GetTaskDate(task, FinishField)
+                        If dtTaskFinish > dtMaxFinish Then
+                            dtMaxFinish = dtTaskFinish
                         End If
                     End If
                 End If
             Next
         Catch ex As Exception
-            dtStartMin = Now()
+            dtMaxFinish = Now()
         End Try
 
-        GetSelectedTasksMaxFinish = dtStartMin
+        GetSelectedTasksMaxFinish = dtMaxFinish
     End Function
 
     ''' <summary>
@@ -1652,7 +1652,7 @@ Public Class MSPUtilities
         Dim HammockComplete As Integer
         Dim intOverallDurationInMinutes As Integer
         Dim intCompletedDurationInMinutes As Integer
-        Dim dblTaskDurationInMinutes As Double
+        Dim dblHammockPercent As Double
 
         If UIDs.Any And Prj IsNot Nothing Then
 
@@ -1690,12 +1690,12 @@ Public Class MSPUtilities
             If intOverallDurationInMinutes > 0 Then
                 ' Continuing the example, 960 / 1440 * 100 = 66.67. When no task could be read,
                 ' the overall total stays 0, the division is skipped, and the result is 0.
-                dblTaskDurationInMinutes = CDbl(intCompletedDurationInMinutes) / CDbl(intOverallDurationInMinutes) * 100
+                dblHammockPercent = CDbl(intCompletedDurationInMinutes) / CDbl(intOverallDurationInMinutes) * 100
             End If
 
             ' CType to Integer rounds to the nearest whole number, with halves going to the even
             ' number, so 66.67 becomes 67.
-            HammockComplete = CType(dblTaskDurationInMinutes, Integer)
+            HammockComplete = CType(dblHammockPercent, Integer)
         Else
             Return 0
         End If
