@@ -1,22 +1,22 @@
 Public Class DateUtilities
     'Determines the day within its quarter that a date falls on
     Shared Function GetDayOfQuarter(ByVal dt As Date) As Integer
-        Dim intquarter As Integer
+        Dim dayOfQuarter As Integer
 
-        intquarter = 1 'just a default value
+        dayOfQuarter = 1 'just a default value
         Select Case GetQuarter(dt)
             Case 1
                 ' The result is zero-based: 1 January gives 0 and 15 February gives 45. The same
                 ' holds for the first day of every quarter.
-                intquarter = DateDiff(DateInterval.Day, DateSerial(dt.Year, 1, 1), dt)
+                dayOfQuarter = DateDiff(DateInterval.Day, DateSerial(dt.Year, 1, 1), dt)
             Case 2
-                intquarter = DateDiff(DateInterval.Day, DateSerial(dt.Year, 4, 1), dt)
+                dayOfQuarter = DateDiff(DateInterval.Day, DateSerial(dt.Year, 4, 1), dt)
             Case 3
-                intquarter = DateDiff(DateInterval.Day, DateSerial(dt.Year, 7, 1), dt)
+                dayOfQuarter = DateDiff(DateInterval.Day, DateSerial(dt.Year, 7, 1), dt)
             Case 4
-                intquarter = DateDiff(DateInterval.Day, DateSerial(dt.Year, 10, 1), dt)
+                dayOfQuarter = DateDiff(DateInterval.Day, DateSerial(dt.Year, 10, 1), dt)
         End Select
-        Return intquarter
+        Return dayOfQuarter
     End Function
 
     Shared Function GetQuarter(ByVal dt As Date) As Integer

@@ -255,7 +255,7 @@ Public Class Legend
     End Function
     Public Shared Function GetAllLegendsOnSlide(pres As PowerPoint.Presentation, slideID As Integer) As String
         Dim retVal As String = ""
-        Dim groupCount As Integer = 0
+        Dim itemIndex As Integer = 0
         For Each shp As PowerPoint.Shape In pres.Slides.FindBySlideID(slideID).Shapes
             ' This match is looser than the "brasatec legend shape" test used elsewhere. Entries
             ' are joined with ";;;;;".
@@ -270,13 +270,13 @@ Public Class Legend
                 Catch ex As Exception
                     ' Grouped legends have no text frame of their own, so their text is read from
                     ' group items whose name contains "center".
-                    Dim groupItems = shp.GroupItems.Count
-                    For groupCount = 1 To groupItems
-                        If InStr(shp.GroupItems(groupCount).Name.ToLower, "center") <> 0 Then
+                    Dim groupItemCount = shp.GroupItems.Count
+                    For itemIndex = 1 To groupItemCount
+                        If InStr(shp.GroupItems(itemIndex).Name.ToLower, "center") <> 0 Then
                             If retVal = "" Then
-                                retVal = retVal & shp.GroupItems(groupCount).TextFrame.TextRange.Text
+                                retVal = retVal & shp.GroupItems(itemIndex).TextFrame.TextRange.Text
                             Else
-                                retVal = retVal & ";;;;;" & shp.GroupItems(groupCount).TextFrame.TextRange.Text
+                                retVal = retVal & ";;;;;" & shp.GroupItems(itemIndex).TextFrame.TextRange.Text
                             End If
                         End If
                     Next
@@ -290,10 +290,10 @@ Public Class Legend
     End Function
     Public Shared Function GetGroupedLegendPart(MainLegendShape As PowerPoint.Shape, section As String) As PowerPoint.Shape
         Dim retVal As PowerPoint.Shape = Nothing
-        For commentCount = 1 To MainLegendShape.GroupItems.Count
-            If MainLegendShape.GroupItems(commentCount).Name.ToLower.Contains(section.ToLower) Then
+        For itemIndex = 1 To MainLegendShape.GroupItems.Count
+            If MainLegendShape.GroupItems(itemIndex).Name.ToLower.Contains(section.ToLower) Then
                 ' There is no early exit, so the last matching item wins.
-                retVal = MainLegendShape.GroupItems(commentCount)
+                retVal = MainLegendShape.GroupItems(itemIndex)
             End If
         Next
         Return retVal

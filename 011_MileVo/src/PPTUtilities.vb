@@ -88,7 +88,7 @@ Public Class PPTUtilities
 
     Public Shared Function GetOfficeThemeColor() As Integer
         'This registry key is the same in 2010 & 2013, but in old versions of Office (2003), it's different
-        Dim HKCU_Word_Common As String = "Software\Microsoft\Office\" & GetPowerPointMajorVersion & ".0\Common"
+        Dim HKCU_Office_Common As String = "Software\Microsoft\Office\" & GetPowerPointMajorVersion & ".0\Common"
         Dim ThemeKey As String
         ' Major versions up to 12 store the theme under "Theme". Later versions use "UI Theme"
         ' under the same Common key.
@@ -98,7 +98,7 @@ Public Class PPTUtilities
             ThemeKey = "UI Theme"
         End If
         ' If the theme value is missing from the key, the result is 0.
-        Using key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey(HKCU_Word_Common)
+        Using key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey(HKCU_Office_Common)
             Return CInt(key.GetValue(ThemeKey, 0))
         End Using
     End Function

@@ -100,7 +100,7 @@ Public MustInherit Class RefShapeDefaultSettings
       Dim shpStyle As String = "Rectangle"
       Dim FillColor As Integer
       Dim relSize As Integer
-      Dim toolsize As Double
+      Dim fontSize As Double
       Dim textAlign As String = "Auto"
       Select Case type
          Case "Task"
@@ -119,9 +119,9 @@ Public MustInherit Class RefShapeDefaultSettings
             textAlign = refmilestoneSettings.TextAlignment
       End Select
       Dim legendSettings As LegendDefaultSettings = Globals.PresentationPro.Defaults.LegendDefaults(type)
-      toolsize = 8
+      fontSize = 8
       ' Fill and font colours are converted from ARGB to RGB before being passed to ShapeStyles.
-      Dim styles As New ShapeStyles(shpStyle, legendSettings.GradientFill, 0, ColorUtilities.ARGBToRGB(FillColor), 0, legendSettings.IncludeOutline, 0, legendSettings.OutlineWidth, legendSettings.TopBevel, legendSettings.shadow, ColorUtilities.ARGBToRGB(legendSettings.FontColorARGB), toolsize, textAlign, legendSettings.FontBold, legendSettings.FontItalic, legendSettings.FontUnderline)
+      Dim styles As New ShapeStyles(shpStyle, legendSettings.GradientFill, 0, ColorUtilities.ARGBToRGB(FillColor), 0, legendSettings.IncludeOutline, 0, legendSettings.OutlineWidth, legendSettings.TopBevel, legendSettings.shadow, ColorUtilities.ARGBToRGB(legendSettings.FontColorARGB), fontSize, textAlign, legendSettings.FontBold, legendSettings.FontItalic, legendSettings.FontUnderline)
       ' A font size below 1 falls back to the Task legend font size.
       If styles.FontSize < 1 Then
          styles.FontSize = Globals.PresentationPro.Defaults.LegendDefaults("Task").FontSize

@@ -381,16 +381,16 @@ Public Class ShapeStyles : Implements IDisposable
     ''' </summary>
     Private Function CreateOuterShapes(ByVal centerShape As PowerPoint.Shape, ByVal outerShapeType As Office.MsoAutoShapeType) As PowerPoint.Shape
 
-        Dim slidePro As PowerPoint.Presentation = ShapeUtilities.GetShapePresentation(centerShape)
+        Dim pres As PowerPoint.Presentation = ShapeUtilities.GetShapePresentation(centerShape)
         Dim slideID As Integer = ShapeUtilities.GetShapeSlideID(centerShape)
         Dim taskHeight As Integer = Globals.PresentationPro.Defaults.TaskDefaults.TaskHeight
         Dim xLoc As Double = centerShape.Left - centerShape.Height / 2
-        Dim leftShape As PowerPoint.Shape = slidePro.Slides.FindBySlideID(slideID).Shapes.AddShape(outerShapeType, xLoc, centerShape.Top, centerShape.Height, centerShape.Height)
+        Dim leftShape As PowerPoint.Shape = pres.Slides.FindBySlideID(slideID).Shapes.AddShape(outerShapeType, xLoc, centerShape.Top, centerShape.Height, centerShape.Height)
         xLoc = centerShape.Left + centerShape.Width - centerShape.Height / 2
-        Dim rightShape As PowerPoint.Shape = slidePro.Slides.FindBySlideID(slideID).Shapes.AddShape(outerShapeType, xLoc, centerShape.Top, centerShape.Height, centerShape.Height)
-        Dim shpID As String() = Split(centerShape.Name, ",")
-        leftShape.Name = shpID(0) & "," & centerShape.Id & "," & shpID(2) & "," & leftShape.AutoShapeType.ToString & " - Left"
-        rightShape.Name = shpID(0) & "," & centerShape.Id & "," & shpID(2) & "," & leftShape.AutoShapeType.ToString & " - Right"
+        Dim rightShape As PowerPoint.Shape = pres.Slides.FindBySlideID(slideID).Shapes.AddShape(outerShapeType, xLoc, centerShape.Top, centerShape.Height, centerShape.Height)
+        Dim nameParts As String() = Split(centerShape.Name, ",")
+        leftShape.Name = nameParts(0) & "," & centerShape.Id & "," & nameParts(2) & "," & leftShape.AutoShapeType.ToString & " - Left"
+        rightShape.Name = nameParts(0) & "," & centerShape.Id & "," & nameParts(2) & "," & leftShape.AutoShapeType.ToString & " - Right"
         ' Sizing and middle alignment happen before grouping, while each part can still be
         ' addressed by name.
         Me.SizeCenterShape(centerShape, leftShape, rightShape)
@@ -407,16 +407,16 @@ Public Class ShapeStyles : Implements IDisposable
         End If
 
         ' Range looks shapes up by name, so the three names must be unique on the slide.
-        Dim newMilestoneShape As PowerPoint.Shape = slidePro.Slides.FindBySlideID(slideID).Shapes.Range(New String() {centerShape.Name, leftShape.Name, rightShape.Name}).Group
-        If shpID(0).ToLower.Contains("task") Then
-            newMilestoneShape.Name = shpID(0) & "," & centerShape.Id & "," & shpID(2) & "," & _shapeStyle & "," & shpID(4) & "," & shpID(5)
+        Dim newMilestoneShape As PowerPoint.Shape = pres.Slides.FindBySlideID(slideID).Shapes.Range(New String() {centerShape.Name, leftShape.Name, rightShape.Name}).Group
+        If nameParts(0).ToLower.Contains("task") Then
+            newMilestoneShape.Name = nameParts(0) & "," & centerShape.Id & "," & nameParts(2) & "," & _shapeStyle & "," & nameParts(4) & "," & nameParts(5)
             Task.SetDisplayDatesInShapeName(newMilestoneShape, centerShape)
             newMilestoneShape.AlternativeText = centerShape.AlternativeText
         Else
-            newMilestoneShape.Name = shpID(0) & "," & centerShape.Id & "," & shpID(2) & "," & _shapeStyle
+            newMilestoneShape.Name = nameParts(0) & "," & centerShape.Id & "," & nameParts(2) & "," & _shapeStyle
             ' The center is renamed only after grouping, because the Range above found it by its
             ' old name.
-            centerShape.Name = shpID(0) & "," & centerShape.Id & "," & centerShape.AutoShapeType.ToString & "- Center"
+            centerShape.Name = nameParts(0) & "," & centerShape.Id & "," & centerShape.AutoShapeType.ToString & "- Center"
             newMilestoneShape.AlternativeText = centerShape.AlternativeText
         End If
 
@@ -438,12 +438,12 @@ Public Class ShapeStyles : Implements IDisposable
         ' comparison uses two decimals, so a ratio already within rounding is left alone. msoFalse
         ' aligns the shapes to each other, not to the slide.
         If _centerShapeHeightPct > 0 Then
-            Dim slidePro As PowerPoint.Presentation = ShapeUtilities.GetShapePresentation(centerShape)
+            Dim pres As PowerPoint.Presentation = ShapeUtilities.GetShapePresentation(centerShape)
             Dim slideID As Integer = ShapeUtilities.GetShapeSlideID(centerShape)
             If Math.Round((centerShape.Height / leftShape.Height), 2) <> Math.Round(_centerShapeHeightPct, 2) Then
                 centerShape.Height = leftShape.Height * _centerShapeHeightPct
             End If
-            slidePro.Slides.FindBySlideID(slideID).Shapes.Range(New String() {centerShape.Name, leftShape.Name, rightShape.Name}).Align(Office.MsoAlignCmd.msoAlignMiddles, Office.MsoTriState.msoFalse)
+            pres.Slides.FindBySlideID(slideID).Shapes.Range(New String() {centerShape.Name, leftShape.Name, rightShape.Name}).Align(Office.MsoAlignCmd.msoAlignMiddles, Office.MsoTriState.msoFalse)
         End If
     End Sub
     Private Sub SetGroupedShapeEffects(ByVal groupedShape As PowerPoint.Shape)

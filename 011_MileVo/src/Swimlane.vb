@@ -162,9 +162,9 @@ Public Class Swimlane
                 ' smallest Left are sent back last and end up rearmost. Lanes that start further
                 ' right stay in front of the lanes that contain them.
                 For i = 0 To shapeLeftList.Count - 1
-                    Dim shapeWidthSwimlaneGrouping = swimlaneShapeArray.Where(Function(s) s.Left = shapeLeftList(i)).ToList
-                    For j = 0 To shapeWidthSwimlaneGrouping.Count - 1
-                        shapeWidthSwimlaneGrouping(j).ZOrder(MsoZOrderCmd.msoSendToBack)
+                    Dim sameLeftSwimlanes = swimlaneShapeArray.Where(Function(s) s.Left = shapeLeftList(i)).ToList
+                    For j = 0 To sameLeftSwimlanes.Count - 1
+                        sameLeftSwimlanes(j).ZOrder(MsoZOrderCmd.msoSendToBack)
                     Next
                 Next
             Catch ex As Exception
@@ -200,8 +200,8 @@ Public Class Swimlane
         Dim maxTopValue As Double = -10000
         Dim prevShpFromTopGap As Double = 0
         Dim prevShpFromBottomGap As Double = 0
-        Dim prevTopShp As PowerPoint.Shape = Nothing
-        Dim prevBottomShp As PowerPoint.Shape = Nothing
+        Dim topSelectedShp As PowerPoint.Shape = Nothing
+        Dim bottomSelectedShp As PowerPoint.Shape = Nothing
         Dim bottomMargin As Double = 0
         Dim topMargin As Double = 0
         Dim selectedShapes As PowerPoint.ShapeRange = ShapeUtilities.GetSelectedShapes()
@@ -212,11 +212,11 @@ Public Class Swimlane
             For Each shp As PowerPoint.Shape In selectedShapes
                 If shp.Name.ToLower.Contains("brasatec task shape") And Not Task.TaskShapesThatArentTasks.Contains(Task.GetTaskShapePrimaryType(shp), StringComparer.CurrentCultureIgnoreCase) Then
                     If shp.Top < minTopValue Then
-                        prevTopShp = shp
+                        topSelectedShp = shp
                         minTopValue = shp.Top
                     End If
                     If shp.Top > maxTopValue Then
-                        prevBottomShp = shp
+                        bottomSelectedShp = shp
                         maxTopValue = shp.Top
                     End If
                 End If
@@ -228,14 +228,14 @@ Public Class Swimlane
         If shapeArray IsNot Nothing Then
             shapeArray = ArrayUtilities.SortShapeArrayTopToBottom(shapeArray)
             For i = 0 To UBound(shapeArray)
-                If shapeArray(i) Is prevTopShp Then
+                If shapeArray(i) Is topSelectedShp Then
                     Try
                         For j = i To 0 Step -1
                             ' Tops are compared in inches rounded to two places. Shapes on the
                             ' same row as the selected top shape are skipped, and the first shape
                             ' above it gives the gap.
                             If Math.Round(shapeArray(j).Top / 72, 2) < Math.Round(shapeArray(i).Top / 72, 2) Then
-                                prevShpFromTopGap = prevTopShp.Top - (shapeArray(j).Top + shapeArray(j).Height)
+                                prevShpFromTopGap = topSelectedShp.Top - (shapeArray(j).Top + shapeArray(j).Height)
                                 Exit For
                             End If
                         Next
@@ -248,11 +248,11 @@ Public Class Swimlane
 
 
             For i = 0 To UBound(shapeArray)
-                If shapeArray(i) Is prevBottomShp Then
+                If shapeArray(i) Is bottomSelectedShp Then
                     Try
                         For j = i To UBound(shapeArray)
                             If Math.Round(shapeArray(j).Top / 72, 2) > Math.Round(shapeArray(i).Top / 72, 2) Then
-                                prevShpFromBottomGap = shapeArray(j).Top - (prevBottomShp.Top + prevBottomShp.Height)
+                                prevShpFromBottomGap = shapeArray(j).Top - (bottomSelectedShp.Top + bottomSelectedShp.Height)
                                 Exit For
                             End If
 
@@ -272,7 +272,7 @@ Public Class Swimlane
             ' The lane top sits halfway into the gap above the topmost selected task. For example,
             ' if the shape above ends at 150 and the selected top is 170, the gap is 20 and the
             ' top is 160.
-            topMargin = prevTopShp.Top - (prevShpFromTopGap / 2)
+            topMargin = topSelectedShp.Top - (prevShpFromTopGap / 2)
             _swimlaneTopMargin = topMargin
         Else
 
@@ -287,7 +287,7 @@ Public Class Swimlane
         ' The bottom is mirrored from the gap below the bottommost selected task. Otherwise it is
         ' the vertical grid height, or the slide height.
         If prevShpFromBottomGap > 0 Then
-            bottomMargin = prevBottomShp.Top + prevBottomShp.Height + (prevShpFromBottomGap / 2)
+            bottomMargin = bottomSelectedShp.Top + bottomSelectedShp.Height + (prevShpFromBottomGap / 2)
         ElseIf existingTimeline IsNot Nothing Then
             If existingTimeline.HasVerticalGrid Then
                 bottomMargin = existingTimeline.VerticalGridHeight
