@@ -324,7 +324,6 @@ Public Class MSPImporter
     Private Function GetTaskDateField(tempT As MSProjectApi.Task, startField As Boolean) As String
         Dim taskType As String
         If tempT Is Nothing = False Then
-            'job 595
             taskType = MSPUtilities.GetTaskType(tempT, "Auto", False, True) 'get task type
             Return GetTaskDateField(taskType, startField) 'have new override method do the rest of the work
         Else
@@ -345,7 +344,7 @@ Public Class MSPImporter
             dateIndex = 1
         End If
 
-        dateStr = GetDateFieldString(taskType)  'job 595
+        dateStr = GetDateFieldString(taskType)
         Dim retOut() As String = MSPUtilities.GetDateFields(dateStr)
         ' When the date setting yields a single field, index 1 is out of range, so start and
         ' finish both read that one field.
