@@ -75,7 +75,7 @@ Public Class AdvancedTaskOptions
     Public Sub SetAdditionalShapeDefaults()
         'This routine gets called in New() to set these values the first time
         'When the pane gets loaded after initialization, these need to be set to the ones
-        'from the fileoptions - this gets done in TaskOptionsUC.SetDefaultFromUserSettings()
+        'from the fileoptions - this gets done in TaskToolsUC.LoadTaskToolsDefaults()
 
         With Globals.PresentationPro.Defaults.ProgressBarDefaults
             ' Every feature starts switched off; the defaults supply only its styling, so a new

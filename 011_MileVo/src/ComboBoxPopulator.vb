@@ -1952,7 +1952,7 @@ Public Class ComboBoxPopulator
                     For Each Gridlines As DailyGridlineFrequency In [Enum].GetValues(GetType(DailyGridlineFrequency))
                         .Items.Add(Gridlines.DescriptionAttr())
                     Next
-                ' QuarterlyWithMonths takes the monthly frequency list, not the quarterly one.
+                ' QuarterlyAndMonthly takes the monthly frequency list, not the quarterly one.
                 Case TimelineFormat.QuarterlyAndMonthly, TimelineFormat.Monthly
                     For Each Gridlines As MonthlyGridlineFrequency In [Enum].GetValues(GetType(MonthlyGridlineFrequency))
                         .Items.Add(Gridlines.DescriptionAttr())

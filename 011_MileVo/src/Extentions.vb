@@ -7,10 +7,10 @@ Imports CyraVik.WPF.Extended
 ''' </summary>
 Module Extentions
     ''' <summary>
-    ''' Converts the current medium-sized color into a long ARGB value
+    ''' Converts the color into an ARGB Integer value
     ''' </summary>
     ''' <param name="col">BRASATECColor object</param>
-    ''' <returns>Long integer representing the color in ARGB format</returns>
+    ''' <returns>Integer representing the color in ARGB format</returns>
     ''' <remarks></remarks>
     <System.Runtime.CompilerServices.Extension> Public Function ToARGB(ByVal col As BRASATECColor) As Integer
         Return ColorUtilities.RGBtoARGB(col.RGB)

@@ -249,7 +249,7 @@ Public Class MSPUpdater
                             End If
                         Else
                             'UPDATE THE TASK SHAPE FROM THE TASK TYPE IF THE LOOKUP CODE FIELD OF THE SHAPE IS "AUTO"
-                            'IF NOT AUTO, IT MEANS SSIOVERRIDE
+                            'IF NOT AUTO, IT MEANS BRASATECOVERRIDE
                             If codeField <> "BRASATECOverride" Then UpdateTaskShapeType(TaskShape, GetTaskType(_prj.Tasks.UniqueID(UIDs(0)), "Auto", False, True))
                         End If
                     Else
@@ -272,7 +272,7 @@ Public Class MSPUpdater
                             End If
                         Else
                             'UPDATE THE TASK SHAPE FROM THE TASK TYPE IF THE LOOKUP CODE FIELD OF THE SHAPE IS "AUTO"
-                            'IF NOT AUTO, IT MEANS SSIOVERRIDE
+                            'IF NOT AUTO, IT MEANS BRASATECOVERRIDE
                             If codeField <> "BRASATECOverride" Then
                                 If IsTaskTypeAStartOrFinishMilestone(TaskShape) Then
                                     If GetTaskShapeSecondaryType(TaskShape).Contains("FMilestone") Then

@@ -207,7 +207,7 @@ Public Class MSPUtilities
     ''' <param name="PrjApp">The Project Application Object</param>
     ''' <param name="FieldName">Name of the field that contains the field identifier. Use a String</param>
     ''' <param name="FieldIdentifier">The string vlaue for the field identifier</param>
-    ''' <param name="FinishField">The finish field date to use for a minimum date criteria (default Finish can also be passes as a string</param>
+    ''' <param name="FinishField">The finish field date to use for a maximum date criteria (default Finish can also be passes as a string</param>
     ''' <returns></returns>
     ''' <remarks>
     ''' This code will return a Max Finish date based on the passed filed name and field value. If you pass  the 
@@ -245,7 +245,7 @@ Public Class MSPUtilities
     ''' <param name="FieldName">Name of the field that contains the field identifier. Use a String</param>
     ''' <param name="FieldIdentifier">The string vlaue for the field identifier</param>
     ''' <param name="UIDArray">UID of the task that have the correct field name and filed identifier</param>
-    ''' <param name="FinishField">The finish field date to use for a minimum date criteria (default Finish can also be passes as a string</param>
+    ''' <param name="FinishField">The finish field date to use for a maximum date criteria (default Finish can also be passes as a string</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function GetSelectedTasksMaxFinish(ByVal PrjApp As NetOffice.MSProjectApi.Application, ByVal FieldName As String, ByVal FieldIdentifier As String, _

@@ -188,7 +188,7 @@ Public Class OldVersionConverter
         shp.Name = "SSI Timeline Shape - " & CStr(shp.Id) & ",gridline"
     End Sub
     Private Sub ConvertTimelineIncrement(shp As PowerPoint.Shape, baseRGB As Integer)
-        ' For example, id 12 and "QStart:1/1/2020" in a non-base colour give "BRASATEC Timeline
+        ' For example, id 12 and "QStart:1/1/2020" in a non-base colour give "SSI Timeline
         ' Shape - 12,increment,contrasting,Quarter,Q#-yyyy,1/1/2020".
         Dim strBase As String = "SSI Timeline Shape - " & CStr(shp.Id) & ",increment"
         Dim strContrast As String

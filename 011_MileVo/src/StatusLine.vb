@@ -83,7 +83,7 @@ Public Class StatusLine
             ' The old line is already deleted here. The line runs from the bottom of the timescale
             ' down to the grid height, or to 36 points above the slide bottom.
             Try
-                'Add status line from top to bottom of slide
+                'Add status line from the bottom of the timescale down to slidebottomlocation
                 statuslineshape = Pres.Slides.FindBySlideID(SlideID).Shapes.AddLine(statusxloc, tl.TimescaleShapesBottomLocation, statusxloc, slidebottomlocation)
                 'set line style
                 statuslineshape.Line.DashStyle = statuslinedashstyle

@@ -59,8 +59,8 @@ Public Class SwimlaneToolsUC
         'Scale button location and size
         btnMake.Top = CInt(spltShapeStyles.Top + spltShapeStyles.Height + 5 * Globals.PresentationPro.ScalePct)
 
-        ' Scaled displays get an extra 10 scaled pixels. In the example above, 776 plus 15 puts
-        ' the button at 791.
+        ' Scaled displays get an extra 10 scaled pixels, so at a ScalePct of 1.5 the button moves
+        ' down another 15.
         If Globals.PresentationPro.ScalePct <> 1 Then
             btnMake.Top = CInt(btnMake.Top + 10 * Globals.PresentationPro.ScalePct)
         End If

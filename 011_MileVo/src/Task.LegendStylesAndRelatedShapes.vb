@@ -205,7 +205,7 @@ Partial Public Class Task
                                         tmpDefaultTaskType = ShpStyle.ShapeStyle
                                     End If
                                 Else
-                                    ' The name is rebuilt as "SSI Task
+                                    ' The name is rebuilt as "BRASATEC Task
                                     ' Shape,<id>,<type>,<style>,<start>,<finish>" with
                                     ' ",Plane:<n>" added unless the plane is -1. Rebuilding drops
                                     ' any ",Display Dates:" part; that part is added back further

@@ -90,7 +90,7 @@ Partial Public Class Task
                     Case "Reference Connector"
                         UpdateReferenceConnectorIDs(GroupedShapeIEnumerable, mainShp)
                     Case "Dependency Link"
-                        'do nothing - will be handled by the function DependencyNumbering.ReIDDependencyLabels
+                        'do nothing - will be handled by the function Dependencies.ReIDDependencyLinks
                     Case Else
                         ' When several shapes of one type share the ID, only the one nearest the
                         ' main shape takes its ID.

@@ -217,7 +217,7 @@ Partial Public Class Task
         'Modify the ID number element
         AryNameArray(1) = ID
 
-        'Remove the final trailing , character from the task group shape name
+        'Rebuild the task shape name from the modified array
         TaskShape.Name = Join(AryNameArray, ",")
         ' Removing trailing and doubled commas drops empty elements, so "Tag,7,,Style," becomes
         ' "Tag,7,Style" and every element after a gap moves down one index.
