@@ -18,25 +18,25 @@ Partial Public Class Task
                     ' Sorting bottom to top makes i = 1 the lowest reference shape.
                     taskRefShapes = ArrayUtilities.SortShapeArrayBottomToTop(taskRefShapes)
                     Dim i As Integer = 1
-                    For Each shp3 As Shape In taskRefShapes
+                    For Each refShape As Shape In taskRefShapes
                         ' The connector is found by matching its task ID to the ID stored in the
                         ' reference shape's name.
-                        Dim connectorShapes As IEnumerable(Of Shape) = pres.Slides.FindBySlideID(slideID).Shapes.ToList.Where(Function(shp As Shape) GetTaskShapeID(shp) = GetReferenceConnectorRefMSID(shp3))
+                        Dim connectorShapes As IEnumerable(Of Shape) = pres.Slides.FindBySlideID(slideID).Shapes.ToList.Where(Function(shp As Shape) GetTaskShapeID(shp) = GetReferenceConnectorRefMSID(refShape))
                         If connectorShapes.Any Then
-                            Dim shp4 As Shape = connectorShapes.First
-                            Dim diff As Integer = i
+                            Dim connectorShape As Shape = connectorShapes.First
+                            Dim connectionIndex As Integer = i
                             If taskRefShapes.Length > 2 Then
                                 ' With more than two reference shapes, the second and third
-                                ' connection indices are swapped; with two or fewer, diff is just
-                                ' the position. For example, three shapes get 1, 3, 2 and four get
-                                ' 1, 3, 2, 4.
-                                If i = 2 Then diff = 3
-                                If i = 3 Then diff = 2
+                                ' connection indices are swapped; with two or fewer,
+                                ' connectionIndex is just the position. For example, three shapes
+                                ' get 1, 3, 2 and four get 1, 3, 2, 4.
+                                If i = 2 Then connectionIndex = 3
+                                If i = 3 Then connectionIndex = 2
                             End If
-                            shp4.ConnectorFormat.BeginConnect(shp3, GetReferenceConnectorConnectionSite(shp3, taskShp, diff))
-                            shp4.ConnectorFormat.EndConnect(taskShp, GetReferenceConnectorConnectionSite(taskShp, shp3, diff))
-                            ' i only advances when a connector was found, so diff counts connected
-                            ' shapes rather than array positions.
+                            connectorShape.ConnectorFormat.BeginConnect(refShape, GetReferenceConnectorConnectionSite(refShape, taskShp, connectionIndex))
+                            connectorShape.ConnectorFormat.EndConnect(taskShp, GetReferenceConnectorConnectionSite(taskShp, refShape, connectionIndex))
+                            ' i only advances when a connector was found, so connectionIndex counts
+                            ' connected shapes rather than array positions.
                             i += 1
                         End If
                     Next
