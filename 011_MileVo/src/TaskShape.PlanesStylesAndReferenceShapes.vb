@@ -76,11 +76,11 @@ Partial Public Class Task
 
     Public Shared Sub EvenVertialSpacingToTheEndOfTimelineGrid(ByVal Pres As PowerPoint.Presentation, ByVal slideID As Integer)
 
-        Dim LegendObj As Timeline = Timeline.ReturnTimelineObject(Pres, slideID)
+        Dim ExistingTimeline As Timeline = Timeline.ReturnTimelineObject(Pres, slideID)
 
         Dim l As Integer = 0
 
-        If LegendObj IsNot Nothing Then
+        If ExistingTimeline IsNot Nothing Then
 
             CleanTaskShapes(Pres, slideID)
 
@@ -107,10 +107,10 @@ Partial Public Class Task
                 Dim Height As Double
                 ' The space available runs from the bottom of the timescale to the end of the
                 ' vertical grid if there is one, otherwise to the bottom of the slide.
-                If LegendObj.HasVerticalGrid Then
-                    Height = LegendObj.VerticalGridHeight - LegendObj.TimescaleShapesBottomLocation
+                If ExistingTimeline.HasVerticalGrid Then
+                    Height = ExistingTimeline.VerticalGridHeight - ExistingTimeline.TimescaleShapesBottomLocation
                 Else
-                    Height = Pres.PageSetup.SlideHeight - LegendObj.TimescaleShapesBottomLocation
+                    Height = Pres.PageSetup.SlideHeight - ExistingTimeline.TimescaleShapesBottomLocation
                 End If
 
                 PlaneHeight = Height / PlanesArray.Length
@@ -119,7 +119,7 @@ Partial Public Class Task
                 ' is 20, (100 - 20) / 2 = 40, so (400 - 40) / 4 = 90 per plane.
                 PlaneHeight = (Height - (PlaneHeight - PlanesArray(UBound(PlanesArray)).MaxHeight) / 2) / PlanesArray.Length
 
-                Dim cTop As Double = LegendObj.TimescaleShapesBottomLocation
+                Dim cTop As Double = ExistingTimeline.TimescaleShapesBottomLocation
 
                 Dim ProgressBar As New ProgressBarIncrementer(PlanesArray.Count - 1)
 
@@ -337,9 +337,9 @@ Partial Public Class Task
         Dim NumberOfPlanes As Integer = 0
         Planes(0) = -1
 
-        For CHK As Integer = 0 To UBound(mainTasks)
+        For taskIndex As Integer = 0 To UBound(mainTasks)
 
-            PlaneNum = GetShapePlaneNumber(mainTasks(CHK))
+            PlaneNum = GetShapePlaneNumber(mainTasks(taskIndex))
 
             ' Each shape without a plane number counts as one plane of its own.
             If PlaneNum = -1 Then
@@ -367,7 +367,7 @@ Partial Public Class Task
 
     Private Shared Sub SpaceShapeOnTimelines(ByVal plane As TaskShapePlane, ByVal startingTop As Double, ByVal allocatedSpacing As Double)
 
-        Dim PercentageofSpaceMoved As Double
+        Dim SpaceAboveShape As Double
         For Each taskShp As PowerPoint.Shape In plane.PlaneShapes
 
             ' Return ends the whole method, so the shapes after this one in the plane are not
@@ -440,8 +440,8 @@ Partial Public Class Task
 
             ' The shape sits at the bottom of its slot. Example: startingTop 100, slot 90, height
             ' 20 gives a Top of 170.
-            PercentageofSpaceMoved = allocatedSpacing - taskShp.Height
-            taskShp.Top = CSng(startingTop + PercentageofSpaceMoved)
+            SpaceAboveShape = allocatedSpacing - taskShp.Height
+            taskShp.Top = CSng(startingTop + SpaceAboveShape)
 
             If TaskIsFormattedGantt(taskShp) Then
 
@@ -450,7 +450,7 @@ Partial Public Class Task
                     GetGanttTaskTextBox(taskShp).Top = taskShp.Top
                     ' The Gantt line goes below the shape by half of the gap above it. The text
                     ' box keeps the shape's Top.
-                    GetTaskGanttLineShp(taskShp).Top = CSng(taskShp.Top + taskShp.Height + PercentageofSpaceMoved / 2)
+                    GetTaskGanttLineShp(taskShp).Top = CSng(taskShp.Top + taskShp.Height + SpaceAboveShape / 2)
 
                 Catch ex As Exception
 
