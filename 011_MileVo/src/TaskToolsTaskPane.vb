@@ -46,7 +46,7 @@ Public Class TaskToolsTaskPane
     ''' Fires on hide as well as show, and the content reloads on every show, so ExistingTask must
     ''' be set before the pane becomes visible.
     ''' </summary>
-    Private Sub TimelineToolsTaskPane_VisibleChanged(sender As Object, e As EventArgs) Handles Pane.VisibleChanged
+    Private Sub TaskToolsTaskPane_VisibleChanged(sender As Object, e As EventArgs) Handles Pane.VisibleChanged
 
         'Load WPF control.
 
