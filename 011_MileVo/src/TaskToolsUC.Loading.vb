@@ -355,16 +355,16 @@ Partial Public Class TaskToolsUC
     End Sub
 
     Private Sub FormatTaskToolsToTimeline()
-        Dim _existingTimeline As Timeline = Nothing
+        Dim existingTimeline As Timeline = Nothing
 
-        _existingTimeline = Timeline.ReturnTimelineObject(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID)
-        If _existingTimeline Is Nothing = False Then
+        existingTimeline = Timeline.ReturnTimelineObject(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID)
+        If existingTimeline Is Nothing = False Then
 
             If _existingTask Is Nothing Then
                 ' A new task starts at the timeline start and lasts one of the timeline's smallest
                 ' intervals.
-                dtStart.Value = _existingTimeline.Start
-                dtFinish.Value = DateAdd(_existingTimeline.SmallestDateInterval, 1, dtStart.Value)
+                dtStart.Value = existingTimeline.Start
+                dtFinish.Value = DateAdd(existingTimeline.SmallestDateInterval, 1, dtStart.Value)
             Else
                 dtStart.Value = Task.GetTaskShapeStart(_existingTask)
                 dtFinish.Value = Task.GetTaskShapeFinish(_existingTask)
@@ -372,7 +372,7 @@ Partial Public Class TaskToolsUC
 
 
             ' Hourly and daily scales need times in the pickers. Other scales show the date only.
-            Select Case LCase(_existingTimeline.TimelineFormat)
+            Select Case LCase(existingTimeline.TimelineFormat)
                 Case "daily & hourly", "hourly", "monthly & daily", "daily"
                     dtStart.CustomFormat = "M/d/yy h:mm tt"
                     dtFinish.CustomFormat = "M/d/yy h:mm tt"
@@ -384,9 +384,9 @@ Partial Public Class TaskToolsUC
             ' The top margin may use only the space below the timescale, in inches rounded to one
             ' decimal. For example, a 540 pt slide with the timescale ending at 126 pt gives 414 /
             ' 72 = 5.75, which rounds to 5.8.
-            numUpDownTopMargin.Maximum = CDec(Math.Round(((PPTUtilities.GetActivePpt.PageSetup.SlideHeight - _existingTimeline.TimescaleShapesBottomLocation) / 72), 1))
+            numUpDownTopMargin.Maximum = CDec(Math.Round(((PPTUtilities.GetActivePpt.PageSetup.SlideHeight - existingTimeline.TimescaleShapesBottomLocation) / 72), 1))
 
-            PopulateDateFormatCombobox(_existingTimeline.TimelineFormat)
+            PopulateDateFormatCombobox(existingTimeline.TimelineFormat)
         End If
 
     End Sub
