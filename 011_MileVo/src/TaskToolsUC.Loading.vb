@@ -398,7 +398,7 @@ Partial Public Class TaskToolsUC
     Private Sub FormatTaskToolsToLastTask()
 
         Dim shp As PPT.Shape
-        Dim firstGanttShape As Boolean = False
+        Dim foundGanttPart As Boolean = False
         Dim lowestTaskOfSelectedType As PPT.Shape = Task.GetLowestTask(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID, cboTaskType.Text)
 
         If lowestTaskOfSelectedType Is Nothing = False Then
@@ -409,7 +409,7 @@ Partial Public Class TaskToolsUC
                 If shp.Name.ToLower.Contains("brasatec task shape") Then
                     If Task.GetTaskShapeID(shp) = lowestTaskOfSelectedType.Id Then
                         If shp.Name.ToLower.Contains("gantt") Then
-                            firstGanttShape = True
+                            foundGanttPart = True
                             radDisplayGantt.Checked = True
                             If shp.Name.ToLower.Contains("gantt line") Then
                                 cboGanttLineStyle.Text = GanttFormatter.GetGanttLineDashStyle(shp)
@@ -420,7 +420,7 @@ Partial Public Class TaskToolsUC
                 End If
             Next
             ' If no Gantt part was found, the task is shown as a waterfall.
-            If firstGanttShape = False Then
+            If foundGanttPart = False Then
                 radWaterfall.Checked = True
             End If
             ' For example, 27 pt gives 0.375, which rounds to 0.38.
