@@ -279,7 +279,7 @@ Partial Public Class TaskToolsUC
             frmAO.chkAddRefMSConnectingLine.Checked = advOps.HasOtherRefMSConnector
 
             'figure out which reference fields to show on form
-            isMilestone = CBool(cboTaskType.Text.ToLower = "milestone")
+            isMilestone = cboTaskType.Text.ToLower = "milestone"
             If Not isMilestone Then
                 frmAO.chkAddRefMilestone.Checked = False
                 frmAO.grpRefMS.Enabled = False
