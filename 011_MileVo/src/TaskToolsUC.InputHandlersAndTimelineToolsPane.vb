@@ -299,9 +299,8 @@ Partial Public Class TaskToolsUC
         'display dialog
         frmAO.ShowDialog()
 
-        'get advanced ops object. Note that ifdialog was cancelled, the form object (and thus the 
-        'advanced ops object) would be nothing, so we would lose the link to any values previously entered
-        'if populated from above
+        'get advanced ops object. The form rebuilds it from its controls whenever it closes, including
+        'when the dialog is cancelled, so advOps takes whatever the dialog showed at that point
         advOps = frmAO._advancedOps
 
     End Sub
@@ -320,9 +319,8 @@ Partial Public Class TaskToolsUC
         frm.ShowDialog()
 
 
-        'get advanced ops object. Note that if dialog was cancelled, the form object (and thus the
-        'advanced ops object) would be nothing, so we would lose the link to any values previously entered
-        'if populated from above
+        'get advanced ops object. The form rebuilds it from its controls whenever it closes, including
+        'when the dialog is cancelled, so advOps takes whatever the dialog showed at that point
 
         advOps = frm.AdvancedOps
     End Sub
