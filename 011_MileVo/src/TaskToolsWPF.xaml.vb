@@ -306,17 +306,17 @@ Public Class TaskToolsWPF
         'Show the existing settings of the selected task from the Task Settings section of the wpf.
         Dim shp = Task.GetGroupedTaskMainShape(_existingTask)
 
-        'get the main task shape (not the bar) and the bar shape (if it exists) so the chkboxes can be set accordingly
-        Dim barShp As PowerPoint.Shape = Nothing
+        'get the gantt text box (if it exists) so the date checkboxes can be set from its labels
+        Dim ganttTextBoxShp As PowerPoint.Shape = Nothing
         Dim refConnector As PowerPoint.Shape = Nothing
         Dim aryRefTasks() As PowerPoint.Shape = Nothing
         Dim shpStyle As New ShapeStyles(_existingTask)
 
-        barShp = Task.GetGanttTaskTextBox(_existingTask)
+        ganttTextBoxShp = Task.GetGanttTaskTextBox(_existingTask)
 
         ' Date labels are read from the gantt text box when there is one, otherwise from the main
         ' shape.
-        If barShp Is Nothing Then barShp = shp
+        If ganttTextBoxShp Is Nothing Then ganttTextBoxShp = shp
 
         cboTaskType.Text = Task.GetTaskShapePrimaryType(shp)
         txtTaskText.Text = Task.GetTaskMainText(shp)
@@ -351,7 +351,7 @@ Public Class TaskToolsWPF
 
         ' Only the listed values change the boxes, and any other value leaves them as they were.
         ' Checking one box clears its opposite through ControlDisplayDateCheckboxes.
-        Select Case Task.GetTaskLeftDisplayDate(barShp).ToLower
+        Select Case Task.GetTaskLeftDisplayDate(ganttTextBoxShp).ToLower
             Case "start date left"
                 chkStartDateLeft.IsChecked = True
             Case "finish date left"
@@ -361,7 +361,7 @@ Public Class TaskToolsWPF
                 chkStartDateLeft.IsChecked = False
         End Select
 
-        Select Case Task.GetTaskRightDisplayDate(barShp).ToLower
+        Select Case Task.GetTaskRightDisplayDate(ganttTextBoxShp).ToLower
             Case "finish date right"
                 chkFinishDateRight.IsChecked = True
             Case "start date right"
@@ -371,7 +371,7 @@ Public Class TaskToolsWPF
                 chkFinishDateRight.IsChecked = False
         End Select
 
-        cboDisplayDateFormat.Text = Task.GetTaskDisplayDateFormat(barShp)
+        cboDisplayDateFormat.Text = Task.GetTaskDisplayDateFormat(ganttTextBoxShp)
         Dim prgbr = ProgressBar.GetTaskProgressBarShape(_existingTask)
         If prgbr Is Nothing Then
             _advOps.HasProgressBar = False
