@@ -840,27 +840,27 @@ Public Class TaskToolsWPF
     ''' tag, height and timeline position are reapplied.
     ''' </summary>
     Private Function EditExistingTask(ByVal existingTimeline As Timeline, ByVal displayText As String, ByVal startDate As Date, ByVal finishDate As Date, ByVal shpStyles As ShapeStyles) As PowerPoint.Shape
-        Dim ethMainShape As PowerPoint.Shape = Task.GetGroupedTaskMainShape(_existingTask)
+        Dim mainShape As PowerPoint.Shape = Task.GetGroupedTaskMainShape(_existingTask)
         Task.RemoveTaskShapeGroupedItems(_existingTask)
-        ethMainShape.TextFrame.TextRange.Text = displayText
-        Task.UpdateTaskShapeStartDate(ethMainShape, startDate)
-        Task.UpdateTaskShapeFinishDate(ethMainShape, finishDate)
+        mainShape.TextFrame.TextRange.Text = displayText
+        Task.UpdateTaskShapeStartDate(mainShape, startDate)
+        Task.UpdateTaskShapeFinishDate(mainShape, finishDate)
         ' The ID tag is refreshed to the shape's current Id, so the lookup below finds it again.
-        Task.UpdateTaskShapeID(ethMainShape, ethMainShape.Id)
+        Task.UpdateTaskShapeID(mainShape, mainShape.Id)
         ' The height is changed by the difference, e.g. 0.5 in → 36 pt on a 27 pt shape adds 9 pt.
-        ShapeUtilities.ChangeShapeHeight(ethMainShape, numShapeHeight.Value * 72 - ethMainShape.Height)
-        Task.AdjustTaskToTimeline(existingTimeline, ethMainShape)
+        ShapeUtilities.ChangeShapeHeight(mainShape, numShapeHeight.Value * 72 - mainShape.Height)
+        Task.AdjustTaskToTimeline(existingTimeline, mainShape)
 
-        shpStyles.SetShapeStyles(ethMainShape)
+        shpStyles.SetShapeStyles(mainShape)
 
-        Task.UpdateTaskShapeStyle(ethMainShape, shpStyles.ShapeStyle)
+        Task.UpdateTaskShapeStyle(mainShape, shpStyles.ShapeStyle)
         ' _existingTask is reloaded through the task ID, so the returned shape is the one the ID
         ' lookup yields after the styles were applied.
-        _existingTask = Task.GetTaskShapeByID(existingTimeline.Presentation, existingTimeline.SlideID, Task.GetTaskShapeID(ethMainShape))
+        _existingTask = Task.GetTaskShapeByID(existingTimeline.Presentation, existingTimeline.SlideID, Task.GetTaskShapeID(mainShape))
 
         'Check for threading issue on PPT 2007
-        If Task.IsGroupedStyle(_existingTask) = True And Task.GetTaskShapeStyle(ethMainShape) <> "Rectangle - Center" Then
-            Task.UpdateTaskShapeStyle(ethMainShape, "Rectangle - Center")
+        If Task.IsGroupedStyle(_existingTask) = True And Task.GetTaskShapeStyle(mainShape) <> "Rectangle - Center" Then
+            Task.UpdateTaskShapeStyle(mainShape, "Rectangle - Center")
         End If
 
         Return _existingTask
