@@ -1561,8 +1561,8 @@ Public Class TaskToolsWPF
     End Sub
 
     Private Sub BtnSeeDisplayExamples_Click(sender As Object, e As RoutedEventArgs) Handles btnSeeDisplayExamples.Click
-        Dim disex As New frmDisplayExamples
-        disex.ShowCenteredIn(PresentationPro.PPTWindow)
+        Dim examplesForm As New frmDisplayExamples
+        examplesForm.ShowCenteredIn(PresentationPro.PPTWindow)
     End Sub
 
 #End Region
@@ -1635,12 +1635,12 @@ Public Class TaskToolsWPF
     End Sub
 
     Private Sub GetMSPEntryAdvancedOps()
-        Dim advOpsMSP As New frmAdvancedTaskOptionsMSPLink
+        Dim advOptMSPForm As New frmAdvancedTaskOptionsMSPLink
 
-        If _advOps IsNot Nothing Then advOpsMSP.AdvancedOps = _advOps
+        If _advOps IsNot Nothing Then advOptMSPForm.AdvancedOps = _advOps
 
-        advOpsMSP.ShowCenteredIn(PresentationPro.PPTWindow)
-        _advOps = advOpsMSP.AdvancedOps
+        advOptMSPForm.ShowCenteredIn(PresentationPro.PPTWindow)
+        _advOps = advOptMSPForm.AdvancedOps
 
     End Sub
 
