@@ -966,9 +966,9 @@ Public Class TaskToolsWPF
         txtMSPUniqueIDs.Text = Join(ArrayUtilities.ConvertArrayIntoStringArray(uidInts), ",")
         GetStartAndFinishDates(uidInts, prjObject, taskStart, taskFinish)
 
-        ' #12:00:00 AM# is DateTime.MinValue. Either extreme on either date means no usable value
-        ' was found in the selected field(s), so nothing is created.
-        If taskStart = #12:00:00 AM# Or taskStart = DateTime.MaxValue Or taskFinish = #12:00:00 AM# Or taskFinish = DateTime.MaxValue Then
+        ' Either extreme on either date means no usable value was found in the selected field(s),
+        ' so nothing is created.
+        If taskStart = DateTime.MinValue Or taskStart = DateTime.MaxValue Or taskFinish = DateTime.MinValue Or taskFinish = DateTime.MaxValue Then
             MsgBox("No valid dates could be found in the date field(s) selected. Please try a different option", MsgBoxStyle.Exclamation, "BRASATEC Presentation Professional")
             Return Nothing
         End If
