@@ -1395,8 +1395,7 @@ Public Class TaskToolsWPF
         If cboMSProjectFileNames.SelectedItem <> "" Then
             Dim prj As NetOffice.MSProjectApi.Project = MSPUtilities.SetProjectObject(cboMSProjectFileNames.SelectedItem)
             If prj IsNot Nothing Then
-                Dim projCategory As String = MSPUtilities.GetProjectCategory(prj)
-                txtMSPCategory.Text = projCategory
+                txtMSPCategory.Text = MSPUtilities.GetProjectCategory(prj)
             End If
         End If
     End Sub
