@@ -119,8 +119,8 @@ Public Class TextTools
         Dim prz As PowerPoint.Presentation = ShapeUtilities.GetShapePresentation(shp)
         Dim slideID As Integer = ShapeUtilities.GetShapeSlideID(shp)
         Dim tb As PowerPoint.Shape = shp
-        Dim tw As Single = tb.TextFrame.TextRange.BoundWidth
-        Dim th As Single = tb.TextFrame.TextRange.BoundHeight
+        Dim textWidth As Single = tb.TextFrame.TextRange.BoundWidth
+        Dim textHeight As Single = tb.TextFrame.TextRange.BoundHeight
         Dim tType As String = ""
         ' Shapes that are tasks are handled in this block. Their text is centered only when it is
         ' both shorter than the shape and narrower than the grouped main shape. Otherwise the
@@ -134,7 +134,7 @@ Public Class TextTools
                 ' would fit inside.
                 SetTextAlignment(GetRecommendedTextDirectionFromTimeline(shp), shp)
                 Exit Sub
-            ElseIf shp.Height > th And Task.GetGroupedTaskMainShape(shp).Width > tw Then
+            ElseIf shp.Height > textHeight And Task.GetGroupedTaskMainShape(shp).Width > textWidth Then
                 'the text fits inside the shape, so center it
                 SetTextAlignment("Center", shp)
             Else
