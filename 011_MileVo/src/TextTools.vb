@@ -249,19 +249,19 @@ Public Class TextTools
         ' -- this sub is for use only with the Analyze File Ribbon ALT key activated buttons
         Dim shp As PowerPoint.Shape
         'Need to determine the proper distance for moves when using the keyboard shortcuts.
-        Dim pcnt As Double = 1
-        ' The steps are divided by pcnt: 7.2 pt for a text margin and 1.8 pt for a shape move.
-        ' Coarse gives 14.4 and 3.6, fine 3.6 and 0.9, and "so fine" 1.8 and 0.45. An unknown
-        ' increment keeps the normal step.
+        Dim stepDivisor As Double = 1
+        ' The steps are divided by stepDivisor: 7.2 pt for a text margin and 1.8 pt for a shape
+        ' move. Coarse gives 14.4 and 3.6, fine 3.6 and 0.9, and "so fine" 1.8 and 0.45. An
+        ' unknown increment keeps the normal step.
         Select Case increment.ToLower
             Case "normal"
-                pcnt = 1
+                stepDivisor = 1
             Case "coarse"
-                pcnt = 0.5
+                stepDivisor = 0.5
             Case "fine"
-                pcnt = 2
+                stepDivisor = 2
             Case "so fine"
-                pcnt = 4
+                stepDivisor = 4
         End Select
 
         Try
@@ -273,27 +273,27 @@ Public Class TextTools
                     ' longer recognises the label side.
                     Case "left" 'bigger right margin=move text to the left
                         If text Then
-                            shp.TextFrame.MarginRight = shp.TextFrame.MarginRight + 7.2 / pcnt
+                            shp.TextFrame.MarginRight = shp.TextFrame.MarginRight + 7.2 / stepDivisor
                         Else
-                            shp.Left = shp.Left - (1.8 / pcnt)
+                            shp.Left = shp.Left - (1.8 / stepDivisor)
                         End If
                     Case "right" 'bigger left margin=move text to the right
                         If text = True Then
-                            shp.TextFrame.MarginLeft = shp.TextFrame.MarginLeft + 7.2 / pcnt
+                            shp.TextFrame.MarginLeft = shp.TextFrame.MarginLeft + 7.2 / stepDivisor
                         Else
-                            shp.Left = shp.Left + (1.8 / pcnt)
+                            shp.Left = shp.Left + (1.8 / stepDivisor)
                         End If
                     Case "up" 'bigger bottom margin=move text up
                         If text = True Then
-                            shp.TextFrame.MarginBottom = shp.TextFrame.MarginBottom + 7.2 / pcnt
+                            shp.TextFrame.MarginBottom = shp.TextFrame.MarginBottom + 7.2 / stepDivisor
                         Else
-                            shp.Top = shp.Top - (1.8 / pcnt)
+                            shp.Top = shp.Top - (1.8 / stepDivisor)
                         End If
                     Case "down" 'bigger top margin=move text down
                         If text = True Then
-                            shp.TextFrame.MarginTop = shp.TextFrame.MarginTop + 7.2 / pcnt
+                            shp.TextFrame.MarginTop = shp.TextFrame.MarginTop + 7.2 / stepDivisor
                         Else
-                            shp.Top = shp.Top + (1.8 / pcnt)
+                            shp.Top = shp.Top + (1.8 / stepDivisor)
                         End If
                 End Select
                 Catch ex As Exception
@@ -304,45 +304,45 @@ Public Class TextTools
     End Sub
     Public Shared Sub Bump(direction As String, Shp As PowerPoint.Shape, Optional text As Boolean = True, Optional increment As String = "normal")
         ' -- this sub is for use only with right-click menus
-        Dim pcnt As Double = 1
+        Dim stepDivisor As Double = 1
         'Need to determine the proper distance for moves when using the keyboard shortcuts.
 
         Select Case increment.ToLower
             Case "normal"
-                pcnt = 1
+                stepDivisor = 1
             Case "coarse"
-                pcnt = 0.5
+                stepDivisor = 0.5
             Case "fine"
-                pcnt = 2
+                stepDivisor = 2
             Case "so fine"
-                pcnt = 4
+                stepDivisor = 4
         End Select
 
         Try
             Select Case direction.ToLower
                 Case "left" 'bigger right margin=move text to the left
                     If text = True Then
-                        Shp.TextFrame.MarginRight = Shp.TextFrame.MarginRight + 7.2 / pcnt
+                        Shp.TextFrame.MarginRight = Shp.TextFrame.MarginRight + 7.2 / stepDivisor
                     Else
-                        Shp.Left = Shp.Left - (1.8 / pcnt)
+                        Shp.Left = Shp.Left - (1.8 / stepDivisor)
                     End If
                 Case "right" 'bigger left margin=move text to the right
                     If text = True Then
-                        Shp.TextFrame.MarginLeft = Shp.TextFrame.MarginLeft + 7.2 / pcnt
+                        Shp.TextFrame.MarginLeft = Shp.TextFrame.MarginLeft + 7.2 / stepDivisor
                     Else
-                        Shp.Left = Shp.Left + (1.8 / pcnt)
+                        Shp.Left = Shp.Left + (1.8 / stepDivisor)
                     End If
                 Case "up" 'bigger bottom margin=move text up
                     If text = True Then
-                        Shp.TextFrame.MarginBottom = Shp.TextFrame.MarginBottom + 7.2 / pcnt
+                        Shp.TextFrame.MarginBottom = Shp.TextFrame.MarginBottom + 7.2 / stepDivisor
                     Else
-                        Shp.Top = Shp.Top - (1.8 / pcnt)
+                        Shp.Top = Shp.Top - (1.8 / stepDivisor)
                     End If
                 Case "down" 'bigger top margin=move text down
                     If text = True Then
-                        Shp.TextFrame.MarginTop = Shp.TextFrame.MarginTop + 7.2 / pcnt
+                        Shp.TextFrame.MarginTop = Shp.TextFrame.MarginTop + 7.2 / stepDivisor
                     Else
-                        Shp.Top = Shp.Top + (1.8 / pcnt)
+                        Shp.Top = Shp.Top + (1.8 / stepDivisor)
                     End If
             End Select
         Catch ex As Exception
