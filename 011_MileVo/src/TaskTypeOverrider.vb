@@ -86,9 +86,9 @@ Public Class TaskTypeOverrider
         Dim shpID As Integer = Task.GetTaskShapeID(s)
 
         If s.HasGroupedItems Then
-            Dim sGrped As PowerPoint.Shape = Task.GetGroupedTaskMainShape(s)
-            sGrped.Top = s.GroupItems.Item(2).Top
-            sGrped.Height = s.GroupItems.Item(2).Height
+            Dim mainShape As PowerPoint.Shape = Task.GetGroupedTaskMainShape(s)
+            mainShape.Top = s.GroupItems.Item(2).Top
+            mainShape.Height = s.GroupItems.Item(2).Height
 
             Task.RemoveTaskShapeGroupedItems(s)
 
