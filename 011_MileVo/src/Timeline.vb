@@ -1651,9 +1651,9 @@ Public Class Timeline
         Dim smallestIncrementWidth As Double = 0
         Dim topCutoff As Double
         Dim hasYearLabels As Boolean = False
-        Dim hasFQ As Boolean = False
-        Dim hasGFQ As Boolean = False
-        Dim hasDayOfWeeks As Boolean = False
+        Dim hasQuarterRow As Boolean = False
+        Dim hasMonthRow As Boolean = False
+        Dim hasDayRow As Boolean = False
         Dim incrementColor As Integer = 0
         Dim outlineWeight As Single = 0
         Dim outlineColor As Integer = 0
@@ -1687,23 +1687,22 @@ Public Class Timeline
 
                     Case "quarter"
                         formatOfQuarter = incrementLevels(4)
-                        hasFQ = True
+                        hasQuarterRow = True
 
                         GetIncrementData(shp, 4, incrementLevel, topCutoff, leftMargin, _
                                         rightMargin, incrementHeight, minDate, maxDate, incrementLevels(5), incrementColor, contrastingShading, smallestIncrementWidth)
 
                     Case "month"
                         formatOfMonth = incrementLevels(4)
-                        ' hasGFQ is set whenever a month row exists; at level 2 it tells a month
-                        ' row above the days apart from days alone. hasFQ and hasDayOfWeeks play
-                        ' the same part for levels 3 and 1.
-                        hasGFQ = True
+                        ' At level 2 this tells a month row above the days apart from days alone.
+                        ' hasQuarterRow and hasDayRow play the same part for levels 3 and 1.
+                        hasMonthRow = True
 
                         GetIncrementData(shp, 3, incrementLevel, topCutoff, leftMargin, _
                                         rightMargin, incrementHeight, minDate, maxDate, incrementLevels(5), incrementColor, contrastingShading, smallestIncrementWidth)
                     Case "day"
                         formatOfDay = incrementLevels(4)
-                        hasDayOfWeeks = True
+                        hasDayRow = True
                         GetIncrementData(shp, 2, incrementLevel, topCutoff, leftMargin, _
                                         rightMargin, incrementHeight, minDate, maxDate, incrementLevels(5), incrementColor, contrastingShading, smallestIncrementWidth)
                     Case "hour"
@@ -1742,7 +1741,7 @@ Public Class Timeline
                 timelineFormat = "Quarterly"
                 bottomMargin = GetFullGridHeight(bottomMargin, topCutoff, hasYearLabels, incrementHeight, 2)
             Case 3
-                If hasFQ Then
+                If hasQuarterRow Then
                     timelineFormat = "Quarterly & Monthly"
                     bottomMargin = GetFullGridHeight(bottomMargin, topCutoff, hasYearLabels, incrementHeight, 3)
                 Else
@@ -1750,7 +1749,7 @@ Public Class Timeline
                     bottomMargin = GetFullGridHeight(bottomMargin, topCutoff, hasYearLabels, incrementHeight, 2)
                 End If
             Case 2
-                If hasGFQ Then
+                If hasMonthRow Then
                     timelineFormat = "Monthly & Daily"
                     bottomMargin = GetFullGridHeight(bottomMargin, topCutoff, hasYearLabels, incrementHeight, 3)
                 Else
@@ -1758,7 +1757,7 @@ Public Class Timeline
                     bottomMargin = GetFullGridHeight(bottomMargin, topCutoff, hasYearLabels, incrementHeight, 2)
                 End If
             Case 1
-                If hasDayOfWeeks Then
+                If hasDayRow Then
                     timelineFormat = "Daily & Hourly"
                     bottomMargin = GetFullGridHeight(bottomMargin, topCutoff, hasYearLabels, incrementHeight, 3)
                 Else
