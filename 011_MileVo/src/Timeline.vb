@@ -841,17 +841,17 @@ Public Class Timeline
     ''' gives 0.2. The second Case matches every remaining value. An error reading the fill leaves
     ''' -1 in place.
     ''' </summary>
-    Private Sub SetContrastingColor(ByVal dShapeTemp As Microsoft.Office.Interop.PowerPoint.Shape)
-        If Not dShapeTemp Is Nothing Then
+    Private Sub SetContrastingColor(ByVal incrementShape As Microsoft.Office.Interop.PowerPoint.Shape)
+        If Not incrementShape Is Nothing Then
             Try
                 If _contrastAdj = -1 Then
-                    Select Case dShapeTemp.Fill.ForeColor.Brightness
+                    Select Case incrementShape.Fill.ForeColor.Brightness
                         Case Is < 0
                             _contrastAdj = 0
                         Case 0
                             _contrastAdj = 0.35
                         Case Is < 1, Is >= 0
-                            _contrastAdj = dShapeTemp.Fill.ForeColor.Brightness - 0.4
+                            _contrastAdj = incrementShape.Fill.ForeColor.Brightness - 0.4
                     End Select
                 End If
             Catch ex As Exception
