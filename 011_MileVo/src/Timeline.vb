@@ -1917,7 +1917,7 @@ Public Class Timeline
         If Not TL Is Nothing Then
             shp = Legend.ReturnLegendShape(Pres, SlideID, "Timeline")
             If Not shp Is Nothing Then
-                Dim t As New ShapeStyles(shp)
+                Dim legendStyles As New ShapeStyles(shp)
                 Dim tempShape As Microsoft.Office.Interop.PowerPoint.Shape
                 For Each tempShape In Pres.Slides.FindBySlideID(SlideID).Shapes
                     If tempShape.Name.ToLower.Contains("ssi timeline shape") And tempShape.Name.ToLower.Contains("increment") Then
@@ -1925,7 +1925,7 @@ Public Class Timeline
 
                         Dim txtprop As New TextProperties(tempShape, 0)
                         txtprop.FontColorRGB = shp.TextFrame.TextRange.Font.Color.RGB
-                        t.SetShapeStyles(tempShape)
+                        legendStyles.SetShapeStyles(tempShape)
 
                         'set the increment color to the same variance of shapes as the timeline increments (i.e. don't want all the shapes to be contrasting)
                         If Not tempShape.Name.ToLower.Contains("not contrasting") Then
@@ -1935,7 +1935,7 @@ Public Class Timeline
 
                     End If
                     If tempShape.Name.ToLower.Contains("ssi timeline shape") And tempShape.Name.ToLower.Contains("gridline") Then
-                        tempShape.Line.Weight = t.ShapeOutlineWeight
+                        tempShape.Line.Weight = legendStyles.ShapeOutlineWeight
                     End If
 
 
