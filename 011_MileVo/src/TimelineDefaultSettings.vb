@@ -107,12 +107,11 @@ Public Class TimelineDefaultSettings
     End Property
 
     ''' <summary>
-    ''' Stored as the enum's underlying integer and converted on read. The seed 7 must stay a
-    ''' defined GridlineFrequency member.
+    ''' Stored as the enum's underlying integer and converted on read.
     ''' </summary>
     Public Property GLFrequency As FentaLin.Timeline.GridlineFrequency
         Get
-            Return GetRegistryKeyValue("GridlineFrequency", 7)
+            Return GetRegistryKeyValue("GridlineFrequency", FentaLin.Timeline.GridlineFrequency.EveryMonth)
         End Get
         Set(value As FentaLin.Timeline.GridlineFrequency)
             SaveRegistryKeyValue("GridlineFrequency", value)
@@ -166,7 +165,7 @@ Public Class TimelineDefaultSettings
         SetupDefaultRegistryKey("IncrementHeight", 0.25)
         SetupDefaultRegistryKey("AddVerticalGrid", True)
         SetupDefaultRegistryKey("VerticalGridHeight", "Page height minus 1/2 inch")
-        SetupDefaultRegistryKey("GridlineFrequency", 7)
+        SetupDefaultRegistryKey("GridlineFrequency", FentaLin.Timeline.GridlineFrequency.EveryMonth)
         ' VB's RGB returns an OLE color with red in the low byte, so it is converted to ARGB like
         ' the other color settings. With 191 in every channel the byte order does not change the
         ' color.
