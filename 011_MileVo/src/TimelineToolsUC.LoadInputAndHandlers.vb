@@ -29,7 +29,7 @@ Public Class TimelineToolsUC
     ''' Upper limit on the value from GetTimelineIncrementNumber, enforced in TimelineInputIsOkay.
     ''' </summary>
     Private Const MAX_INCREMENTS As Integer = 200
-    Private Sub TimelineToolsTaskPane_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub TimelineToolsUC_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'Set the scale
         Dim gfx As Graphics = Me.CreateGraphics()
         ' DPI relative to the 96 DPI baseline, e.g. 144 DPI gives 1.5. Every scaled offset in this
