@@ -351,7 +351,7 @@ Public Class TimelineToolsUC
     ''' </summary>
     Private Function TimelineInputIsOkay() As Boolean
 
-        Dim iOffset As Integer = 0
+        Dim errCount As Integer = 0
         Dim sErrMsg As String
         Dim blnOkay As Boolean = False
 
@@ -418,26 +418,26 @@ Public Class TimelineToolsUC
         ' Every check below runs, so the message lists every bad field at once, and each bad field
         ' is turned pink.
         sErrMsg = "Please correct your input for the following items: " & vbNewLine
-        CheckControlInput(cboTimelineFormat, "Timeline Format", iOffset, sErrMsg, "options")
-        CheckControlInput(cboQuarterFormat, "Quarter Format", iOffset, sErrMsg, "options")
-        CheckControlInput(cboMonthFormat, "Month Format", iOffset, sErrMsg, "options")
-        CheckControlInput(cboDayFormat, "Day Format", iOffset, sErrMsg, "options")
-        CheckControlInput(cboHourFormat, "Hour Format", iOffset, sErrMsg, "options")
+        CheckControlInput(cboTimelineFormat, "Timeline Format", errCount, sErrMsg, "options")
+        CheckControlInput(cboQuarterFormat, "Quarter Format", errCount, sErrMsg, "options")
+        CheckControlInput(cboMonthFormat, "Month Format", errCount, sErrMsg, "options")
+        CheckControlInput(cboDayFormat, "Day Format", errCount, sErrMsg, "options")
+        CheckControlInput(cboHourFormat, "Hour Format", errCount, sErrMsg, "options")
 
-        CheckControlInput(cboLeft, "Left Margin", iOffset, sErrMsg)
-        CheckControlInput(cboRight, "Right Margin", iOffset, sErrMsg)
-        CheckControlInput(cboTop, "Top Margin", iOffset, sErrMsg)
-        CheckControlInput(cboIncrementHeight, "Increment Height", iOffset, sErrMsg)
+        CheckControlInput(cboLeft, "Left Margin", errCount, sErrMsg)
+        CheckControlInput(cboRight, "Right Margin", errCount, sErrMsg)
+        CheckControlInput(cboTop, "Top Margin", errCount, sErrMsg)
+        CheckControlInput(cboIncrementHeight, "Increment Height", errCount, sErrMsg)
 
         ' Font size must first be numeric and then pass FontSizeIsOkay. A bad value can add two
         ' errors.
-        CheckControlInput(cboFontSize, "Font size", iOffset, sErrMsg)
+        CheckControlInput(cboFontSize, "Font size", errCount, sErrMsg)
         If Not InputValidation.FontSizeIsOkay(cboFontSize.Text) Then
-            iOffset += 1
+            errCount += 1
             sErrMsg += vbNewLine & "Invalid font size."
         End If
 
-        If iOffset > 0 Then
+        If errCount > 0 Then
             MsgBox(sErrMsg, MsgBoxStyle.Critical, "Presentation Professional")
             blnOkay = False
         Else
