@@ -299,25 +299,25 @@ Public Class UpdaterFormUtilities
         UpdateReferenceShapesToNewTypes(GetActivePpt, GetActiveSlideID)
 
         For Each updatingShape In GetActivePpt.Slides.FindBySlideID(GetActiveSlideID).Shapes
-            For Each txtCore In _updaterFrm.panelTaskDetails.Controls
-                If txtCore.Name.Contains("txtMSPCategory") Then
-                    txtUpdatedText = DirectCast(txtCore, TextBox)
+            For Each rowControl In _updaterFrm.panelTaskDetails.Controls
+                If rowControl.Name.Contains("txtMSPCategory") Then
+                    txtUpdatedText = DirectCast(rowControl, TextBox)
                     ' Every row control is named with a fixed prefix followed by the shape Id.
                     ' "txtMSPCategory", "txtUpdatedText", "txtMSPLinkUIDs" and "dtUpdatedStart"
                     ' are all 14 characters, so Mid from 15 yields the Id, e.g. "txtMSPCategory42"
                     ' gives "42". Renaming a prefix breaks this match.
-                    If updatingShape.Id = Mid(txtCore.Name, 15) Then
+                    If updatingShape.Id = Mid(rowControl.Name, 15) Then
                         category = txtUpdatedText.Text
                         Exit For
                     End If
                 End If
             Next
 
-            For Each txtCore In _updaterFrm.panelTaskDetails.Controls
+            For Each rowControl In _updaterFrm.panelTaskDetails.Controls
                 Select Case True
-                    Case txtCore.Name.Contains("txtUpdatedText")
-                        txtUpdatedText = DirectCast(txtCore, TextBox)
-                        If updatingShape.Id = Mid(txtCore.Name, 15, txtCore.Name.Length - 14) Then
+                    Case rowControl.Name.Contains("txtUpdatedText")
+                        txtUpdatedText = DirectCast(rowControl, TextBox)
+                        If updatingShape.Id = Mid(rowControl.Name, 15, rowControl.Name.Length - 14) Then
                             If TaskIsFormattedGantt(updatingShape) Then
                                 Try
                                     UpdateTaskShapeText(GetGanttTaskTextBox(updatingShape), txtUpdatedText.Text)
@@ -329,10 +329,10 @@ Public Class UpdaterFormUtilities
                             End If
                         End If
 
-                    Case txtCore.Name.Contains("txtMSPLinkUIDs")
-                        txtUpdatedText = DirectCast(txtCore, TextBox)
+                    Case rowControl.Name.Contains("txtMSPLinkUIDs")
+                        txtUpdatedText = DirectCast(rowControl, TextBox)
 
-                        If updatingShape.Id = Mid(txtCore.Name, 15, txtCore.Name.Length - 14) _
+                        If updatingShape.Id = Mid(rowControl.Name, 15, rowControl.Name.Length - 14) _
                                 AndAlso Trim(txtUpdatedText.Text) <> "" _
                                 AndAlso prjUpdater IsNot Nothing Then
                             ' Link settings are written only when the shape has none yet; the
@@ -371,9 +371,9 @@ Public Class UpdaterFormUtilities
                             End If
                         End If
 
-                    Case txtCore.Name.Contains("dtUpdatedStart")
-                        dtpUpdatedDate = DirectCast(txtCore, DateTimePicker)
-                        If updatingShape.Id = Mid(txtCore.Name, 15, txtCore.Name.Length - 14) Then
+                    Case rowControl.Name.Contains("dtUpdatedStart")
+                        dtpUpdatedDate = DirectCast(rowControl, DateTimePicker)
+                        If updatingShape.Id = Mid(rowControl.Name, 15, rowControl.Name.Length - 14) Then
                             If cellModified = True Then
                                 dtpUpdatedDate.Value = GetTaskShapeStart(updatingShape)
                             Else
@@ -387,11 +387,11 @@ Public Class UpdaterFormUtilities
                             _minStart = dtpUpdatedDate.Value
                         End If
 
-                    Case txtCore.Name.Contains("dtUpdatedFinish")
-                        dtpUpdatedDate = DirectCast(txtCore, DateTimePicker)
+                    Case rowControl.Name.Contains("dtUpdatedFinish")
+                        dtpUpdatedDate = DirectCast(rowControl, DateTimePicker)
                         ' "dtUpdatedFinish" is 15 characters, one longer than the other prefixes,
                         ' so the Id starts at position 16.
-                        If updatingShape.Id = Mid(txtCore.Name, 16, txtCore.Name.Length - 15) Then
+                        If updatingShape.Id = Mid(rowControl.Name, 16, rowControl.Name.Length - 15) Then
                             If cellModified = True Then
                                 dtpUpdatedDate.Value = GetTaskShapeFinish(updatingShape)
                             Else
