@@ -605,42 +605,42 @@ Public Class UpdaterFormUtilities
     End Function
 
     Public Sub ShowAdvancedUpdateOptions()
-        Dim advancedUpdateOps As frmAdvancedMSPUpdateOptions = New frmAdvancedMSPUpdateOptions
-        advancedUpdateOps.advOps = _advOps
-        advancedUpdateOps.chkUpdateTaskType.Checked = _advOps.UpdateTaskTypes
-        advancedUpdateOps.cboTaskTypeCodeField.Text = _advOps.TaskTypeCodeField
-        advancedUpdateOps.chkUpdateText.Checked = _advOps.UpdateShapeText
-        advancedUpdateOps.cboTaskTextField.Text = _advOps.TaskTextField
-        advancedUpdateOps.cboSummaryTextField.Text = _advOps.SummaryTextField
-        advancedUpdateOps.cboMilestoneTextField.Text = _advOps.MilestoneTextField
+        Dim optionsForm As frmAdvancedMSPUpdateOptions = New frmAdvancedMSPUpdateOptions
+        optionsForm.advOps = _advOps
+        optionsForm.chkUpdateTaskType.Checked = _advOps.UpdateTaskTypes
+        optionsForm.cboTaskTypeCodeField.Text = _advOps.TaskTypeCodeField
+        optionsForm.chkUpdateText.Checked = _advOps.UpdateShapeText
+        optionsForm.cboTaskTextField.Text = _advOps.TaskTextField
+        optionsForm.cboSummaryTextField.Text = _advOps.SummaryTextField
+        optionsForm.cboMilestoneTextField.Text = _advOps.MilestoneTextField
 
-        advancedUpdateOps.chkAddProgressBars.Checked = _advOps.AdditionalShapeOptions.HasProgressBar
-        advancedUpdateOps.cboPctCompleteField.Text = _advOps.AdditionalShapeOptions.MSPPctCompleteField
+        optionsForm.chkAddProgressBars.Checked = _advOps.AdditionalShapeOptions.HasProgressBar
+        optionsForm.cboPctCompleteField.Text = _advOps.AdditionalShapeOptions.MSPPctCompleteField
 
-        advancedUpdateOps.chkAddBaselineRefTasks.Checked = _advOps.AdditionalShapeOptions.HasBaselineRefTask
-        advancedUpdateOps.txtBaselineRefTaskText.Text = _advOps.AdditionalShapeOptions.BaselineRefTaskText
+        optionsForm.chkAddBaselineRefTasks.Checked = _advOps.AdditionalShapeOptions.HasBaselineRefTask
+        optionsForm.txtBaselineRefTaskText.Text = _advOps.AdditionalShapeOptions.BaselineRefTaskText
 
-        advancedUpdateOps.chkAddOtherRefTasks.Checked = _advOps.AdditionalShapeOptions.HasOtherRefTask
-        advancedUpdateOps.cboRefTaskStartFinishFields.Text = _advOps.AdditionalShapeOptions.OtherRefTaskStartField _
+        optionsForm.chkAddOtherRefTasks.Checked = _advOps.AdditionalShapeOptions.HasOtherRefTask
+        optionsForm.cboRefTaskStartFinishFields.Text = _advOps.AdditionalShapeOptions.OtherRefTaskStartField _
             & "/" & _advOps.AdditionalShapeOptions.OtherRefTaskFinishField
-        advancedUpdateOps.txtOtherRefTaskText.Text = _advOps.AdditionalShapeOptions.OtherRefTaskText
+        optionsForm.txtOtherRefTaskText.Text = _advOps.AdditionalShapeOptions.OtherRefTaskText
 
-        advancedUpdateOps.chkAddBaselineRefMSs.Checked = _advOps.AdditionalShapeOptions.HasBaselineRefMilestone
-        advancedUpdateOps.txtBaselineRefMSText.Text = _advOps.AdditionalShapeOptions.BaselineRefMSText
+        optionsForm.chkAddBaselineRefMSs.Checked = _advOps.AdditionalShapeOptions.HasBaselineRefMilestone
+        optionsForm.txtBaselineRefMSText.Text = _advOps.AdditionalShapeOptions.BaselineRefMSText
 
-        advancedUpdateOps.chkAddDeadlineRefMSs.Checked = _advOps.AdditionalShapeOptions.HasDeadlineRefMilestone
-        advancedUpdateOps.txtDeadlineRefMSText.Text = _advOps.AdditionalShapeOptions.DeadlineRefMSText
+        optionsForm.chkAddDeadlineRefMSs.Checked = _advOps.AdditionalShapeOptions.HasDeadlineRefMilestone
+        optionsForm.txtDeadlineRefMSText.Text = _advOps.AdditionalShapeOptions.DeadlineRefMSText
 
-        advancedUpdateOps.chkAddOtherRefMSs.Checked = _advOps.AdditionalShapeOptions.HasOtherRefMilestone
-        advancedUpdateOps.cboOtherRefMSDateField.Text = _advOps.AdditionalShapeOptions.OtherRefMSDateField
-        advancedUpdateOps.txtOtherRefMSText.Text = _advOps.AdditionalShapeOptions.OtherRefMSText
+        optionsForm.chkAddOtherRefMSs.Checked = _advOps.AdditionalShapeOptions.HasOtherRefMilestone
+        optionsForm.cboOtherRefMSDateField.Text = _advOps.AdditionalShapeOptions.OtherRefMSDateField
+        optionsForm.txtOtherRefMSText.Text = _advOps.AdditionalShapeOptions.OtherRefMSText
 
-        advancedUpdateOps.ShowCenteredIn(_updaterFrm, True)
+        optionsForm.ShowCenteredIn(_updaterFrm, True)
 
         ' Read back after the dialog closes, so changes made there replace _advOps.
-        _advOps = advancedUpdateOps.advOps
+        _advOps = optionsForm.advOps
 
-        advancedUpdateOps = Nothing
+        optionsForm = Nothing
 
     End Sub
 
