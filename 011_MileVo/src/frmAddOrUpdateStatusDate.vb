@@ -15,14 +15,14 @@ Public Class frmAddOrUpdateStatusDate
     Private Sub GetStatusLineProperties(existingTimeline As Timeline)
         Dim statusLineFound As Boolean = False
         Try
-            For Each sld As PowerPoint.Shape In PPTUtilities.GetActivePpt.Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes
+            For Each shp As PowerPoint.Shape In PPTUtilities.GetActivePpt.Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes
                 ' Only the first shape whose lower-cased name contains this marker is read; any
                 ' later matches are ignored.
-                If sld.Name.ToLower.Contains("brasatec status line shape") Then
+                If shp.Name.ToLower.Contains("brasatec status line shape") Then
                     statusLineFound = True
-                    dtStatusDate.Value = StatusLine.GetStatusLineDate(sld)
+                    dtStatusDate.Value = StatusLine.GetStatusLineDate(shp)
 
-                    Select Case sld.Line.DashStyle
+                    Select Case shp.Line.DashStyle
                         Case Office.MsoLineDashStyle.msoLineSolid
                             cboStatusLineStyle.Text = "Solid"
                         Case Office.MsoLineDashStyle.msoLineRoundDot
@@ -32,7 +32,7 @@ Public Class frmAddOrUpdateStatusDate
                             cboStatusLineStyle.Text = "Dashed"
                     End Select
 
-                    cpStatusLineColor.CurrentColor = ColorUtilities.RGBtoSSIColor(sld.Line.ForeColor.RGB)
+                    cpStatusLineColor.CurrentColor = ColorUtilities.RGBtoSSIColor(shp.Line.ForeColor.RGB)
 
                     Exit For
                 End If
