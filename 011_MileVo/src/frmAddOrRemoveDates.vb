@@ -117,22 +117,22 @@ Public Class frmAddOrRemoveDates
             Dim foundTask As Boolean = False
             ' foundTask is reset at the end of each named task shape, so one match never carries
             ' over to the next shape.
-            For Each ss_currentShape As Microsoft.Office.Interop.PowerPoint.Shape In selectedShapes
+            For Each currentShape As Microsoft.Office.Interop.PowerPoint.Shape In selectedShapes
 
-                If ss_currentShape.Name.ToLower.Contains("brasatec task shape") Then
+                If currentShape.Name.ToLower.Contains("brasatec task shape") Then
                     ' Shapes whose primary type is listed as not a task are skipped, unless they
                     ' are Gantt text or reference shapes.
-                    If Not Task.TaskShapesThatArentTasks.Contains(Task.GetTaskShapePrimaryType(ss_currentShape), StringComparer.CurrentCultureIgnoreCase) Then
+                    If Not Task.TaskShapesThatArentTasks.Contains(Task.GetTaskShapePrimaryType(currentShape), StringComparer.CurrentCultureIgnoreCase) Then
                         foundTask = True
                     Else
-                        If (Task.GetTaskShapePrimaryType(ss_currentShape).ToLower.Contains("gantt text") Or (Task.ShapeIsSSIReferenceShape(ss_currentShape))) Then
+                        If (Task.GetTaskShapePrimaryType(currentShape).ToLower.Contains("gantt text") Or (Task.ShapeIsSSIReferenceShape(currentShape))) Then
                             foundTask = True
                         End If
                     End If
 
                     If foundTask Then
 
-                        Dim mainShape As Microsoft.Office.Interop.PowerPoint.Shape = Task.GetGroupedTaskMainShape(ss_currentShape)
+                        Dim mainShape As Microsoft.Office.Interop.PowerPoint.Shape = Task.GetGroupedTaskMainShape(currentShape)
 
                         ' Main text is rewritten before dates are added, so repeated adds or a
                         ' removal start from the same text.
@@ -143,7 +143,7 @@ Public Class frmAddOrRemoveDates
                             mainShape.TextFrame.TextRange.Text = "-"
                         End If
 
-                        Task.AddTaskDates(ss_currentShape, displayStartLeft, displayFinishLeft, displayStartRight, displayFinishRight, dateFormat)
+                        Task.AddTaskDates(currentShape, displayStartLeft, displayFinishLeft, displayStartRight, displayFinishRight, dateFormat)
 
                     End If
                     foundTask = False
