@@ -157,7 +157,7 @@ Public Class frmAdvancedMSPImport
 
     Private Sub btnImport_Click(sender As Object, e As EventArgs) Handles btnImport.Click
         'User clicks the import button.
-        Dim taskTypes As String()
+        Dim refTaskDateFields As String()
 
         ' The import button stays disabled while the import runs, which blocks a second click.
         SetBusyStatus(True)
@@ -166,7 +166,7 @@ Public Class frmAdvancedMSPImport
 
         If InputIsOkay() = True Then
             'Start date/end date refers to the start and/or end date in the Other Reference Task dialog
-            taskTypes = Split(cboRefTaskStartFinishFields.Text, "/")
+            refTaskDateFields = Split(cboRefTaskStartFinishFields.Text, "/")
 
             ' Each GanttFormatter receives half the top margin, e.g. a margin of 0.25 gives 0.125.
             Dim importer As New MSPImporter(cboMatchField.Text, cboCodeField.Text,
@@ -198,20 +198,20 @@ Public Class frmAdvancedMSPImport
     End Sub
 
     Private Function CreateAdditionalShapeOptions() As AdvancedTaskOptions
-        Dim taskTypes As String()
+        Dim refTaskDateFields As String()
         'Start date/end date refers to the start and/or end date in the Other Reference Task dialog
-        taskTypes = Split(cboRefTaskStartFinishFields.Text, "/")
+        refTaskDateFields = Split(cboRefTaskStartFinishFields.Text, "/")
 
-        ' taskTypes(1) only exists if the text contains a "/". Anything after a second "/" is
-        ' ignored.
+        ' refTaskDateFields(1) only exists if the text contains a "/". Anything after a second "/"
+        ' is ignored.
         Dim options As New AdvancedTaskOptions With {.HasProgressBar = chkAddProgressBars.Checked,
                                                      .MSPPctCompleteField = cboPctCompleteField.Text,
                                                      .HasBaselineRefTask = chkAddBaselineRefTasks.Checked,
                                                      .BaselineRefTaskText = txtBaselineRefTaskText.Text,
                                                      .HasOtherRefTask = chkAddOtherRefTasks.Checked,
                                                      .OtherRefTaskText = txtOtherRefTaskText.Text,
-                                                     .OtherRefTaskStartField = taskTypes(0),
-                                                     .OtherRefTaskFinishField = taskTypes(1),
+                                                     .OtherRefTaskStartField = refTaskDateFields(0),
+                                                     .OtherRefTaskFinishField = refTaskDateFields(1),
                                                      .HasBaselineRefMilestone = chkAddBaselineRefMSs.Checked,
                                                      .BaselineRefMSText = txtBaselineRefMSText.Text,
                                                      .HasDeadlineRefMilestone = chkAddDeadlineRefMSs.Checked,
