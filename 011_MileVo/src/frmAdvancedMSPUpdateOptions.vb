@@ -87,10 +87,10 @@ Public Class frmAdvancedMSPUpdateOptions
 
     Private Sub SetLocalAdvOps()
         'get the start finish fields for use later on.
-        Dim taskStartFields() As String
+        Dim refTaskDateFields() As String
         ' Index 1 is read below, so the text must contain a "/". "Start1/Finish1" gives {"Start1",
         ' "Finish1"}.
-        taskStartFields = Split(cboRefTaskStartFinishFields.Text, "/")
+        refTaskDateFields = Split(cboRefTaskStartFinishFields.Text, "/")
         '
         advOps.UpdateTaskTypes = chkUpdateTaskType.Checked
         advOps.TaskTypeCodeField = cboTaskTypeCodeField.Text
@@ -123,8 +123,8 @@ Public Class frmAdvancedMSPUpdateOptions
 
         'Other Reference Tasks
         advOps.AdditionalShapeOptions.HasOtherRefTask = chkAddOtherRefTasks.Checked
-        advOps.AdditionalShapeOptions.OtherRefTaskStartField = taskStartFields(0)
-        advOps.AdditionalShapeOptions.OtherRefTaskFinishField = taskStartFields(1)
+        advOps.AdditionalShapeOptions.OtherRefTaskStartField = refTaskDateFields(0)
+        advOps.AdditionalShapeOptions.OtherRefTaskFinishField = refTaskDateFields(1)
         advOps.AdditionalShapeOptions.OtherRefTaskText = txtOtherRefTaskText.Text
 
         'Baseline milestones
