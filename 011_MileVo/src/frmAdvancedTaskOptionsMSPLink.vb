@@ -154,7 +154,7 @@ Public Class frmAdvancedTaskOptionsMSPLink
 
         End With
     End Sub
-    Private Sub frmAdvancedTaskOptions_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmAdvancedTaskOptionsMSPLink_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         'populate comboboxes
         ComboBoxPopulator.PopulateCBProgressBarPosition(Me.cboProgressBarPosition)
@@ -252,7 +252,7 @@ Public Class frmAdvancedTaskOptionsMSPLink
     ''' Runs on every close, including after OK, so the options are rebuilt from the controls
     ''' however the form is closed. This path does not go through InputIsOkay.
     ''' </summary>
-    Private Sub frmAdvancedTaskOptions_FormClosing(sender As Object, e As Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmAdvancedTaskOptionsMSPLink_FormClosing(sender As Object, e As Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Call CreateLocalAdvOpsObject()
     End Sub
 
