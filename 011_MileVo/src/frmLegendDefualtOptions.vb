@@ -215,7 +215,7 @@ Public Class frmLegendDefualtOptions
 
     End Sub
 
-    Private Sub btnC_Click(sender As Object, e As EventArgs) Handles btnClose.Click
+    Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
         Me.Close()
     End Sub
 
