@@ -121,8 +121,8 @@ Public Class frmAdvancedTaskOptions
         End If
     End Sub
 
-    Private Sub EnableOrDisableProgressBarControls(val As Boolean)
-        ElementHost1.Enabled = val
+    Private Sub EnableOrDisableProgressBarControls(enableControls As Boolean)
+        ElementHost1.Enabled = enableControls
 
         'Auto-calc checkbox is disabled if the active slide doesn't have a "Tracking" shape on it
         Try
@@ -130,7 +130,7 @@ Public Class frmAdvancedTaskOptions
             If (StatusLine.GetStatusLineShape(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID) Is Nothing) Then
                 chkAutoCalcPctComplete.Enabled = False
             Else
-                chkAutoCalcPctComplete.Enabled = val
+                chkAutoCalcPctComplete.Enabled = enableControls
             End If
         Catch ex As Exception
             chkAutoCalcPctComplete.Enabled = False 'Couldn't get the shape for some reason
@@ -141,11 +141,11 @@ Public Class frmAdvancedTaskOptions
         If (chkAutoCalcPctComplete.Checked = True) Then
             numUpDownPctComplete.Enabled = False
         Else
-            numUpDownPctComplete.Enabled = val
+            numUpDownPctComplete.Enabled = enableControls
         End If
 
-        cboProgressBarPosition.Enabled = val
-        cboPctCompleteTextAlignment.Enabled = val
+        cboProgressBarPosition.Enabled = enableControls
+        cboPctCompleteTextAlignment.Enabled = enableControls
     End Sub
 
     Private Sub chkAutoCalcPctComplete_CheckedChanged(sender As Object, e As EventArgs) Handles chkAutoCalcPctComplete.CheckedChanged
