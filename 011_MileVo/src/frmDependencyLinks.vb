@@ -285,10 +285,9 @@ Public Class frmDependencyLinks
             End If
         Next
 
-        Dim bool = True
         ' Select Case True picks the first case whose test is true. The order decides what happens
         ' when the text contains more than one pair of letters.
-        Select Case bool
+        Select Case True
             ' A bare uid such as "7" has no type letters, and it is shown as Finish-to-start.
             Case returnType.ToLower.Contains("fs"), returnType = ""
                 returnType = "Finish-to-start"
