@@ -363,13 +363,13 @@ Public Class frmDependencyLinks
         Dim uids() As Integer
         Dim tskIndex As Integer = 0
 
-        Dim tskShapes As PowerPoint.Shape() = GetOnlyMainTaskShapeArray(pres, slideID)
+        Dim mainTaskShapes As PowerPoint.Shape() = GetOnlyMainTaskShapeArray(pres, slideID)
 
-        If tskShapes IsNot Nothing Then
+        If mainTaskShapes IsNot Nothing Then
 
-            For i As Integer = 0 To UBound(tskShapes)
+            For i As Integer = 0 To UBound(mainTaskShapes)
 
-                uids = GetTaskShapeMSPReferenceUIDs(tskShapes(i))
+                uids = GetTaskShapeMSPReferenceUIDs(mainTaskShapes(i))
 
                 If uids IsNot Nothing AndAlso uids.Length = 1 Then
 
@@ -377,7 +377,7 @@ Public Class frmDependencyLinks
                     ReDim Preserve taskShapes(tskIndex)
 
                     'add task shape to array
-                    taskShapes(tskIndex) = tskShapes(i)
+                    taskShapes(tskIndex) = mainTaskShapes(i)
 
                     'increase index
                     tskIndex += 1
