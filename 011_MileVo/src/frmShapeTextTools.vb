@@ -184,14 +184,14 @@ Public Class frmShapeTextTools
     End Sub
 
     Private Sub DeleteReferenceConnector(ByVal ogShp As PowerPoint.Shape)
-        Dim supShp As PowerPoint.Shape
-        For Each supShp In PPTUtilities.GetActivePpt.Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes
-            If supShp.Name.ToLower.Contains("reference connector") Then
-                If (supShp.ConnectorFormat.BeginConnected = Microsoft.Office.Core.MsoTriState.msoTrue AndAlso _
-                    supShp.ConnectorFormat.BeginConnectedShape.Name = ogShp.Name) OrElse _
-                   (supShp.ConnectorFormat.EndConnected = Microsoft.Office.Core.MsoTriState.msoTrue AndAlso _
-                    supShp.ConnectorFormat.EndConnectedShape.Name = ogShp.Name) Then
-                    supShp.Delete()
+        Dim connectorShp As PowerPoint.Shape
+        For Each connectorShp In PPTUtilities.GetActivePpt.Slides.FindBySlideID(PPTUtilities.GetActiveSlideID).Shapes
+            If connectorShp.Name.ToLower.Contains("reference connector") Then
+                If (connectorShp.ConnectorFormat.BeginConnected = Microsoft.Office.Core.MsoTriState.msoTrue AndAlso _
+                    connectorShp.ConnectorFormat.BeginConnectedShape.Name = ogShp.Name) OrElse _
+                   (connectorShp.ConnectorFormat.EndConnected = Microsoft.Office.Core.MsoTriState.msoTrue AndAlso _
+                    connectorShp.ConnectorFormat.EndConnectedShape.Name = ogShp.Name) Then
+                    connectorShp.Delete()
                     ' Only the first matching connector is removed.
                     Exit For
                 End If
