@@ -158,14 +158,14 @@ Partial Public Class Task
         ' Puts a rectangle on the slide for a task or milestone, sized from its dates. If the
         ' slide has no timeline, the user is asked first. Answering No returns Nothing. Answering
         ' Yes builds a timeline suggested from the task's own dates.
-        Dim exists As Timeline = Timeline.ReturnTimelineObject(Pres, SlideID)
+        Dim existingTimeline As Timeline = Timeline.ReturnTimelineObject(Pres, SlideID)
         Dim CreatedTaskShape As PowerPoint.Shape = Nothing
 
-        If exists Is Nothing Then
+        If existingTimeline Is Nothing Then
             Dim answer = MsgBox("A timeline does not exist on this slide for task shapes to be put on. Would you like to create one?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Presentation Professional")
             If answer = MsgBoxResult.Yes Then
-                exists = Timeline.ReturnSuggestedTimeline(Pres, SlideID, TaskStart, TaskFinish)
-                exists.CreateTimeline(Pres, SlideID)
+                existingTimeline = Timeline.ReturnSuggestedTimeline(Pres, SlideID, TaskStart, TaskFinish)
+                existingTimeline.CreateTimeline(Pres, SlideID)
             Else
                 Return CreatedTaskShape
             End If
@@ -177,25 +177,25 @@ Partial Public Class Task
         ' Milestones are placed by their finish date and have a fixed width. All other types span
         ' from start to finish.
         If IsTaskTypeAMilestoneType(TaskType) Then
-            TaskLeft = GetTaskLeft(exists, TaskFinish)
+            TaskLeft = GetTaskLeft(existingTimeline, TaskFinish)
             ' TaskHeight is in inches and the shape API takes points, so it is multiplied by 72; a
             ' milestone is as wide as it is tall, e.g. 0.25 in gives an 18 pt square.
             TaskWidth = Math.Round(TaskHeight * 72)
-            If Timeline.IsTimelineFormatMonthlyOrGreater(exists) Then
+            If Timeline.IsTimelineFormatMonthlyOrGreater(existingTimeline) Then
                 ' At monthly scale or coarser, GetTaskWidth with the same start and finish gives
                 ' one day's width, so this moves the milestone to the end of its finish day before
                 ' centring it. TaskLeft is a Long, so fractional points are rounded.
-                TaskLeft += GetTaskWidth(exists, TaskFinish, TaskFinish)
+                TaskLeft += GetTaskWidth(existingTimeline, TaskFinish, TaskFinish)
                 TaskLeft -= (TaskWidth / 2)
             End If
         Else
-            TaskWidth = GetTaskWidth(exists, TaskStart, TaskFinish)
-            TaskLeft = GetTaskLeft(exists, TaskStart)
+            TaskWidth = GetTaskWidth(existingTimeline, TaskStart, TaskFinish)
+            TaskLeft = GetTaskLeft(existingTimeline, TaskStart)
         End If
 
         CreatedTaskShape = Pres.Slides.FindBySlideID(SlideID).Shapes.AddShape(Core.MsoAutoShapeType.msoShapeRectangle,
                                         TaskLeft,
-                                        GetTaskTop(exists, TaskTopMargin),
+                                        GetTaskTop(existingTimeline, TaskTopMargin),
                                         TaskWidth,
                                         (TaskHeight * 72))
 
@@ -209,10 +209,10 @@ Partial Public Class Task
 
         If DoNotClip = False Then
             'clip the shape if necessary
-            If ((TaskStart < exists.Start And TaskFinish > exists.Start) Or (TaskFinish > exists.Finish And TaskStart < exists.Finish)) And
+            If ((TaskStart < existingTimeline.Start And TaskFinish > existingTimeline.Start) Or (TaskFinish > existingTimeline.Finish And TaskStart < existingTimeline.Finish)) And
             IsTaskTypeAMilestoneType(TaskType) = False Then
 
-                Call ClipTask(exists, CreatedTaskShape)
+                Call ClipTask(existingTimeline, CreatedTaskShape)
                 ' The clipped shape is looked up by its stored task ID rather than its shape Id.
                 CreatedTaskShape = GetTaskShapeByID(Pres, SlideID, GetTaskShapeID(CreatedTaskShape))
             End If
