@@ -225,7 +225,7 @@ Public Class TimelineToolsWPF
     ''' </summary>
     Private Sub MakeTimeline()
         Dim curPresentation As PowerPoint.Presentation
-        Dim timelineParentSlide As Integer
+        Dim timelineSlideID As Integer
         Dim newTimeline As Timeline
         Dim oldTimeline As Timeline = Nothing
 
@@ -234,7 +234,7 @@ Public Class TimelineToolsWPF
             Try
                 ' When the selection has no single slide, this throws. The sub then exits before
                 ' the undo entry or any shape change, so the slide is left as it was.
-                timelineParentSlide = Globals.PresentationPro.PPTApp.ActiveWindow.Selection.SlideRange.SlideID
+                timelineSlideID = Globals.PresentationPro.PPTApp.ActiveWindow.Selection.SlideRange.SlideID
             Catch ex As Exception
                 MsgBox("Please select a valid slide to make a timeline on.", MsgBoxStyle.Critical, "Presentation Professional")
                 Exit Sub
@@ -247,8 +247,8 @@ Public Class TimelineToolsWPF
             ' The old timeline must be read before it is destroyed, because
             ' TimelineMovedOrChangedTimescale compares it with the new one. It is Nothing when the
             ' slide had no timeline.
-            oldTimeline = Timeline.ReturnTimelineObject(curPresentation, timelineParentSlide)
-            Timeline.DestroyTimeline(curPresentation, timelineParentSlide)
+            oldTimeline = Timeline.ReturnTimelineObject(curPresentation, timelineSlideID)
+            Timeline.DestroyTimeline(curPresentation, timelineSlideID)
 
             Dim newTimelineStyles As ShapeStyles = CreateTimelineShapeStylesObject()
 
@@ -260,13 +260,13 @@ Public Class TimelineToolsWPF
                                        chkAddYears.IsChecked, cboTimelineFormat.Text, chkUseContrastingShades.IsChecked, _
                                        cboQuarterFormat.Text, cboMonthFormat.Text, cboDayFormat.Text, cboHourFormat.Text, chkAddGrid.IsChecked, _
                                        cboGridHeight.Text, Timeline.GetGridlineFrequencyFromString(Me.cboGridlineFrequency.Text), cpGridColor.CurrentColor.RGB, newTimelineStyles)
-            newTimeline.CreateTimeline(curPresentation, timelineParentSlide)
+            newTimeline.CreateTimeline(curPresentation, timelineSlideID)
 
             newTimeline.SendTimelineIncrementShapesBack()
 
             ' The user is asked about realigning task shapes only when some exist and the
             ' timeline's position or scale actually changed.
-            If Task.TaskShapesExistOnSlide(curPresentation, timelineParentSlide) = True Then
+            If Task.TaskShapesExistOnSlide(curPresentation, timelineSlideID) = True Then
                 If Timeline.TimelineMovedOrChangedTimescale(oldTimeline, newTimeline) = True Then
                     If MsgBox("Would you like to update the existing task shapes to the timeline?", vbYesNo + vbQuestion, "BRASATEC Presentation Professional") = MsgBoxResult.Yes Then
                         Task.UpdateAllTaskShapesToTimeline(newTimeline)
@@ -274,14 +274,14 @@ Public Class TimelineToolsWPF
                 End If
             End If
 
-            StatusLine.ReDrawStatusLine(curPresentation, timelineParentSlide)
-            Swimlane.ResetSwimlanes(curPresentation, timelineParentSlide)
-            Swimlane.SendSwimlanesToBack(curPresentation, timelineParentSlide)
+            StatusLine.ReDrawStatusLine(curPresentation, timelineSlideID)
+            Swimlane.ResetSwimlanes(curPresentation, timelineSlideID)
+            Swimlane.SendSwimlanesToBack(curPresentation, timelineSlideID)
 
             ' This runs after the swimlanes are sent back, so the increment shapes end up behind
             ' them. If the range cannot be found, the z-order is simply left alone.
             Try
-                Timeline.GetTimelineIncrementShapeRange(curPresentation, timelineParentSlide).ZOrder(Microsoft.Office.Core.MsoZOrderCmd.msoSendToBack)
+                Timeline.GetTimelineIncrementShapeRange(curPresentation, timelineSlideID).ZOrder(Microsoft.Office.Core.MsoZOrderCmd.msoSendToBack)
             Catch ex As Exception
             End Try
 
