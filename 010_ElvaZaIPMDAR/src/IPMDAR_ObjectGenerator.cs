@@ -495,14 +495,13 @@ namespace ElvaZa.IPMDAR
             {
                 return null;
             }
-            var toReturn = new IPMDAR_TaskConstraint()
+            return new IPMDAR_TaskConstraint()
             {
                 TaskID = taskID,
                 ConstraintTypeID = TaskConstraintType.DEADLINE,
                 OtherConstraintType = null,
                 ConstraintDate = t.Deadline
             };
-            return toReturn;
         }
 
         public IPMDAR_TaskConstraint CreateTaskConstraintLevelingDelayObj(Task t, string taskID)
@@ -511,14 +510,13 @@ namespace ElvaZa.IPMDAR
             {
                 return null;
             }
-            var toReturn = new IPMDAR_TaskConstraint()
+            return new IPMDAR_TaskConstraint()
             {
                 TaskID = taskID,
                 ConstraintTypeID = TaskConstraintType.RESOURCE_LEVELING_START_DELAY,
                 OtherConstraintType = null,
                 ConstraintDate = t.Start
             };
-            return toReturn;
         }
 
         public IPMDAR_TaskRelationship CreateTaskRelationshipObj(Task predSourceTask, string successorTaskID, TaskDependency tDep)
