@@ -746,8 +746,8 @@ namespace ElvaZa.IPMDAR
             if (!(double.TryParse(costVal.ToString(), out dv)))
                 return null;
 
-            // Costs are rounded to two decimals, so 12.345 becomes 12.35 under .NET's default
-            // rounding to even, and 12.355 also becomes 12.36.
+            // Costs are rounded to two decimals, so 12.345 becomes 12.34 under .NET's default
+            // rounding to even, and 12.355 becomes 12.36.
             dv = Math.Round(dv, 2);
             return dv;
         }
