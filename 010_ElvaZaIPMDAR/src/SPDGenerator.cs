@@ -268,11 +268,11 @@ namespace ElvaZa.IPMDAR
 		{
 			HashSet<int> taskSet = null;
 
-			// When ExportOption is 0, GetTaskArray has already filtered the list, so no set is
+			// When ExportOption is AllTasks, GetTaskArray has already filtered the list, so no set is
 			// built and taskSet stays null.
-			if (_settings.ExportOption != 0)
+			if (_settings.ExportOption != OperationOption.AllTasks)
 			{
-				// If the ExportOption is != 0 then there was no task list filtering done in GetTaskArray above, 
+				// If the ExportOption is != AllTasks then there was no task list filtering done in GetTaskArray above, 
 				// so we need to filter out any relationships to/from tasks that weren't exported...
 				taskSet = new HashSet<int>(tList.Select(x => x.UniqueID));
 			}
@@ -307,7 +307,7 @@ namespace ElvaZa.IPMDAR
 						// in cases where hammocks were used, it may appear that there is a predecessor for a selected task
 						// that exports the SPD, but if that predecessor is not in the list of tasks that are exported in the
 						// SPD, then it is not an actual predecessor from a PMDAR perspective.
-						if (_settings.ExportOption == 0 || taskSet != null && taskSet.Contains(_mph.GetTaskUID(predTask)))
+						if (_settings.ExportOption == OperationOption.AllTasks || taskSet != null && taskSet.Contains(_mph.GetTaskUID(predTask)))
 						{
 							spd.TaskRelationships.Add(_objGenerator.CreateTaskRelationshipObj(predTask, taskID, td));
 						}
