@@ -318,11 +318,11 @@ namespace ElvaZa.IPMDAR
 
 		private void GetResourceInfo(Project prj, SchedulePerformanceDataset spd)
 		{
-			var consoleApp = prj.GetApplication();
+			var app = prj.GetApplication();
 
 			if (_settings.CreateResourceCustomFieldDefinitioinsFile)
 			{
-				spd.ResourceCustomFieldDefinitions = GetCustomFieldDefinitions(_settings.ResourceCustomFieldDefinitions, consoleApp);
+				spd.ResourceCustomFieldDefinitions = GetCustomFieldDefinitions(_settings.ResourceCustomFieldDefinitions, app);
 			}
 
 			var fieldDefList = _settings.ResourceCustomFieldDefinitions
