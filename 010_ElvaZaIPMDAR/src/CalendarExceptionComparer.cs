@@ -10,7 +10,6 @@ namespace ElvaZa.IPMDAR
     {
         public bool Equals(IPMDAR_CalendarException x, IPMDAR_CalendarException y)
         {
-            bool temp = true;
             if (x.CalendarID != y.CalendarID)
             {
                 return false;
@@ -21,7 +20,7 @@ namespace ElvaZa.IPMDAR
                 return false;
             }
 
-            return temp;
+            return true;
         }
 
         public int GetHashCode(IPMDAR_CalendarException obj)
