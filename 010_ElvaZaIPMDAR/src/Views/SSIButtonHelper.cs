@@ -27,11 +27,11 @@ namespace ElvaZa.IPMDAR.Views
         {
             // The property must be used on an SSIButton; any other element gives null here and
             // throws on the content assignment.
-            var img = d as SSIButton;
+            var button = d as SSIButton;
             if ((bool)e.NewValue == true)
-                img.Content = Application.Current.FindResource("Minus");
+                button.Content = Application.Current.FindResource("Minus");
             else
-                img.Content = Application.Current.FindResource("Plus");
+                button.Content = Application.Current.FindResource("Plus");
         }
     }
 }
