@@ -442,11 +442,11 @@ namespace ElvaZa.IPMDAR
             else
             {
                 System.DayOfWeek dow = PjExceptionItemToDayOfWeek(e.MonthItem);
-                int daysOfWeek = CountDaysOfWeekInMonth(eStart.Year, eStart.Month, dow);
+                int weekdayCount = CountDaysOfWeekInMonth(eStart.Year, eStart.Month, dow);
                 // Start's row is past the position, but when the position equals the number of
                 // times that weekday occurs in the month, it may be the last occurrence and still
                 // ahead. The day check then decides.
-                if ((int)e.MonthPosition + 1 == daysOfWeek)
+                if ((int)e.MonthPosition + 1 == weekdayCount)
                 {
                     result = GetFirstExceptionMonthByLookingAtWeekday(e, eStart);
                 }
@@ -507,7 +507,7 @@ namespace ElvaZa.IPMDAR
         private int FindDay(int year, int month, PjExceptionItem dayOfWeek, PjExceptionPosition dayPosition)
         {
             System.DayOfWeek doW = PjExceptionItemToDayOfWeek(dayOfWeek);
-            var startOfWeeks = new List<DateTime>();
+            var weekdayDates = new List<DateTime>();
 
             DateTime dt = new DateTime(year, month, 1);
             // Finds the first date in the month that falls on the wanted weekday. If the 1st is a
@@ -518,34 +518,34 @@ namespace ElvaZa.IPMDAR
             {
                 dt = dt.AddDays(7);
             }
-            startOfWeeks.Add(dt);
-            DateTime dt2 = dt;
+            weekdayDates.Add(dt);
+            DateTime nextDate = dt;
 
             //Populate the list with dates for each week of the month
             do
             {
-                dt2 = dt2.AddDays(7);
-                if (dt2.Month == month)
+                nextDate = nextDate.AddDays(7);
+                if (nextDate.Month == month)
                 {
-                    startOfWeeks.Add(dt2);
+                    weekdayDates.Add(nextDate);
                 }
             }
-            while (dt2.Month == month);
+            while (nextDate.Month == month);
 
             //Choose the date to return based on user selection
             switch (dayPosition)
             {
                 case PjExceptionPosition.pjFirst:
-                    return startOfWeeks[0].Day;
+                    return weekdayDates[0].Day;
                 case PjExceptionPosition.pjSecond:
-                    return startOfWeeks[1].Day;
+                    return weekdayDates[1].Day;
                 case PjExceptionPosition.pjThird:
-                    return startOfWeeks[2].Day;
+                    return weekdayDates[2].Day;
                 case PjExceptionPosition.pjFourth:
-                    return startOfWeeks[3].Day;
+                    return weekdayDates[3].Day;
                 case PjExceptionPosition.pjLast:
                     // pjLast takes the fifth occurrence if there is one, otherwise the fourth.
-                    return startOfWeeks.Last().Day;
+                    return weekdayDates.Last().Day;
                 default:
                     return 0;
             }
