@@ -9,7 +9,8 @@ namespace ElvaZa.IPMDAR
     public interface I_IPMDAR_CalendarExceptionObjectGenerator
     {
         /// <summary>
-        /// Returns every exception on the given calendar as an array, one object per exception.
+        /// Returns every exception on the given calendar as an array, one object per date an
+        /// exception falls on.
         /// </summary>
         IPMDAR_CalendarException[] CreateCalendarExceptionObjs(Calendar c);
 
