@@ -71,7 +71,7 @@ namespace ElvaZa.IPMDAR
         /// it should be included in the Custom Field to identify
         /// the value associated with the unique task. The example
         /// provided in the IPMDAR documentation uses the "Task UID".
-        /// If none exists, one will be generated as a GUID.
+        /// If none exists, the task's unique ID from the multi-project helper is used.
         /// </summary>
         /// <param name="t">Target task to retrieve a UID for</param>
         /// <returns>UID for the taks</returns>
@@ -82,7 +82,7 @@ namespace ElvaZa.IPMDAR
         /// it should be included in the Custom Field to identify
         /// the value associated with the unique resource. The example
         /// provided in the IPMDAR documentation uses the "Resource UID".
-        /// If none exists, one will be generated as a GUID.
+        /// The resource's unique ID from the multi-project helper is used.
         /// </summary>
         /// <param name="r">Target resource to retrieve a UID for</param>
         /// <returns>UID for the resource</returns>
