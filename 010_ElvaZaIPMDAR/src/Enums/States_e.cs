@@ -3,8 +3,8 @@ using System.ComponentModel;
 namespace ElvaZa.IPMDAR.Enums
 {
     /// <summary>
-    /// Members are in order of state name, not code; AR comes before AZ because Arkansas sorts
-    /// before Arizona. AL is 0, so an unset field reads as Alabama.
+    /// Members are in neither strict name nor code order; AR comes before AZ although Arizona
+    /// sorts before Arkansas. AL is 0, so an unset field reads as Alabama.
     /// </summary>
     [TypeConverter(typeof(CyraVik.Common.TextServices.EnumDescriptionTypeConverter))]
     public enum States_e
@@ -82,8 +82,8 @@ namespace ElvaZa.IPMDAR.Enums
         [Description("Nevada")]
         NV,
         /// <summary>
-        /// New York is followed by Oklahoma then Ohio, following the name order "Oklahoma" before
-        /// "Ohio" is not kept here, so do not rely on the list being sorted by either key.
+        /// New York is followed by Oklahoma then Ohio, which follows neither name nor code order,
+        /// so do not rely on the list being sorted by either key.
         /// </summary>
         [Description("New York")]
         NY,
