@@ -47,7 +47,7 @@ namespace ElvaZa.IPMDAR.ViewModels
         /// </value>
         public string DateFormat
         {
-            // The pattern comes from the current UI culture's short date pattern, so a date shown
+            // The pattern comes from the current culture's short date pattern, so a date shown
             // with it reads differently on machines with different regional settings.
             get => _dateFormat;
             set => SetProperty(ref _dateFormat, value);
