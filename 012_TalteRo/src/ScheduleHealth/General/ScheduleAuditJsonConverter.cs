@@ -55,8 +55,9 @@ namespace TalteRo.ScheduleHealth.General
 
 
         /// <summary>
-        /// The JSON must carry an integer "AuditType"; the SSI and DCMA kinds also need their own
-        /// subtype integer, or the cast throws on a missing token.
+        /// The JSON must carry an integer "AuditType"; each kind also needs its own second integer
+        /// ("InspectionObject", "BuiltInAuditType" or "DCMAAuditType"), or the cast throws on a
+        /// missing token.
         /// </summary>
         public override object ReadJson(JsonReader reader, Type objectType, object existingValue, JsonSerializer serializer)
         {
