@@ -140,36 +140,24 @@ namespace ElvaZa.IPMDAR.Tests
         }
 
         // June 2024 begins on a Saturday: from Sunday the 2nd, the first Monday is the 3rd, though it lies in the month's second row.
-        [Fact]
-        public void MonthlyFirstMonday_StartsWithTheFirstMondayAfterStart()
-        {
-            var dates = ExceptionDates(e =>
-            {
-                e.Type = PjExceptionType.pjMonthlyPositional;
-                e.Start = new DateTime(2024, 6, 2);
-                e.MonthItem = PjExceptionItem.pjItemMonday;
-                e.MonthPosition = PjExceptionPosition.pjFirst;
-                e.Occurrences = 3;
-            });
-
-            Assert.Equal(new[] { "2024-06-03", "2024-07-01", "2024-08-05" }, dates);
-        }
-
         // Every second month from November 20, when November's first Monday has passed, begins in January of the next year.
-        [Fact]
-        public void MonthlyExceptionRollingPastDecember_MovesToTheNextYear()
+        [Theory]
+        [InlineData("2024-06-02", 1, "2024-06-03,2024-07-01,2024-08-05")]
+        [InlineData("2024-11-20", 2, "2025-01-06,2025-03-03")]
+        public void MonthlyFirstMonday_StartsWithTheFirstMondayAfterStart(string start, int period, string expected)
         {
+            var want = expected.Split(',');
             var dates = ExceptionDates(e =>
             {
                 e.Type = PjExceptionType.pjMonthlyPositional;
-                e.Start = new DateTime(2024, 11, 20);
+                e.Start = DateTime.Parse(start, System.Globalization.CultureInfo.InvariantCulture);
                 e.MonthItem = PjExceptionItem.pjItemMonday;
                 e.MonthPosition = PjExceptionPosition.pjFirst;
-                e.Period = 2;
-                e.Occurrences = 2;
+                e.Period = period;
+                e.Occurrences = want.Length;
             });
 
-            Assert.Equal(new[] { "2025-01-06", "2025-03-03" }, dates);
+            Assert.Equal(want, dates);
         }
 
         // The workbook gives each list section a sheet of its own rows.

@@ -18,6 +18,13 @@ Public Class DatesAndLinksTests
         Dim shape = AddIn.Named(slide, "(17/1) Backend (30/1)")
         Assert.Contains("Display Dates:Start Date Left;Finish Date Right", shape.Name)
         Assert.Equal(1, AddIn.TaskShapes(slide).Where(Function(s) s.TextFrame.TextRange.Text.Contains("Backend")).Count)
+
+        ' The dates already in the text stay recorded as shown through a Gantt display and back, so later refreshes keep them.
+        MileVo.Task.CleanTaskShapes(slide.Presentation, slide.SlideID)
+        MileVo.GanttFormatter.FormattAllTasksAsGantt(slide.Presentation, slide.SlideID)
+        MileVo.Task.CleanTaskShapes(slide.Presentation, slide.SlideID)
+        MileVo.GanttFormatter.FormattAllTasksAsWaterfall(slide.Presentation, slide.SlideID)
+        Assert.Contains("Display Dates:Start Date Left;Finish Date Right", AddIn.Named(slide, "(17/1) Backend (30/1)").Name)
     End Sub
 
     <Fact>

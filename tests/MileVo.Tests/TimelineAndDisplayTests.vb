@@ -75,24 +75,4 @@ Public Class TimelineAndDisplayTests
         Assert.Equal(14 * slot, backend.Width, 0.5)
     End Sub
 
-    <Fact>
-    Public Sub KeepsTheShownDatesOfATaskDisplayedAsGanttAndBackAsWaterfall()
-        Dim slide = AddIn.Start() : AddIn.Import(slide)
-        AddIn.SelectTasks(slide, "Backend")
-        Using form As New MileVo.frmAddOrRemoveDates
-            form.Show()
-            CType(form.Controls.Find("chkStartDateLeft", True)(0), Windows.Forms.CheckBox).Checked = True
-            CType(form.Controls.Find("chkFinishDateRight", True)(0), Windows.Forms.CheckBox).Checked = True
-            CType(form.Controls.Find("btnAddDates", True)(0), Windows.Forms.Button).PerformClick()
-        End Using
-        MileVo.Task.CleanTaskShapes(slide.Presentation, slide.SlideID)
-        MileVo.GanttFormatter.FormattAllTasksAsGantt(slide.Presentation, slide.SlideID)
-        MileVo.Task.CleanTaskShapes(slide.Presentation, slide.SlideID)
-        MileVo.GanttFormatter.FormattAllTasksAsWaterfall(slide.Presentation, slide.SlideID)
-
-        ' The dates already in the text are still recorded as shown, so later refreshes keep them.
-        Dim backend = AddIn.Named(slide, "(17/1) Backend (30/1)")
-        Assert.Contains("Display Dates:Start Date Left;Finish Date Right", backend.Name)
-    End Sub
-
 End Class
