@@ -100,14 +100,14 @@ Public Class GanttFormatter
         Dim LowestTaskShape As PowerPoint.Shape = Task.GetOverallLowestTaskShape(Pres, SlideID)
         TaskArray = ArrayUtilities.SortShapeArrayTopToBottom(TaskArray)
         If TaskArray IsNot Nothing Then
-        For i As Integer = 0 To UBound(TaskArray)
-            If TaskArray(i).Name.ToLower.Contains("brasatec task shape") AndAlso Task.TaskShapesThatArentTasks.Contains(Task.GetTaskShapePrimaryType(TaskArray(i)), StringComparer.CurrentCultureIgnoreCase) = False AndAlso Task.TaskIsFormattedGantt(TaskArray(i)) = False Then
-                If Task.GetTaskShapeID(TaskArray(i)) <> Task.GetTaskShapeID(LowestTaskShape) Then
-                    GF.VerticalSpacing = Task.GetBottomSpacing(TaskArray(i)) / 2
+            For i As Integer = 0 To UBound(TaskArray)
+                If TaskArray(i).Name.ToLower.Contains("brasatec task shape") AndAlso Task.TaskShapesThatArentTasks.Contains(Task.GetTaskShapePrimaryType(TaskArray(i)), StringComparer.CurrentCultureIgnoreCase) = False AndAlso Task.TaskIsFormattedGantt(TaskArray(i)) = False Then
+                    If Task.GetTaskShapeID(TaskArray(i)) <> Task.GetTaskShapeID(LowestTaskShape) Then
+                        GF.VerticalSpacing = Task.GetBottomSpacing(TaskArray(i)) / 2
+                    End If
+                    GF.SetGanttShape(TaskArray(i))
                 End If
-                GF.SetGanttShape(TaskArray(i))
-            End If
-        Next
+            Next
         End If
     End Sub
 

@@ -1374,36 +1374,36 @@ Public Class MSPUtilities
 
         Try
 
-        'Apply Filter
-        Prj.Application.SetAutoFilter(FieldName, 2, , Value)
+            'Apply Filter
+            Prj.Application.SetAutoFilter(FieldName, 2, , Value)
 
-        'Select All
-        Prj.Application.SelectAll()
+            'Select All
+            Prj.Application.SelectAll()
 
-        Try
+            Try
 
-            'Loop Through Selection
-            For Each task In Prj.Application.ActiveSelection.Tasks
-                If task IsNot Nothing Then
+                'Loop Through Selection
+                For Each task In Prj.Application.ActiveSelection.Tasks
+                    If task IsNot Nothing Then
 
-                    ReDim Preserve UID(i)
-                    UID(i) = task.UniqueID
-                    i += 1
+                        ReDim Preserve UID(i)
+                        UID(i) = task.UniqueID
+                        i += 1
 
-                End If
-            Next
+                    End If
+                Next
 
-        Catch ex As Exception
-            'No Tasks Selected
-            UID = Nothing
-        End Try
+            Catch ex As Exception
+                'No Tasks Selected
+                UID = Nothing
+            End Try
 
-        'Show All
-        ShowAllTasks(Prj)
+            'Show All
+            ShowAllTasks(Prj)
 
         Finally
-            'Up Performance
-            OptimizeProjectEnd(Prj)
+                'Up Performance
+                OptimizeProjectEnd(Prj)
         End Try
 
         Return UID

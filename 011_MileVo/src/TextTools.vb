@@ -14,39 +14,39 @@ Public Class TextTools
             ' in the selection are still processed.
             For Each shp In ShapeUtilities.GetSelectedShapes()
                 Try
-                shp = GetCorrectShape(shp)
-                Select Case direction.ToLower
-                    Case "left" 'set text to left of textbox
-                        ' With word wrap off and a right margin wider than the shape,
-                        ' right-aligned text ends 7.2 pt (0.1 inch) left of the shape's left edge.
-                        ' For example, a width of 100 gives a margin of 107.2.
-                        ' GetShapeTextAlignment expects exactly this formula, so change both
-                        ' together.
-                        rmarg = shp.Width + 7.2 'how many margins do we need?
-                        aln = PowerPoint.PpParagraphAlignment.ppAlignRight 'if possible we want this alignment.
-                    Case "right" 'set text to right of textbox
-                        lmarg = shp.Width + 7.2
-                        aln = PowerPoint.PpParagraphAlignment.ppAlignLeft
-                    Case "top" 'set text to the top of textbox
-                        ' Top and bottom use a 14.4 pt gap past the shape's height and keep the
-                        ' centered alignment. GetShapeTextAlignment matches on Height + 14.4.
-                        bmarg = shp.Height + 14.4
-                    Case "bottom" 'set text to the bottom of textbox
-                        tmarg = shp.Height + 14.4
-                    Case "auto"
-                        SetAutoTextAlignment(shp)
-                        ' Auto sets the margins itself, so the assignments below are skipped for
-                        ' this shape.
-                        Continue For
-                End Select
-                shp.TextFrame.MarginTop = tmarg
-                shp.TextFrame.MarginLeft = lmarg
-                shp.TextFrame.MarginRight = rmarg
-                shp.TextFrame.MarginBottom = bmarg
-                shp.TextFrame.TextRange.ParagraphFormat.Alignment = aln
-                ' Wrap is turned off so the label lays out on one line beyond the shape rather
-                ' than inside the space left between the margins.
-                shp.TextFrame.WordWrap = Microsoft.Office.Core.MsoTriState.msoFalse
+                    shp = GetCorrectShape(shp)
+                    Select Case direction.ToLower
+                        Case "left" 'set text to left of textbox
+                            ' With word wrap off and a right margin wider than the shape,
+                            ' right-aligned text ends 7.2 pt (0.1 inch) left of the shape's left edge.
+                            ' For example, a width of 100 gives a margin of 107.2.
+                            ' GetShapeTextAlignment expects exactly this formula, so change both
+                            ' together.
+                            rmarg = shp.Width + 7.2 'how many margins do we need?
+                            aln = PowerPoint.PpParagraphAlignment.ppAlignRight 'if possible we want this alignment.
+                        Case "right" 'set text to right of textbox
+                            lmarg = shp.Width + 7.2
+                            aln = PowerPoint.PpParagraphAlignment.ppAlignLeft
+                        Case "top" 'set text to the top of textbox
+                            ' Top and bottom use a 14.4 pt gap past the shape's height and keep the
+                            ' centered alignment. GetShapeTextAlignment matches on Height + 14.4.
+                            bmarg = shp.Height + 14.4
+                        Case "bottom" 'set text to the bottom of textbox
+                            tmarg = shp.Height + 14.4
+                        Case "auto"
+                            SetAutoTextAlignment(shp)
+                            ' Auto sets the margins itself, so the assignments below are skipped for
+                            ' this shape.
+                            Continue For
+                    End Select
+                    shp.TextFrame.MarginTop = tmarg
+                    shp.TextFrame.MarginLeft = lmarg
+                    shp.TextFrame.MarginRight = rmarg
+                    shp.TextFrame.MarginBottom = bmarg
+                    shp.TextFrame.TextRange.ParagraphFormat.Alignment = aln
+                    ' Wrap is turned off so the label lays out on one line beyond the shape rather
+                    ' than inside the space left between the margins.
+                    shp.TextFrame.WordWrap = Microsoft.Office.Core.MsoTriState.msoFalse
                 Catch ex As Exception
                 End Try
             Next
@@ -267,35 +267,35 @@ Public Class TextTools
         Try
             For Each shp In ShapeUtilities.GetSelectedShapes()
                 Try
-                shp = GetCorrectShape(shp)
-                Select Case direction.ToLower
-                    ' Moving text changes only one margin. Afterwards GetShapeTextAlignment no
-                    ' longer recognises the label side.
-                    Case "left" 'bigger right margin=move text to the left
-                        If text Then
-                            shp.TextFrame.MarginRight = shp.TextFrame.MarginRight + 7.2 / stepDivisor
-                        Else
-                            shp.Left = shp.Left - (1.8 / stepDivisor)
-                        End If
-                    Case "right" 'bigger left margin=move text to the right
-                        If text = True Then
-                            shp.TextFrame.MarginLeft = shp.TextFrame.MarginLeft + 7.2 / stepDivisor
-                        Else
-                            shp.Left = shp.Left + (1.8 / stepDivisor)
-                        End If
-                    Case "up" 'bigger bottom margin=move text up
-                        If text = True Then
-                            shp.TextFrame.MarginBottom = shp.TextFrame.MarginBottom + 7.2 / stepDivisor
-                        Else
-                            shp.Top = shp.Top - (1.8 / stepDivisor)
-                        End If
-                    Case "down" 'bigger top margin=move text down
-                        If text = True Then
-                            shp.TextFrame.MarginTop = shp.TextFrame.MarginTop + 7.2 / stepDivisor
-                        Else
-                            shp.Top = shp.Top + (1.8 / stepDivisor)
-                        End If
-                End Select
+                    shp = GetCorrectShape(shp)
+                    Select Case direction.ToLower
+                        ' Moving text changes only one margin. Afterwards GetShapeTextAlignment no
+                        ' longer recognises the label side.
+                        Case "left" 'bigger right margin=move text to the left
+                            If text Then
+                                shp.TextFrame.MarginRight = shp.TextFrame.MarginRight + 7.2 / stepDivisor
+                            Else
+                                shp.Left = shp.Left - (1.8 / stepDivisor)
+                            End If
+                        Case "right" 'bigger left margin=move text to the right
+                            If text = True Then
+                                shp.TextFrame.MarginLeft = shp.TextFrame.MarginLeft + 7.2 / stepDivisor
+                            Else
+                                shp.Left = shp.Left + (1.8 / stepDivisor)
+                            End If
+                        Case "up" 'bigger bottom margin=move text up
+                            If text = True Then
+                                shp.TextFrame.MarginBottom = shp.TextFrame.MarginBottom + 7.2 / stepDivisor
+                            Else
+                                shp.Top = shp.Top - (1.8 / stepDivisor)
+                            End If
+                        Case "down" 'bigger top margin=move text down
+                            If text = True Then
+                                shp.TextFrame.MarginTop = shp.TextFrame.MarginTop + 7.2 / stepDivisor
+                            Else
+                                shp.Top = shp.Top + (1.8 / stepDivisor)
+                            End If
+                    End Select
                 Catch ex As Exception
                 End Try
             Next

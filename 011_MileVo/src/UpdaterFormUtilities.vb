@@ -210,49 +210,49 @@ Public Class UpdaterFormUtilities
                 ' When every row has a blank UID box, or reading is off, no project file is opened
                 ' and shapes are updated from the dialog values alone.
                 Try
-                If _numBlankUIDs <> _rowCount And readMSP Then  'Only select and open MSP if the user needs to read MSP to update shapes
+                    If _numBlankUIDs <> _rowCount And readMSP Then  'Only select and open MSP if the user needs to read MSP to update shapes
 
-                    Dim k As Integer = _updaterFrm.lstProjectFiles.items.count - 1, i As Integer = 0
-                    Do While i <= k
-                        ' A missing file is reported and skipped; the remaining files are still
-                        ' processed.
-                        If System.IO.File.Exists(_updaterFrm.lstProjectFiles.items(i)) Then
-                            Dim prjIsAlreadyOpen As Boolean
-                            If prjIsOpen Then
-                                prjIsAlreadyOpen = MSPUtilities.IsProjectFileOpen(_updaterFrm.lstProjectFiles.items(i))
+                        Dim k As Integer = _updaterFrm.lstProjectFiles.items.count - 1, i As Integer = 0
+                        Do While i <= k
+                            ' A missing file is reported and skipped; the remaining files are still
+                            ' processed.
+                            If System.IO.File.Exists(_updaterFrm.lstProjectFiles.items(i)) Then
+                                Dim prjIsAlreadyOpen As Boolean
+                                If prjIsOpen Then
+                                    prjIsAlreadyOpen = MSPUtilities.IsProjectFileOpen(_updaterFrm.lstProjectFiles.items(i))
+                                Else
+                                    prjIsAlreadyOpen = False
+                                End If
+
+                                msProject = MSPUtilities.SetProjectObject(_updaterFrm.lstProjectFiles.items(i))
+
+                                prjUpdater = New MSPUpdater(msProject, , _advOps)
+                                ' Each file runs a full pass, including the timeline rescale;
+                                ' _minStart and _maxFinish are not reset between files, so the range
+                                ' grows to cover every file read so far.
+                                Try
+                                    UpdateTaskShapesByProject(prjUpdater)
+                                Finally
+                                    ' Only files this loop opened are closed; a file the user already had
+                                    ' open stays open.
+                                    If prjIsAlreadyOpen = False And prjUpdater IsNot Nothing Then
+                                        prjUpdater.CloseProjectFile()
+                                    End If
+                                End Try
                             Else
-                                prjIsAlreadyOpen = False
+                                MsgBox(String.Format("{0} could not be found. Could it have been moved, deleted, or renamed?", _updaterFrm.lstProjectFiles.items(i)), MsgBoxStyle.Exclamation, "Presentation Professional")
                             End If
-
-                            msProject = MSPUtilities.SetProjectObject(_updaterFrm.lstProjectFiles.items(i))
-
-                            prjUpdater = New MSPUpdater(msProject, , _advOps)
-                            ' Each file runs a full pass, including the timeline rescale;
-                            ' _minStart and _maxFinish are not reset between files, so the range
-                            ' grows to cover every file read so far.
-                            Try
-                            UpdateTaskShapesByProject(prjUpdater)
-                            Finally
-                            ' Only files this loop opened are closed; a file the user already had
-                            ' open stays open.
-                            If prjIsAlreadyOpen = False And prjUpdater IsNot Nothing Then
-                                prjUpdater.CloseProjectFile()
-                            End If
-                            End Try
-                        Else
-                            MsgBox(String.Format("{0} could not be found. Could it have been moved, deleted, or renamed?", _updaterFrm.lstProjectFiles.items(i)), MsgBoxStyle.Exclamation, "Presentation Professional")
-                        End If
-                        i += 1
-                    Loop
-                Else
-                    UpdateTaskShapesByProject(Nothing)
-                End If
+                            i += 1
+                        Loop
+                    Else
+                        UpdateTaskShapesByProject(Nothing)
+                    End If
                 Finally
-                ' prjUpdater holds the last file's updater here and is used only to shut Project
-                ' down if it was not running when the update began.
-                If prjIsOpen = False And prjUpdater IsNot Nothing Then
-                    prjUpdater.CloseMSProject()
-                End If
+                    ' prjUpdater holds the last file's updater here and is used only to shut Project
+                    ' down if it was not running when the update began.
+                    If prjIsOpen = False And prjUpdater IsNot Nothing Then
+                        prjUpdater.CloseMSProject()
+                    End If
                 End Try
             Else
                 If _numBlankUIDs <> _rowCount And readMSP Then  'Only select and open MSP if the user needs to read MSP to update shapes
@@ -270,12 +270,12 @@ Public Class UpdaterFormUtilities
                     prjUpdater = Nothing
                 End If
                 Try
-                UpdateTaskShapesByProject(prjUpdater)
+                    UpdateTaskShapesByProject(prjUpdater)
                 Finally
-                If prjIsOpen = False And prjUpdater IsNot Nothing Then
-                    prjUpdater.CloseProjectFile()
-                    prjUpdater.CloseMSProject()
-                End If
+                    If prjIsOpen = False And prjUpdater IsNot Nothing Then
+                        prjUpdater.CloseProjectFile()
+                        prjUpdater.CloseMSProject()
+                    End If
                 End Try
             End If
 

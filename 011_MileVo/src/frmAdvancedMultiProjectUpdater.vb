@@ -51,14 +51,14 @@ Public Class frmAdvancedMultiProjectUpdater
 
         Cursor.Current = Cursors.WaitCursor
         Try
-        _updaterFrmControler.UpdateTaskShapes(chkReadMSP.Checked)
+            _updaterFrmControler.UpdateTaskShapes(chkReadMSP.Checked)
 
-        Cursor.Current = Cursors.Default
+            Cursor.Current = Cursors.Default
 
-        MsgBox("Update complete", vbInformation, "BRASATEC Presentation Professional")
+            MsgBox("Update complete", vbInformation, "BRASATEC Presentation Professional")
         Finally
-        Call SetControlsBusyStatus(False)
-        Call chkReadMSP_CheckedChanged(chkReadMSP, EventArgs.Empty)
+            Call SetControlsBusyStatus(False)
+            Call chkReadMSP_CheckedChanged(chkReadMSP, EventArgs.Empty)
         End Try
     End Sub
 

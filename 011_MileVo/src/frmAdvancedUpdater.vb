@@ -31,9 +31,9 @@ Public Class frmAdvancedUpdater
     Private Sub btnUpdateTaskShapes_Click(sender As Object, e As EventArgs) Handles btnUpdateTaskShapes.Click
         SetControlsBusyStatus(True)
         Try
-        _updaterFrmControler.UpdateTaskShapes(chkReadMSP.Checked)
+            _updaterFrmControler.UpdateTaskShapes(chkReadMSP.Checked)
         Finally
-        SetControlsBusyStatus(False)
+            SetControlsBusyStatus(False)
         End Try
     End Sub
 
