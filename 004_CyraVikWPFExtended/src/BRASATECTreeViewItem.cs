@@ -540,7 +540,10 @@ namespace CyraVik.WPF.Extended
 			}
 			else if (treeViewItem.Theme == Theme_e.BLACK)
 			{
-				treeViewItem.Style = darkStyle;
+				if (blackStyle != null)
+				{
+					treeViewItem.Style = blackStyle;
+				}
 			}
 			else if (treeViewItem.Theme == Theme_e.LIGHT_ViewScreenColors ||
 					 treeViewItem.Theme == Theme_e.LIGHT_AccentColors)
