@@ -602,7 +602,7 @@ namespace CyraVik.WPF.Extended
 			DependencyProperty.Register(
 				"ApplyHeaderAccentColorWhenExpanded",
 				typeof(bool),
-				typeof(SSIEnhancedTreeView),
+				typeof(BRASATECTreeViewItem),
 				new PropertyMetadata(false)
 				);
 
