@@ -707,9 +707,8 @@ namespace CyraVik.WPF.Extended
                 WaitIndicator.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
                 WaitIndicator.Show();
             }
-            else
+            else if (WaitIndicator != null)
             {
-                if (WaitIndicator == null) return;
                 WaitIndicator.LoadingAction = (e) =>
                 {
                     WaitIndicator.Invoke(new Action(() =>
