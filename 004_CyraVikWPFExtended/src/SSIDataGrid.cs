@@ -579,12 +579,13 @@ namespace CyraVik.WPF.Extended
                     }
                 }
 
-                // The handler removes itself after its first run. It clears a TextBox editor only
-                // for edits that began with a keystroke, and the key then becomes the first
-                // character typed.
+                // The handler removes itself after its first run, or is removed here when no edit
+                // begins. It clears a TextBox editor only for edits that began with a keystroke,
+                // and the key then becomes the first character typed.
                 PreparingCellForEdit += OnBaseControlPreparingCellForEdit;
 
-                currentGrid.BeginEdit();
+                if (!currentGrid.BeginEdit())
+                    PreparingCellForEdit -= OnBaseControlPreparingCellForEdit;
             }
             catch (Exception exception)
             {
