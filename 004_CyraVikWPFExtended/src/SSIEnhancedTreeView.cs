@@ -26,8 +26,8 @@ namespace CyraVik.WPF.Extended
             = DependencyProperty.Register("ContentMargin", typeof(Thickness), typeof(SSIEnhancedTreeView), new PropertyMetadata(default(Thickness)));
 
         /// <summary>
-        /// This default collection is created once and shared by every instance that never sets
-        /// Items. Assigning Items calls a handler that throws.
+        /// The registered default collection is shared, so the constructor gives each instance
+        /// its own collection.
         /// </summary>
         public static readonly DependencyProperty ItemsProperty
             = DependencyProperty.Register("Items", typeof(ObservableCollection<BRASATECTreeViewItem>), typeof(SSIEnhancedTreeView), new PropertyMetadata(new ObservableCollection<BRASATECTreeViewItem>(), OnItemsPropertyChanged));
@@ -76,7 +76,7 @@ namespace CyraVik.WPF.Extended
 
         private static void OnItemsPropertyChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            throw new NotImplementedException();
+            // The items are copied into PART_Grid when the control has loaded.
         }
 
         public Theme_e Theme
@@ -116,6 +116,7 @@ namespace CyraVik.WPF.Extended
 
         public SSIEnhancedTreeView()
         {
+            SetCurrentValue(ItemsProperty, new ObservableCollection<BRASATECTreeViewItem>());
         }
 
         private void SSIEnhancedTreeView_Loaded(object sender, System.Windows.RoutedEventArgs e)
