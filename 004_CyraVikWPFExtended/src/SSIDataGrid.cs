@@ -1736,7 +1736,7 @@ namespace CyraVik.WPF.Extended
                         var reflType = item.GetType().GetProperties().First(x => x.Name.Equals(colName));
                         var source = reflType.GetValue(item);
 
-                        var name = source.ToString();
+                        var name = source?.ToString();
 
                         if (source is Enum)
                         {
@@ -1766,9 +1766,9 @@ namespace CyraVik.WPF.Extended
                             }
                         }
 
-                        // A row matches when its value appears, ignoring case, inside any of the
-                        // selected values. For example, "Ann" matches the selected value "Anna".
-                        if (values.Any(x => x.IndexOf(name, 0, StringComparison.OrdinalIgnoreCase) != -1))
+                        // A row matches when its value equals, ignoring case, one of the selected
+                        // values.
+                        if (values.Any(x => string.Equals(x, name, StringComparison.OrdinalIgnoreCase)))
                         {
                             isVisibleProperty.SetValue(item, true);
                         }
