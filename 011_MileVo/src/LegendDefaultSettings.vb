@@ -524,15 +524,16 @@ Public Class LegendDefaultSettings
 		Dim s() As String
 		Dim TypeFound As Boolean = False
 
+		' Makes sure the parent key exists before LegendTypes is read: with no key, GetValue returns
+		' Nothing instead of the built-in list.
+		My.Computer.Registry.CurrentUser.CreateSubKey("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings").Close()
+
 		Dim legendTypes As String = CStr(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings", "LegendTypes", "Task,Summary,Milestone,Timeline,Task Complete,Summary Complete,Milestone Complete"))
 		s = Split(legendTypes, ",")
 
 		For i = 0 To UBound(s)
 			If Trim(s(i).ToLower) = Trim(LegendType.ToLower) Then TypeFound = True
 		Next i
-
-		' Makes sure the parent key exists before LegendTypes is written under it.
-		My.Computer.Registry.CurrentUser.CreateSubKey("Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings").Close()
 
 		If Not TypeFound Then
 			My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings", "LegendTypes", legendTypes & "," & LegendType)
