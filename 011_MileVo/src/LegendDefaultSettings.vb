@@ -555,8 +555,8 @@ Public Class LegendDefaultSettings
 
 		For i = 0 To UBound(s)
 			' For a custom type, every entry except one matching its name case-insensitively is
-			' kept, each followed by a comma.
-			If s(i).ToLower <> _legendType.ToLower And _legendType.ToLower <> "task" And _legendType.ToLower <> "summary" And _legendType.ToLower <> "milestone" And _legendType.ToLower <> "milestone complete" And _legendType.ToLower <> "task complete" And _legendType.ToLower <> "summary complete" And _legendType.ToLower <> "timeline" Then
+			' kept, each followed by a comma. For a built-in type every entry is kept.
+			If s(i).ToLower <> _legendType.ToLower Or _legendType.ToLower = "task" Or _legendType.ToLower = "summary" Or _legendType.ToLower = "milestone" Or _legendType.ToLower = "milestone complete" Or _legendType.ToLower = "task complete" Or _legendType.ToLower = "summary complete" Or _legendType.ToLower = "timeline" Then
 				newRegValue = newRegValue & s(i) & ","
 			End If
 		Next i

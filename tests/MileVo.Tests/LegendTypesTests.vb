@@ -46,6 +46,15 @@ Public Class LegendTypesTests
     End Sub
 
     <Fact>
+    Public Sub RemovingABuiltInTypeLeavesTheListOfTypesAsItWas()
+        AddIn.Start()
+        Dim key = "HKEY_CURRENT_USER\Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings"
+        Dim before = Microsoft.Win32.Registry.GetValue(key, "LegendTypes", Nothing)
+        AddIn.Pro.Defaults("Task").RemoveLegendTypeFromRegistry()
+        Assert.Equal(before, Microsoft.Win32.Registry.GetValue(key, "LegendTypes", Nothing))
+    End Sub
+
+    <Fact>
     Public Sub DrawsANewLegendWithTheSavedDefaultsOfItsType()
         Dim slide = AddIn.Start() : AddIn.Import(slide)
         ' The dialog's controls write to the type's defaults; Accept saves every type.
