@@ -33,6 +33,7 @@ Public Class frmAddOrUpdateStatusDate
                     End Select
 
                     cpStatusLineColor.CurrentColor = ColorUtilities.RGBtoSSIColor(shp.Line.ForeColor.RGB)
+                    numLineWidth.Value = shp.Line.Weight
 
                     Exit For
                 End If
