@@ -472,7 +472,7 @@ Public Class frmDependencyLinks
 
     End Function
 
-    Private Sub PPTApp_SlideSelectionChanged(ByVal SldRange As PowerPoint.SlideRange)
+    Private Sub PPTApp_SlideSelectionChanged(ByVal SldRange As PowerPoint.SlideRange) Handles _pptApp.SlideSelectionChanged
 
         ' The list is only refreshed while the dialog is visible.
         If Not Me.Visible Then Exit Sub
