@@ -318,7 +318,7 @@ Public Class MSPUpdater
 
                         UpdateHammockProgressBar(TaskShape, UIDs)
                     Else
-                        Dim hammockPctComplete As Integer = GetHammockPercentComplete(UIDs, _prjApp.ActiveProject, PjPercentCompleteField.PctComplete)
+                        Dim hammockPctComplete As Integer = GetHammockPercentComplete(UIDs, _prj, PjPercentCompleteField.PctComplete)
 
                         ' FMilestone secondary types map to a finish milestone; all others map to
                         ' a start milestone.
@@ -363,7 +363,7 @@ Public Class MSPUpdater
         Dim legendExists As Boolean = Legend.CompleteLegendExistsOnSlide(GetActivePpt, GetActiveSlideID, CompleteLegendType.SummaryComplete)
 
         If legendExists Then
-            Dim hammockPctComplete As Integer = GetHammockPercentComplete(UIDArray, _prjApp.ActiveProject, PjPercentCompleteField.PctComplete)
+            Dim hammockPctComplete As Integer = GetHammockPercentComplete(UIDArray, _prj, PjPercentCompleteField.PctComplete)
             If hammockPctComplete = 100 Then hammockType = "Summary Complete"
         End If
 
