@@ -75,7 +75,7 @@ Partial Public Class Task
                             End Try
                         End If
 
-                        If CurrentTaskTypes.Contains(GetTaskShapePrimaryType(tempShp)) AndAlso MainStartFinSameTask.Name.ToLower.Contains("w/bar") Then
+                        If CurrentTaskTypes.Contains(GetTaskShapePrimaryType(MainStartFinSameTask)) AndAlso MainStartFinSameTask.Name.ToLower.Contains("w/bar") Then
                             Try
                                 ' Item 1 takes item 2's height and top. The names of items 2 and 3
                                 ' are queued for deletion, so sameStyleTasks grows by two entries
@@ -89,7 +89,7 @@ Partial Public Class Task
                                 ReDim Preserve sameStyleTasks(sameStyleIdx)
                                 sameStyleTasks(sameStyleIdx) = MainStartFinSameTask.GroupItems(3).Name
                                 sameStyleIdx += 1
-                                taskID = GetTaskShapeID(tempShp)
+                                taskID = GetTaskShapeID(MainStartFinSameTask)
                                 MainStartFinSameTask.Ungroup()
                                 MainStartFinSameTask = GetTaskShapeByID(Pres, SlideID, taskID)
                             Catch ex As Exception
