@@ -1,4 +1,6 @@
+using System;
 using System.Linq;
+using System.Reflection;
 using Microsoft.Office.Interop.MSProject;
 using TalteRo.ChangeTracking;
 using Xunit;
@@ -15,6 +17,20 @@ namespace TalteRo.Tests
             ApplicationClass.RaiseProjectBeforeTaskChange(T("Backend"), PjField.pjTaskName, "Backend");
 
             Assert.Empty(recorder.CurrentProjectChanges.ChangedTasks);
+        }
+
+        [Fact]
+        public void Recorder_KeepsEachBaselineRollupOptionUnderItsOwnName()
+        {
+            var recorder = Resolve<ISSIChangeRecorder>();
+            recorder.StartTrackingChanges();
+            // What the host raises when the user saves the baseline for all tasks, rolled up to all summary tasks only.
+            ((Delegate)typeof(ApplicationClass).GetField("projectBeforeSaveBaseline", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null))
+                .DynamicInvoke(Prj, false, PjBaselines.pjBaseline, PjSaveBaselineFrom.pjCopyCurrent, PjSaveBaselineTo.pjIntoBaseline, true, true, false, new EventInfoClass());
+
+            var saved = recorder.CurrentProjectChanges.SetBaselinePlans.Single();
+            Assert.True(saved.RollupToAllSummaryTasks);
+            Assert.False(saved.RollupToSelectedSummaryTasks);
         }
     }
 }

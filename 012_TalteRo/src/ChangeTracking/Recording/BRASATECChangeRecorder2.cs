@@ -492,10 +492,10 @@ namespace TalteRo.ChangeTracking.Recording
                         return;
                     }
 
-                    // RollupFromSubtasks is stored as the all-summary rollup flag, and
-                    // RollupToSummaryTasks as the selected-summary flag.
-                    baselineSnap.RollupToAllSummaryTasks = RollupFromSubtasks;
-                    baselineSnap.RollupToSelectedSummaryTasks = RollupToSummaryTasks;
+                    // RollupToSummaryTasks is stored as the all-summary rollup flag, and
+                    // RollupFromSubtasks as the selected-summary flag.
+                    baselineSnap.RollupToAllSummaryTasks = RollupToSummaryTasks;
+                    baselineSnap.RollupToSelectedSummaryTasks = RollupFromSubtasks;
                 }
             }
             catch (Exception ex)
