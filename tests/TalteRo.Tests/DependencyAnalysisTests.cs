@@ -16,5 +16,13 @@ namespace TalteRo.Tests
 
             Assert.Equal(new[] { "Backend", "Frontend", "Integration" }, path.PathTasks.Select(t => t.ToString()).OrderBy(n => n));
         }
+
+        [Fact]
+        public void PathSlackTolerance_KeepsARangeBelowZero()
+        {
+            var tolerance = new PathSlackToleranceSettings(-5, -2, null);
+
+            Assert.Equal((-5d, -2d), (tolerance.Min, tolerance.Max));
+        }
     }
 }

@@ -25,10 +25,10 @@ namespace TalteRo.DependencyAnalysis
         public PathSlackToleranceSettings(double min, double max, string regPath)
         {
             // Subscribed before Max and Min are set so the first assignments already pass through
-            // the Max-not-below-Min clamp.
+            // the Max-not-below-Min clamp. Min is set first, so Max is not clamped to the default Min.
             this.PropertyChanged += TraceSlackTolerance_PropertyChanged;
-            Max = max;
             Min = min;
+            Max = max;
         }
 
         private void TraceSlackTolerance_PropertyChanged(object sender, PropertyChangedEventArgs e)
