@@ -125,6 +125,26 @@ namespace ElvaZa.Tests
         }
 
         [Fact]
+        public void LinkHandoffsWithCopyHandoffDatesCopiesTheFinishIntoTheDefaultDateCopyField()
+        {
+            var finish = T("Backend").Finish;
+            try
+            {
+                var vm = Opening<MasterProjectLinkerViewModel>(() => BehindTheCheck("OpenSSIDialogView", BRASATEC_VSTO_Tool.MasterProjectLinker, 0d, true, null, null));
+                var s = vm.Linker.BaseOptions;
+                foreach (var (n, flag) in new[] { ("Backend", s.GiverFlagField), ("Release", s.ReceiverFlagField) })
+                {
+                    T(n).SetField(s.HandoffCodeField, "H1");
+                    T(n).SetField(flag, "Yes");
+                }
+                vm.Linker.LinkOptions.CopyHandoffDates = true;
+                Answering(() => ((ICommand)vm.LinkHandoffsCommand).Execute(null));
+                Assert.Equal(finish, DateTime.Parse(T("Backend").GetField(vm.Linker.LinkOptions.DateCopyField)));
+            }
+            finally { Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Remove(BRASATEC_VSTO_Tool.MasterProjectLinker); }
+        }
+
+        [Fact]
         public void SyncRemoteProjectsGetsTheRemoteGiversFinishIntoTheReceiver()
         {
             var remote = Path.Combine(Path.GetTempPath(), "elvaza-remote-" + Guid.NewGuid().ToString("N") + ".mpp");

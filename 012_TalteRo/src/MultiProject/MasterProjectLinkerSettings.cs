@@ -49,7 +49,7 @@ namespace TalteRo.MultiProject
             }
         }
         /// <summary>
-        /// Task flag field tied to date copying; defaults to Flag11.
+        /// Task date field tied to date copying; defaults to Date10.
         /// </summary>
         public PjField DateCopyField { get; set; }
 
@@ -133,10 +133,10 @@ namespace TalteRo.MultiProject
 
             LinkLogField = (PjField)prj.GetCustomProperty(NewLinkSettingName.BRASATECMultiProjectLink_LinkLogTextField.ToString(), (int)PjField.pjTaskText10);
 
-            // Seeds the date-copy field with Flag11; it has no old-name mapping, so nothing is
+            // Seeds the date-copy field with Date10; it has no old-name mapping, so nothing is
             // migrated for it.
-            prj.AddCustomProperty(NewLinkSettingName.BRASATECMultiProjectLink_DateCopyField.ToString(), (int)PjField.pjTaskFlag11);
-            DateCopyField = (PjField)prj.GetCustomProperty(NewLinkSettingName.BRASATECMultiProjectLink_DateCopyField.ToString(), (int)PjField.pjTaskFlag11);
+            prj.AddCustomProperty(NewLinkSettingName.BRASATECMultiProjectLink_DateCopyField.ToString(), (int)PjField.pjTaskDate10);
+            DateCopyField = (PjField)prj.GetCustomProperty(NewLinkSettingName.BRASATECMultiProjectLink_DateCopyField.ToString(), (int)PjField.pjTaskDate10);
         }
 
         public override void SaveProperties(Project prj)
