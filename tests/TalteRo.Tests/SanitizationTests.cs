@@ -25,5 +25,23 @@ namespace TalteRo.Tests
             Assert.Equal("", Prj.Company);
             Assert.Equal("Backend", T("Backend").Name);
         }
+
+        [Fact]
+        public void SanitizeSchedule_BlanksTheTitleOrTheSubjectAsChosen()
+        {
+            Prj.SetBuiltInDocProperty(MSPBuiltInDocProp.Title, "Plan");
+            Prj.Subject = "Audit";
+            var sanitizer = Resolve<IScheduleSanitizer>();
+            sanitizer.SanitizerSettings.SanitizationOption = OperationOption.AllTasks;
+
+            sanitizer.SanitizerSettings.SummaryPropertiesToSanitize = new List<string> { "Title" };
+            Assert.Equal(SanitizationResult.Success, sanitizer.SanitizeSchedule().Result);
+            Assert.Equal(("", "Audit"), (Prj.GetBuiltInDocProperty(MSPBuiltInDocProp.Title), Prj.Subject));
+
+            Prj.SetBuiltInDocProperty(MSPBuiltInDocProp.Title, "Plan");
+            sanitizer.SanitizerSettings.SummaryPropertiesToSanitize = new List<string> { "Subject" };
+            Assert.Equal(SanitizationResult.Success, sanitizer.SanitizeSchedule().Result);
+            Assert.Equal(("Plan", ""), (Prj.GetBuiltInDocProperty(MSPBuiltInDocProp.Title), Prj.Subject));
+        }
     }
 }

@@ -1232,11 +1232,11 @@ namespace TalteRo.Sanitization
         {
             foreach (string s in SanitizerSettings.SummaryPropertiesToSanitize)
             {
-                // The Title option clears the project Subject, and the Subject option clears the
-                // window-title document property.
+                // The Title option clears the Title document property, and the Subject option
+                // clears the project Subject.
                 if (s == ProjectSummaryProperty.Title.ToString())
                 {
-                    _mspHelper.Application.ActiveProject.Subject = string.Empty;
+                    _mspHelper.Application.ActiveProject.SetBuiltInDocProperty(MSPBuiltInDocProp.Title, string.Empty);
                 }
 
                 if (s == ProjectSummaryProperty.Author.ToString())
@@ -1271,7 +1271,7 @@ namespace TalteRo.Sanitization
 
                 if (s == ProjectSummaryProperty.Subject.ToString())
                 {
-                    _mspHelper.Application.ActiveProject.SetBuiltInDocProperty(MSPBuiltInDocProp.Title, string.Empty);
+                    _mspHelper.Application.ActiveProject.Subject = string.Empty;
                 }
             }
         }
