@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.Linq;
 using Microsoft.Office.Interop.MSProject;
 using MSProjectUtilities;
 using TalteRo.Sanitization;
@@ -42,6 +43,18 @@ namespace TalteRo.Tests
             sanitizer.SanitizerSettings.SummaryPropertiesToSanitize = new List<string> { "Subject" };
             Assert.Equal(SanitizationResult.Success, sanitizer.SanitizeSchedule().Result);
             Assert.Equal(("Plan", ""), (Prj.GetBuiltInDocProperty(MSPBuiltInDocProp.Title), Prj.Subject));
+        }
+
+        [Fact]
+        public void SanitizeSchedule_BlanksTheHyperlinkBaseAsListedForTheUser()
+        {
+            ((Microsoft.Office.Core.DocumentPropertyCollection)Prj.BuiltinDocumentProperties).Add("Hyperlink base", false, Value: @"\\server\plans");
+            var sanitizer = Resolve<IScheduleSanitizer>();
+            sanitizer.SanitizerSettings.SanitizationOption = OperationOption.AllTasks;
+            sanitizer.SanitizerSettings.SummaryPropertiesToSanitize = new List<string> { Prj.SummaryPropertyNames().Single(n => n.StartsWith("Hyperlink")) };
+
+            Assert.Equal(SanitizationResult.Success, sanitizer.SanitizeSchedule().Result);
+            Assert.Equal("", Prj.GetBuiltInDocProperty(MSPBuiltInDocProp.Hyperlink_base));
         }
     }
 }

@@ -1273,6 +1273,12 @@ namespace TalteRo.Sanitization
                 {
                     _mspHelper.Application.ActiveProject.Subject = string.Empty;
                 }
+
+                // Listed for the user under its document property name, not the enum name.
+                if (s == "Hyperlink base")
+                {
+                    _mspHelper.Application.ActiveProject.SetBuiltInDocProperty(MSPBuiltInDocProp.Hyperlink_base, string.Empty);
+                }
             }
         }
 
