@@ -36,5 +36,17 @@ namespace TalteRo.Tests
                 Assert.Equal(1, package.Workbook.Worksheets["Positive Lag"].Dimension.End.Row - 1);
             }
         }
+
+        [Fact]
+        public void UserDefinedAudit_IsNullPassesBlankValuesAndIsNotNullPassesFilledOnes()
+        {
+            T("Backend").Text1 = "Owner";
+            T("Frontend").Text1 = "";
+            foreach (var (rule, backendPasses) in new[] { (AuditRule.IsNull, false), (AuditRule.IsNotNull, true) })
+            {
+                var audit = new SSIUserDefinedTaskAudit { Name = "Owner check", AuditCriteria = { new SSIAuditCriteria { ProjectField = PjField.pjTaskText1, Rule = rule, Value = new SSIAuditValue { Rule = BRASATECAuditValueRule.UseStringValues, StringValue = "" } } } };
+                Assert.Equal((backendPasses, !backendPasses), (audit.Run(T("Backend")).Passed, audit.Run(T("Frontend")).Passed));
+            }
+        }
     }
 }

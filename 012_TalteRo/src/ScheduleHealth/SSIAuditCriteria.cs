@@ -89,12 +89,12 @@ namespace TalteRo.ScheduleHealth
                         result = currentValue.CompareTo(comparisonValue) == -1;
                     }
                     break;
-                // IsNull passes when the value is NOT blank, and IsNotNull when it IS blank.
+                // IsNull passes when the value is blank, and IsNotNull when it is NOT blank.
                 case AuditRule.IsNull:
-                    result = !string.IsNullOrWhiteSpace(currentValue);
+                    result = string.IsNullOrWhiteSpace(currentValue);
                     break;
                 case AuditRule.IsNotNull:
-                    result = string.IsNullOrWhiteSpace(currentValue);
+                    result = !string.IsNullOrWhiteSpace(currentValue);
                     break;
             }
 
