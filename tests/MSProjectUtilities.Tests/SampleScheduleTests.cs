@@ -99,6 +99,14 @@ namespace MSProjectUtilities.Tests
         }
 
         [Fact]
+        public void AssignmentTaskOutlineNumberField_IsTextLikeTheTaskField()
+        {
+            Assert.Equal(PrimativeFieldDataType.Text, MSPFieldHelper.GetLocalFieldPrimativeDataType(PjField.pjTaskOutlineNumber));
+            Assert.Equal(PrimativeFieldDataType.Text, Utilities.MSPAssignmentUtilities.GetAssignmentFieldFieldDataType(PjAssignmentField.pjAssignmentTaskOutlineNumber));
+            Assert.Equal(PrimativeFieldDataType.Text, Utilities.MSPAssignmentUtilities.GetAssignmentFieldFieldDataType(PjAssignmentField.pjAssignmentTaskOutlineNumber, PjResourceTypes.pjResourceTypeWork));
+        }
+
+        [Fact]
         public void AdjustTaskFinishDate_ShortensByTheWorkingTimeRemoved()
         {
             var t = T("Backend");

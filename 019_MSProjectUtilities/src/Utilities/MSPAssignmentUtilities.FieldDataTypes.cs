@@ -55,10 +55,9 @@ namespace MSProjectUtilities.Utilities
                 case PjAssignmentField.pjAssignmentNumber18:
                 case PjAssignmentField.pjAssignmentNumber19:
                 case PjAssignmentField.pjAssignmentNumber20:
-                // Index and task outline number share the Number kind with the custom number
-                // fields, so any conversion chosen for Number also applies to these two.
+                // Index shares the Number kind with the custom number fields, so any conversion
+                // chosen for Number also applies to it.
                 case PjAssignmentField.pjAssignmentIndex:
-                case PjAssignmentField.pjAssignmentTaskOutlineNumber:
                 // The forty enterprise number fields are listed one by one. An enterprise number
                 // field not named here would fall to the default and be typed as Text, not Number.
                 case PjAssignmentField.pjAssignmentEnterpriseNumber1:
@@ -446,6 +445,8 @@ namespace MSProjectUtilities.Utilities
                 case PjAssignmentField.pjAssignmentResourceType:
                 case PjAssignmentField.pjAssignmentHyperlinkScreenTip:
                 case PjAssignmentField.pjAssignmentWBS:
+                // The task outline number is a dotted string such as 1.2.3, like WBS, not a number.
+                case PjAssignmentField.pjAssignmentTaskOutlineNumber:
                 case PjAssignmentField.pjAssignmentEnterpriseText1:
                 case PjAssignmentField.pjAssignmentEnterpriseText3:
                 case PjAssignmentField.pjAssignmentEnterpriseText4:

@@ -54,7 +54,6 @@ namespace MSProjectUtilities.Utilities
                 case MSProj.PjAssignmentField.pjAssignmentNumber19:
                 case MSProj.PjAssignmentField.pjAssignmentNumber20:
                 case MSProj.PjAssignmentField.pjAssignmentIndex:
-                case MSProj.PjAssignmentField.pjAssignmentTaskOutlineNumber:
                 case MSProj.PjAssignmentField.pjAssignmentEnterpriseNumber1:
                 case MSProj.PjAssignmentField.pjAssignmentEnterpriseNumber2:
                 case MSProj.PjAssignmentField.pjAssignmentEnterpriseNumber3:
@@ -394,6 +393,7 @@ namespace MSProjectUtilities.Utilities
                     return PrimativeFieldDataType.Date;
 
                 //Everything else is a string;
+                case MSProj.PjAssignmentField.pjAssignmentTaskOutlineNumber:
                 default:
                     // Anything not listed above ends up here as Text, including fields added to
                     // the enumeration later and any value outside the named members. A new
