@@ -46,5 +46,25 @@ namespace MibeTra.Tests
             vm.OnNavigatedTo(new NavigationContext(null, parameters));
             Assert.Equal("Text2", string.Join("|", vm.TrackedChangeHieracrchicalItems.Select(i => i.Name)));
         }
+
+        [Fact]
+        public void DetailsLink_OnAGroupRowWithNoTrackedChangeShowsTheDescriptionWindow()
+        {
+            var shown = "";
+            using (var timer = new System.Windows.Forms.Timer { Interval = 100 })
+            {
+                timer.Tick += (s, e) =>
+                {
+                    foreach (var f in System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Where(f => f.Modal).ToList())
+                    {
+                        shown += f.Text;
+                        f.Close();
+                    }
+                };
+                timer.Start();
+                new TrackedChangeMoreInformationLinkEditor().ShowDialog(new TrackedChangeHierarchicalItem { Name = "Changed Tasks" });
+            }
+            Assert.Equal("Change Description", shown);
+        }
     }
 }

@@ -19,7 +19,7 @@ namespace MibeTra.Models
             string txt = tci.VerboseChangeDescription;
             // Snapshot nodes show the snapshot's detailed message in place of the verbose
             // description.
-            if(tci.TrackedChange.NodeType == TrackedChangeNodeType.Snapshot)
+            if(tci.TrackedChange?.NodeType == TrackedChangeNodeType.Snapshot)
             {
                 if(tci.TrackedChange is TrackedSnapshot snap)
                 {
