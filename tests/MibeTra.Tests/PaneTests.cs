@@ -34,6 +34,19 @@ namespace MibeTra.Tests
         }
 
         [Fact]
+        public void FourteenPointPane_ShowPathBeforeAnyRunFiltersToTheCriticalTasks()
+        {
+            var vm = Resolve<BRASATEC14PointAssessmentViewModel>();
+            vm.Initialize();
+            try
+            {
+                ((ICommand)vm.ShowCriticalPathTestPathCommand).Execute(null);
+                Assert.Equal("Yes", ((object[])ApplicationClass.State["AutoFilter:Critical"])[2]);
+            }
+            finally { vm.Dispose(); }
+        }
+
+        [Fact]
         public void TaskChangesPage_ListsTheChildrenOnceWhenOpenedAgain()
         {
             var task = new TrackedChangeHierarchicalItem { Name = "7" };

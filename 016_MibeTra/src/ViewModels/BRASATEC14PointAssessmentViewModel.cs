@@ -854,7 +854,7 @@ namespace MibeTra.ViewModels
         {
             // Without a traced path, falls back to Project's own Critical flag: filter to critical
             // tasks, sort by Finish, then select the last row.
-            if (auditResults.CriticalPathTest.Path != null)
+            if (auditResults.CriticalPathTest?.Path != null)
             {
                 AuditResults.CriticalPathTest.Path.ShowPath();
             }
