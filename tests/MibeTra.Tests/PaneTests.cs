@@ -3,6 +3,7 @@ using System.Windows.Input;
 using Microsoft.Office.Interop.MSProject;
 using MibeTra.Models;
 using MibeTra.ViewModels;
+using MibeTra.ViewModels.MultiProject;
 using Prism.Ioc;
 using Prism.Regions;
 using TalteRo.ChangeTracking;
@@ -44,6 +45,15 @@ namespace MibeTra.Tests
                 Assert.Equal("Yes", ((object[])ApplicationClass.State["AutoFilter:Critical"])[2]);
             }
             finally { vm.Dispose(); }
+        }
+
+        [Fact]
+        public void SummarizationOptions_AnEmptiedCodeFieldSelectionKeepsTheStoredCodeField()
+        {
+            var vm = Resolve<SyncRemoteProjectsHammockOptionsViewModel>();
+            vm.SelectedSummarizationCodeField = vm.TextFields.First(f => f.FieldConstant == PjField.pjTaskText5);
+            vm.SelectedSummarizationCodeField = null;
+            Assert.Equal(PjField.pjTaskText5, vm.Syncer.SummarizationOptions.CodeField);
         }
 
         [Fact]

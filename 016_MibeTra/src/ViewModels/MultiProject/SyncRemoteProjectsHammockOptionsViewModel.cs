@@ -85,10 +85,10 @@ namespace MibeTra.ViewModels.MultiProject
         /// </summary>
         private void SyncRemoteProjectsHammockOptionsViewModel_PropertyChanged(object sender, PropertyChangedEventArgs e)
         {
-            if (e.PropertyName == "SelectedSummarizationCodeField")
+            if (e.PropertyName == "SelectedSummarizationCodeField" && SelectedSummarizationCodeField != null)
             {
-                // A null selection, such as when no text field matches the stored code, throws
-                // here.
+                // A null selection, such as when no text field matches the stored code, leaves the
+                // code field as it is.
                 Syncer.SummarizationOptions.CodeField = SelectedSummarizationCodeField.FieldConstant;
                 
             }
