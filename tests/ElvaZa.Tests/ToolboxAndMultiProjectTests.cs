@@ -125,6 +125,19 @@ namespace ElvaZa.Tests
         }
 
         [Fact]
+        public void MasterProjectLinker_AnEmptiedFieldSelectionKeepsTheStoredField()
+        {
+            try
+            {
+                var vm = Opening<MasterProjectLinkerViewModel>(() => BehindTheCheck("OpenSSIDialogView", BRASATEC_VSTO_Tool.MasterProjectLinker, 0d, true, null, null));
+                var stored = vm.Linker.BaseOptions.HandoffCodeField;
+                vm.SelectedHandoffCodeTextField = null;
+                Assert.Equal(stored, vm.Linker.BaseOptions.HandoffCodeField);
+            }
+            finally { Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Remove(BRASATEC_VSTO_Tool.MasterProjectLinker); }
+        }
+
+        [Fact]
         public void LinkHandoffsWithCopyHandoffDatesCopiesTheFinishIntoTheDefaultDateCopyField()
         {
             var finish = T("Backend").Finish;

@@ -135,32 +135,33 @@ namespace MibeTra.ViewModels.MultiProject
         private void MasterProjectLinkerViewModel_PropertyChanged(object sender, PropertyChangedEventArgs e)
         {
             // Each selection copies its field constant into the linker options and saves them to
-            // the project. That changes the project, so PromptSave is raised to offer a save.
-            if (e.PropertyName == nameof(SelectedHandoffCodeTextField))
+            // the project. That changes the project, so PromptSave is raised to offer a save. A null
+            // selection, such as when no field matches the stored one, leaves the option as it is.
+            if (e.PropertyName == nameof(SelectedHandoffCodeTextField) && SelectedHandoffCodeTextField != null)
             {
                 Linker.BaseOptions.HandoffCodeField = SelectedHandoffCodeTextField.FieldConstant;
                 Linker.BaseOptions.SaveProperties(_mspHelper.Application.ActiveProject);
                 PromptSave = true;
             }
-            if (e.PropertyName == nameof(SelectedGiverFlagField))
+            if (e.PropertyName == nameof(SelectedGiverFlagField) && SelectedGiverFlagField != null)
             {
                 Linker.BaseOptions.GiverFlagField = SelectedGiverFlagField.FieldConstant;
                 Linker.BaseOptions.SaveProperties(_mspHelper.Application.ActiveProject);
                 PromptSave = true;
             }
-            if (e.PropertyName == nameof(SelectedReceiverFlagField))
+            if (e.PropertyName == nameof(SelectedReceiverFlagField) && SelectedReceiverFlagField != null)
             {
                 Linker.BaseOptions.ReceiverFlagField = SelectedReceiverFlagField.FieldConstant;
                 Linker.BaseOptions.SaveProperties(_mspHelper.Application.ActiveProject);
                 PromptSave = true;
             }
-            if (e.PropertyName == nameof(SelectedLinkLogField))
+            if (e.PropertyName == nameof(SelectedLinkLogField) && SelectedLinkLogField != null)
             {
                 Linker.LinkOptions.LinkLogField = SelectedLinkLogField.FieldConstant;
                 Linker.LinkOptions.SaveProperties(_mspHelper.Application.ActiveProject);
                 PromptSave = true;
             }
-            if (e.PropertyName == nameof(SelectedDateCopyField))
+            if (e.PropertyName == nameof(SelectedDateCopyField) && SelectedDateCopyField != null)
             {
                 Linker.LinkOptions.DateCopyField = SelectedDateCopyField.FieldConstant;
                 Linker.LinkOptions.SaveProperties(_mspHelper.Application.ActiveProject);
