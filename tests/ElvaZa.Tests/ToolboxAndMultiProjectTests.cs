@@ -108,6 +108,7 @@ namespace ElvaZa.Tests
         [Fact]
         public void LinkHandoffsLinksTheGiverBeforeTheReceiverOfTheSameCode()
         {
+            var finish = T("Backend").Finish;
             try
             {
                 var vm = Opening<MasterProjectLinkerViewModel>(() => BehindTheCheck("OpenSSIDialogView", BRASATEC_VSTO_Tool.MasterProjectLinker, 0d, true, null, null));
@@ -117,7 +118,9 @@ namespace ElvaZa.Tests
                     T(n).SetField(s.HandoffCodeField, "H1");
                     T(n).SetField(flag, "Yes");
                 }
+                vm.Linker.LinkOptions.CopyHandoffDates = true;
                 Answering(() => ((ICommand)vm.LinkHandoffsCommand).Execute(null));
+                Assert.Equal(finish, DateTime.Parse(T("Backend").GetField(vm.Linker.LinkOptions.DateCopyField)));
             }
             finally { Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Remove(BRASATEC_VSTO_Tool.MasterProjectLinker); }
             Assert.EndsWith(",7", T("Release").Predecessors);
@@ -133,26 +136,6 @@ namespace ElvaZa.Tests
                 var stored = vm.Linker.BaseOptions.HandoffCodeField;
                 vm.SelectedHandoffCodeTextField = null;
                 Assert.Equal(stored, vm.Linker.BaseOptions.HandoffCodeField);
-            }
-            finally { Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Remove(BRASATEC_VSTO_Tool.MasterProjectLinker); }
-        }
-
-        [Fact]
-        public void LinkHandoffsWithCopyHandoffDatesCopiesTheFinishIntoTheDefaultDateCopyField()
-        {
-            var finish = T("Backend").Finish;
-            try
-            {
-                var vm = Opening<MasterProjectLinkerViewModel>(() => BehindTheCheck("OpenSSIDialogView", BRASATEC_VSTO_Tool.MasterProjectLinker, 0d, true, null, null));
-                var s = vm.Linker.BaseOptions;
-                foreach (var (n, flag) in new[] { ("Backend", s.GiverFlagField), ("Release", s.ReceiverFlagField) })
-                {
-                    T(n).SetField(s.HandoffCodeField, "H1");
-                    T(n).SetField(flag, "Yes");
-                }
-                vm.Linker.LinkOptions.CopyHandoffDates = true;
-                Answering(() => ((ICommand)vm.LinkHandoffsCommand).Execute(null));
-                Assert.Equal(finish, DateTime.Parse(T("Backend").GetField(vm.Linker.LinkOptions.DateCopyField)));
             }
             finally { Globals.ThisAddIn.ElvaZa.VSTOToolsOpen.Remove(BRASATEC_VSTO_Tool.MasterProjectLinker); }
         }
