@@ -28,7 +28,7 @@ namespace TalteRo.Tests
         }
 
         [Fact]
-        public void SanitizeSchedule_BlanksTheTitleOrTheSubjectAsChosen()
+        public void SanitizeSchedule_BlanksTheTitleSubjectOrHyperlinkBaseAsChosen()
         {
             Prj.SetBuiltInDocProperty(MSPBuiltInDocProp.Title, "Plan");
             Prj.Subject = "Audit";
@@ -43,16 +43,10 @@ namespace TalteRo.Tests
             sanitizer.SanitizerSettings.SummaryPropertiesToSanitize = new List<string> { "Subject" };
             Assert.Equal(SanitizationResult.Success, sanitizer.SanitizeSchedule().Result);
             Assert.Equal(("Plan", ""), (Prj.GetBuiltInDocProperty(MSPBuiltInDocProp.Title), Prj.Subject));
-        }
 
-        [Fact]
-        public void SanitizeSchedule_BlanksTheHyperlinkBaseAsListedForTheUser()
-        {
+            // Hyperlink base, as it is listed for the user.
             ((Microsoft.Office.Core.DocumentPropertyCollection)Prj.BuiltinDocumentProperties).Add("Hyperlink base", false, Value: @"\\server\plans");
-            var sanitizer = Resolve<IScheduleSanitizer>();
-            sanitizer.SanitizerSettings.SanitizationOption = OperationOption.AllTasks;
             sanitizer.SanitizerSettings.SummaryPropertiesToSanitize = new List<string> { Prj.SummaryPropertyNames().Single(n => n.StartsWith("Hyperlink")) };
-
             Assert.Equal(SanitizationResult.Success, sanitizer.SanitizeSchedule().Result);
             Assert.Equal("", Prj.GetBuiltInDocProperty(MSPBuiltInDocProp.Hyperlink_base));
         }
