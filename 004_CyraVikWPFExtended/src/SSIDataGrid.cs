@@ -566,8 +566,8 @@ namespace CyraVik.WPF.Extended
                 if (currentGrid.CurrentCell.Column.GetType() == typeof(BRASATECDataGridCustomColumn))
                 {
                     var bindingUsedOnCurrentColumn = (currentGrid.CurrentCell.Column as BRASATECDataGridCustomColumn).Binding as Binding;
-                    var propertyPath = bindingUsedOnCurrentColumn.Path;
-                    var propertyName = propertyPath.Path;
+                    var propertyPath = bindingUsedOnCurrentColumn?.Path;
+                    var propertyName = propertyPath?.Path;
                     Type currEditedPropType =
                         currentGrid.CurrentCell.Item.GetType().GetProperties().FirstOrDefault(i => i.Name == propertyName)?.PropertyType;
 
