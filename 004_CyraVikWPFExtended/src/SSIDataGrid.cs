@@ -1355,8 +1355,7 @@ namespace CyraVik.WPF.Extended
             PropertyInfo boundProperty = null;
             var itemsSourceType = ItemsSource.GetType();
             Type objType = null;
-            if (itemsSourceType.IsGenericType && (itemsSourceType.GetGenericTypeDefinition().IsAssignableFrom(typeof(ObservableCollection<>))
-                            || itemsSourceType.BaseType.GetGenericTypeDefinition().IsAssignableFrom(typeof(ObservableCollection<>))))
+            if (itemsSourceType.IsGenericType && typeof(IEnumerable<>).MakeGenericType(itemsSourceType.GenericTypeArguments[0]).IsAssignableFrom(itemsSourceType))
             {
                 objType = itemsSourceType.GenericTypeArguments[0];
                 // The property is matched using Reflection.GetName, not the raw property name, so
