@@ -451,6 +451,8 @@ namespace CyraVik.WPF.Extended
 		{
 			var item = sender as BRASATECTreeViewItem;
 			var parent = item.Parent as SSITreeView;
+			if (parent == null)
+				return;
 			if ((bool)e.NewValue)
 			{
 				// The parent's VisibleTreeViewItems list tracks which items share the vertical
