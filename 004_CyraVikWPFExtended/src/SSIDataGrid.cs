@@ -455,11 +455,11 @@ namespace CyraVik.WPF.Extended
 
                 if (t == typeof(TextBox))
                 {
-                    (ele as TextBox).Text = originalValue.ToString();
+                    (ele as TextBox).Text = originalValue?.ToString();
                 }
                 else if (t == typeof(BRASATECTextBox))
                 {
-                    (ele as BRASATECTextBox).Text = originalValue.ToString();
+                    (ele as BRASATECTextBox).Text = originalValue?.ToString();
                 }
                 else if (t == typeof(BRASATECComboBox))
                 {
