@@ -1746,9 +1746,9 @@ namespace CyraVik.WPF.Extended
                             }
                         }
 
-                        // The converter used here belongs to the header that was clicked. It is
-                        // applied to every stored column filter, not only to this one.
-                        var col = parameter.Column as BRASATECDataGridCustomColumn;
+                        // The converter used here belongs to the column of this stored filter,
+                        // found by the same key the filter is stored under.
+                        var col = Columns.FirstOrDefault(x => colName.Equals(string.IsNullOrWhiteSpace(x.SortMemberPath) ? x.Header?.ToString() : x.SortMemberPath)) as BRASATECDataGridCustomColumn;
                         if (col != null)
                         {
                             var b = col.Binding as Binding;
