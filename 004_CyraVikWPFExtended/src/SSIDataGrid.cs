@@ -120,7 +120,7 @@ namespace CyraVik.WPF.Extended
 
         public bool IsMapping { get => (bool)GetValue(IsMappingProperty); set => SetValue(IsMappingProperty, value); }
         public static readonly DependencyProperty IsMappingProperty =
-                  DependencyProperty.Register("IsMapping", typeof(bool), typeof(SSIDataGrid), new PropertyMetadata(false));
+                  DependencyProperty.Register("IsMapping", typeof(bool), typeof(SSIDataGrid), new PropertyMetadata(false, (d, e) => d.CoerceValue(HeadersCollectionProperty)));
 
         public MouseButtonEventHandler MappingComboboxSelectionChanged { get => (MouseButtonEventHandler)GetValue(MappComboboxSelectionChanged); set => SetValue(MappComboboxSelectionChanged, value); }
         public static readonly DependencyProperty MappComboboxSelectionChanged =
