@@ -28,7 +28,7 @@ Public Class LegendDefaultSettings
 	''' Returns the seven built-in types first in fixed order, then each stored type not already
 	''' present, compared case-insensitively. For example, stored "Task,Phase,phase" gives eight
 	''' entries with "Phase" at index 7. When no LegendTypes value exists, only the built-ins are
-	''' returned.
+	''' returned; an empty stored entry, as in ",Phase", is skipped.
 	''' </summary>
 	Public Shared ReadOnly Property LegendTypesArray As String()
 		Get
@@ -48,8 +48,8 @@ Public Class LegendDefaultSettings
 			ExtendTypesArray(6) = "Milestone Complete"
 
 			For i As Integer = 0 To UBound(legendTypes)
-                'if the custom array does not already have the element then add it...
-                If Not ExtendTypesArray.Contains(legendTypes(i), StringComparer.CurrentCultureIgnoreCase) Then
+                'if the element is not empty and the custom array does not already have it then add it...
+                If legendTypes(i) <> "" AndAlso Not ExtendTypesArray.Contains(legendTypes(i), StringComparer.CurrentCultureIgnoreCase) Then
                     ' Grows the array by one slot per new name; counter is always its current
                     ' length.
                     ReDim Preserve ExtendTypesArray(counter)

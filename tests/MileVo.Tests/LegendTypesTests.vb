@@ -55,6 +55,17 @@ Public Class LegendTypesTests
     End Sub
 
     <Fact>
+    Public Sub ListsNoBlankTypeForAnEmptyEntryInTheStoredList()
+        AddIn.Start()
+        Dim key = "HKEY_CURRENT_USER\Software\BRASATEC Tools\Presentation Professional\Default Settings\Default Legend Settings"
+        ' The list as a first run stored it before the settings key was made ahead of the read.
+        Microsoft.Win32.Registry.SetValue(key, "LegendTypes", ",Phase")
+        Assert.Equal({"Task", "Summary", "Milestone", "Timeline", "Task Complete", "Summary Complete", "Milestone Complete", "Phase"}, MileVo.LegendDefaultSettings.LegendTypesArray)
+        Microsoft.Win32.Registry.SetValue(key, "LegendTypes", "")
+        Assert.Equal(7, MileVo.LegendDefaultSettings.LegendTypesArray.Length)
+    End Sub
+
+    <Fact>
     Public Sub DrawsANewLegendWithTheSavedDefaultsOfItsType()
         Dim slide = AddIn.Start() : AddIn.Import(slide)
         ' The dialog's controls write to the type's defaults; Accept saves every type.
