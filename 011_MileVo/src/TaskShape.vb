@@ -195,10 +195,10 @@ Partial Public Class Task
             ' MaxFinish.
             ExistingTimeline = Timeline.AskToUpdateExistingTimelineTimescaleAndReturnNewTimeline(ExistingTimeline, MinStart, MaxFinish)
         Else
-            ' A new timeline is built on the active presentation and slide, and swimlanes are then
+            ' A new timeline is built on the given presentation and slide, and swimlanes are then
             ' pushed behind it.
-            ExistingTimeline = Timeline.ReturnSuggestedTimeline(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID, MinStart, MaxFinish)
-            ExistingTimeline.CreateTimeline(PPTUtilities.GetActivePpt, PPTUtilities.GetActiveSlideID)
+            ExistingTimeline = Timeline.ReturnSuggestedTimeline(Pres, SlideID, MinStart, MaxFinish)
+            ExistingTimeline.CreateTimeline(Pres, SlideID)
             Swimlane.SendSwimlanesToBack(ExistingTimeline.Presentation, ExistingTimeline.SlideID)
         End If
         UpdateAllTaskShapesToTimeline(ExistingTimeline)

@@ -29,6 +29,20 @@ Public Class TimelineAndDisplayTests
     End Sub
 
     <Fact>
+    Public Sub MakesAMissingTimelineOnTheSlideWhoseTasksItAdjusts()
+        Dim slide = AddIn.Start() : AddIn.Import(slide)
+        Dim pres = slide.Presentation, id = slide.SlideID
+        Dim old = MileVo.Timeline.ReturnTimelineObject(pres, id)
+        MileVo.Timeline.DestroyTimeline(pres, id)
+        Dim other = pres.Slides.Add(pres.Slides.Count + 1, PowerPoint.PpSlideLayout.ppLayoutBlank)
+        other.Select()
+        MileVo.Task.CheckTimelineAndAdjustShapes(pres, id, old.Start, old.Finish)
+
+        Assert.NotNull(MileVo.Timeline.ReturnTimelineObject(pres, id))
+        Assert.Null(MileVo.Timeline.ReturnTimelineObject(pres, other.SlideID))
+    End Sub
+
+    <Fact>
     Public Sub DisplaysAllTasksAsGanttRowsAndBackAsWaterfall()
         Dim slide = AddIn.Start() : AddIn.Import(slide)
         Dim backend = AddIn.Named(slide, "Backend")
