@@ -1232,7 +1232,8 @@ Public Class TaskToolsWPF
 
     ''' <summary>
     ''' The finish-before-start check skips milestones. It also passes when either picker is empty,
-    ''' since the comparison is then Nothing.
+    ''' since the comparison is then Nothing; a manual entry with an empty date picker is then
+    ''' refused below.
     ''' </summary>
     Private Function InputIsOkay() As Boolean
         Dim errCount As Integer = 0
@@ -1249,6 +1250,18 @@ Public Class TaskToolsWPF
         If radMSPLink.IsChecked = True Then
             If InputValidation.MSPUIDInputIsOkay(txtMSPUniqueIDs.Text) = False Then
                 msg &= "MS Project Unique IDs" & vbNewLine
+                errCount += 1
+            End If
+        End If
+
+        ' A manual task is built from its dates; a milestone has only the finish date.
+        If radManualEntry.IsChecked = True Then
+            If IsDate(dpStart.SelectedDate) = False And cboTaskType.Text.ToLower <> "milestone" Then
+                msg &= "Start date" & vbNewLine
+                errCount += 1
+            End If
+            If IsDate(dpFinish.SelectedDate) = False Then
+                msg &= "Finish date" & vbNewLine
                 errCount += 1
             End If
         End If
