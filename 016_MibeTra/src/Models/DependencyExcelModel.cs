@@ -53,9 +53,7 @@ namespace MibeTra.Models
             // Returns null, not an empty row, when either input is missing.
             if (selectedT == null || dep == null) { return null; }
             DependencyExcelModel dem = new DependencyExcelModel();
-            // ParentTaskID is filled from the unique ID as well, so both parent columns hold the
-            // same number.
-            dem.ParentTaskID = int.Parse(selectedT.UniqueID);
+            dem.ParentTaskID = int.Parse(selectedT.ID);
             dem.ParentTaskName = selectedT.Name;
             dem.ParentTaskUniqueID = int.Parse(selectedT.UniqueID);
             dem.DependencyDirection = depDir;
