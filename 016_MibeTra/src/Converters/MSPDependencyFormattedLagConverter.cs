@@ -214,6 +214,10 @@ namespace MibeTra.Converters
                         lagValue = $"{lagDuration}emo?";
                         break;
 
+                    case MSProject.PjFormatUnit.pjPercent:
+                        lagValue = $"{lagDuration}%";
+                        break;
+
                     // Reached only for a format unit with no short code here. GetParsedLagType
                     // never returns one, since its default maps only to the five plain units.
                     default:
@@ -422,6 +426,10 @@ namespace MibeTra.Converters
                     case "emonth?":
                     case "emonths?":
                         lagUnit = MSProject.PjFormatUnit.pjElapsedMonthsEstimated;
+                        break;
+
+                    case "%":
+                        lagUnit = MSProject.PjFormatUnit.pjPercent;
                         break;
 
                     default:
