@@ -277,7 +277,7 @@ namespace MSProjectUtilities
         public static IEnumerable<ReadOnlyTask> ToReadOnlyTaskEnumerable(this MsPjMain.Tasks tsks)
         {
             // These wrappers are built lazily around the live tasks. ToReadOnlyTaskList below
-            // instead copies the values out through a JSON round trip.
+            // instead builds them all at once.
             foreach(MsPjMain.Task t in tsks)
             {
                 if (t != null)
@@ -295,10 +295,8 @@ namespace MSProjectUtilities
             {
                 if (t != null)
                 {
-                    // The serialize and deserialize round trip gives each ReadOnlyTask a copy of
-                    // the values as they stand at this moment.
-                    var serializedTask = JsonConvert.SerializeObject(t);
-                    var roTask = JsonConvert.DeserializeObject<ReadOnlyTask>(serializedTask);
+                    // Each ReadOnlyTask copies the task's values as they stand at this moment.
+                    var roTask = new ReadOnlyTask(t);
 
                     roTaskList.Add(roTask);
                 }

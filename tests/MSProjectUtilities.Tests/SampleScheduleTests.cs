@@ -142,8 +142,10 @@ namespace MSProjectUtilities.Tests
         {
             var t = T("Frontend");
             var snapshot = new ReadOnlyTask(t);
+            var listed = prj.Tasks.ToReadOnlyTaskList().Single(r => r.UniqueID == t.UniqueID);
             t.Name = "Renamed";
             Assert.Equal("Frontend", snapshot.Name);
+            Assert.Equal("Frontend", listed.Name);
             Assert.Equal(3840, Convert.ToInt32(snapshot.Duration));
             Assert.Same(t, snapshot.SourceObject);
         }
