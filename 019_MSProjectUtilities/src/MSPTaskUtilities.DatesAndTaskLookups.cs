@@ -87,7 +87,7 @@ namespace MSProjectUtilities
                         resumeList.Add(r.Value);
                 }
 
-                resume = resumeList.Min();
+                resume = resumeList.Count > 0 ? resumeList.Min() : t.Resume;
             }
             else
             {

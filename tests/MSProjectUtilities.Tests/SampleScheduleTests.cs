@@ -138,6 +138,15 @@ namespace MSProjectUtilities.Tests
         }
 
         [Fact]
+        public void TaskResumeDateFromAssignments_FallsBackToTheTaskResumeWhenNoAssignmentRemains()
+        {
+            var t = T("Backend");
+            t.Resume = new DateTime(2025, 1, 21, 8, 0, 0);
+            foreach (Assignment a in t.Assignments) a.RemainingWork = 0;
+            Assert.Equal(new DateTime(2025, 1, 21, 8, 0, 0), MSPTaskUtilities.GetTaskResumeDateFromAssignments(t));
+        }
+
+        [Fact]
         public void ReadOnlyTask_KeepsTheValuesOfWhenItWasTaken()
         {
             var t = T("Frontend");
