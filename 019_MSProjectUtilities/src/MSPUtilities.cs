@@ -928,9 +928,9 @@ namespace MSProjectUtilities
                     shiftStart = DateTime.Parse(WorkDayShift.Start.ToString());
                     shiftFinish = DateTime.Parse(WorkDayShift.Finish.ToString());
                     TimeSpan difference = shiftFinish.Subtract(shiftStart);
-                    // Only the whole-hours component of the difference is returned. 8:00 to 12:00
-                    // gives 4, and 8:00 to 12:30 also gives 4.
-                    return difference.Hours;
+                    // The difference is returned in hours with its fraction, so 8:00 to 12:30
+                    // gives 4.5.
+                    return difference.TotalHours;
                 }
                 else
                     return 24;
