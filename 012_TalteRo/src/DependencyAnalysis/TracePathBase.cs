@@ -673,9 +673,9 @@ namespace TalteRo.DependencyAnalysis
                     _logger.Log($"Trace log could not be cleared for UID {GetUID(t)}");
                 }
 
-                // The slack field is cleared only when one was chosen, that is, when its name is
-                // not "None".
-                if (_settings.DrivingSlackLogField.Name != "None")
+                // The slack field is cleared only when one was chosen, that is, when it is set and
+                // its name is not "None".
+                if (_settings.DrivingSlackLogField != null && _settings.DrivingSlackLogField.Name != "None")
                 {
                     try
                     {
