@@ -1,4 +1,6 @@
 using System.Linq;
+using Microsoft.Office.Interop.MSProject;
+using MSProjectUtilities;
 using TalteRo.DependencyAnalysis;
 using TalteRo.DependencyAnalysis.ConnectingPath;
 using Xunit;
@@ -15,6 +17,22 @@ namespace TalteRo.Tests
             var path = controller.GetConnectingPath2(Prj, T("Integration"), T("Backend"));
 
             Assert.Equal(new[] { "Backend", "Frontend", "Integration" }, path.PathTasks.Select(t => t.ToString()).OrderBy(n => n));
+        }
+
+        [Fact]
+        public void TraceAnalysis_ClearsPriorLogsWithNoDrivingSlackLogField()
+        {
+            var settings = Resolve<ITraceToolsSettings>();
+            settings.TraceLogField = App.GetMSPField(PjField.pjTaskText10);
+            settings.DrivingSlackLogField = null;
+            settings.ClearPriorLogs = true;
+            T("Release").Text10 = "Primary";
+            App.SelectRow(T("Integration").ID, false, 1, null, null);
+
+            var result = Resolve<ITraceToolsController>().RunTraceAnalysis();
+
+            Assert.Equal(TraceAnalysisAttemptResult.Success, result.AttemptResult);
+            Assert.Equal("", T("Release").Text10);
         }
 
         [Fact]

@@ -192,7 +192,7 @@ namespace TalteRo.DependencyAnalysis
                 return false;
             }
 
-            if(!_traceToolsSettings.DrivingSlackLogField.IsNull && 
+            if(_traceToolsSettings.DrivingSlackLogField != null && !_traceToolsSettings.DrivingSlackLogField.IsNull && 
                 !prj.IsFieldWritable(_traceToolsSettings.DrivingSlackLogField.FieldConstant, true))
             {
                 return false;
@@ -220,7 +220,7 @@ namespace TalteRo.DependencyAnalysis
                         tsk.SetField2(_traceToolsSettings.TraceLogField.FieldConstant, "No");
                     }
 
-                    if(!_traceToolsSettings.DrivingSlackLogField.IsNull)
+                    if(_traceToolsSettings.DrivingSlackLogField != null && !_traceToolsSettings.DrivingSlackLogField.IsNull)
                     {
                         if (_traceToolsSettings.DrivingSlackLogField.DataType == MSPFieldDataType.Number)
                         {
