@@ -1177,7 +1177,7 @@ namespace TalteRo.DependencyAnalysis
             }
 
             var cal = currentTpt.Task.TaskCalendar();
-            var taskDependencyCal = nextTpt.Task.TaskCalendar();
+            var taskDependencyCal = nextTpt?.Task.TaskCalendar();
 
             var app = currentTpt.Task.GetApplication();
 
@@ -1192,6 +1192,11 @@ namespace TalteRo.DependencyAnalysis
                     //determines easiest way to get there
                     wouldBeDatePlusMinutes = app.DateAdd(drivingDate, tpd.DrivingSlackMinutes, cal);
                 }
+
+                //move on to the next trace path task in the downstream path; the focus task has no path dependency and ends the walk
+                currentTpt = nextTpt;
+                tpd = currentTpt.PathDependency;
+                nextTpt = tpd == null ? null : TracePathTasks.Where(tempTpt => GetUID(_settings.TracePathOption == PathDirection.Predecessors ? tpd.TaskDependency.To : tpd.TaskDependency.From) == GetUID(tempTpt.Task)).FirstOrDefault();
             }
 
             return currentDrivingSlackVal;
