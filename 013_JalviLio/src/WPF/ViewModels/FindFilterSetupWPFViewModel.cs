@@ -201,8 +201,8 @@ namespace JalviLio.WPF.ViewModels
         {
             ActivePrj = PrjApp.ActiveProject;
             ActiveProjectName = PrjApp.ActiveProject.Name;
-            // Tasks[0] is the project summary task.
-            _activeProjectTaskZeroName = PrjApp.ActiveProject.Tasks[0].Name;
+            // The project summary task is not in the one-based Tasks collection.
+            _activeProjectTaskZeroName = PrjApp.ActiveProject.ProjectSummaryTask.Name;
             PopulateMSPFields();
         }
 
@@ -210,7 +210,7 @@ namespace JalviLio.WPF.ViewModels
         {
             ActivePrj = PrjApp.ActiveProject;
             ActiveProjectName = PrjApp.ActiveProject.Name;
-            _activeProjectTaskZeroName = PrjApp.ActiveProject.Tasks[0].Name;
+            _activeProjectTaskZeroName = PrjApp.ActiveProject.ProjectSummaryTask.Name;
             PopulateMSPFields();
         }
         #endregion
