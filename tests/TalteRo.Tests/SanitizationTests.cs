@@ -15,7 +15,7 @@ namespace TalteRo.Tests
             Prj.Company = "Acme";
             var sanitizer = Resolve<IScheduleSanitizer>();
             sanitizer.SanitizerSettings.SanitizationOption = OperationOption.AllTasks;
-            sanitizer.SanitizerSettings.FieldsToSanitize = new[] { PjField.pjTaskText1 };
+            sanitizer.SanitizerSettings.FieldsToSanitize = new[] { PjField.pjTaskText1, PjField.pjTaskBaselineCost };
             sanitizer.SanitizerSettings.SummaryPropertiesToSanitize = new List<string> { "Company" };
 
             var result = sanitizer.SanitizeSchedule();
@@ -25,6 +25,8 @@ namespace TalteRo.Tests
             Assert.Equal("", T("Release").Text1);
             Assert.Equal("", Prj.Company);
             Assert.Equal("Backend", T("Backend").Name);
+            // Text1 (named Phase) is the last field deleted from the file; the baseline field is kept.
+            Assert.Equal("Phase (Text1)", ((object[])ApplicationClass.State["OrganizerDeleteItem"])[2]);
         }
 
         [Fact]

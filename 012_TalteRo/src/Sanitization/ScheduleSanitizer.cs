@@ -374,10 +374,10 @@ namespace TalteRo.Sanitization
                     var mspField = GetMSPField(f);
                     if (mspField != null)
                     {
-                        // Fields whose constant name contains "baseline", and fields with an
+                        // Fields whose constant name contains "Baseline", and fields with an
                         // undefined data type, are left in place rather than deleted. Progress
                         // still advances for every field.
-                        if (!mspField.FieldConstant.ToString().Contains("baseline") && mspField.DataType != MSPFieldDataType.Misc)
+                        if (!mspField.FieldConstant.ToString().Contains("Baseline") && mspField.DataType != MSPFieldDataType.Misc)
                         {
                             MSPProjectExtensions.DeleteField(_mspHelper.Application.ActiveProject, mspField);
                         }
