@@ -704,7 +704,10 @@ namespace TalteRo.Sanitization
         {
             foreach (Resource r in _mspHelper.Application.ActiveProject.Resources)
             {
-                r.Delete();
+                if (r != null)
+                {
+                    r.Delete();
+                }
                 _progressKeeper.IncrementProgressValue(1, GetUpdatedProgressMessage());
             }
 
@@ -714,7 +717,10 @@ namespace TalteRo.Sanitization
             {
                 foreach (Resource r in sp.SourceProject.Resources)
                 {
-                    r.Delete();
+                    if (r != null)
+                    {
+                        r.Delete();
+                    }
                     _progressKeeper.IncrementProgressValue(1, GetUpdatedProgressMessage());
                 }
             }
