@@ -94,13 +94,18 @@ namespace TalteRo.Tests
             Edit(snag, PjField.pjTaskName, "Snag inspection");
             Edit(T("Frontend", recorded), PjField.pjTaskName, "Frontend UI");
             Edit(T("Integration", recorded), PjField.pjTaskPredecessors, T("Integration", recorded).Predecessors + ",3");
+            var handover = recorded.Tasks.Add("", recorded.Tasks.Count + 1);
+            Raise("projectTaskNew", recorded, handover.ID);
+            Edit(handover, PjField.pjTaskName, "Handover");
             var changes = Download(recorder);
+            // A task added below a blank row is logged with no task above it.
+            changes.AddedTasks.Values.Single(t => t.Name.Contains("Handover")).AboveTrackingUniqueID = null;
 
             var copy = Open("Renumbered.xml");
             T("Project Start", copy).Delete();
             ImportAll(changes, copy);
 
-            Assert.Equal("Design|Requirements|Architecture|Design Review|Build|Backend|Frontend UI|Integration|Test|System Test|Snag inspection|Release",
+            Assert.Equal("Design|Requirements|Architecture|Design Review|Build|Backend|Frontend UI|Integration|Test|System Test|Snag inspection|Release|Handover",
                 string.Join("|", copy.Tasks.Cast<Task>().Select(t => t.Name)));
             Assert.Equal(11, T("Frontend UI", copy).UniqueID);
             Assert.Equal("10,11FF,6", T("Integration", copy).UniqueIDPredecessors);

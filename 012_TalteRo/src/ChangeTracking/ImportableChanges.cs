@@ -476,7 +476,8 @@ namespace TalteRo.ChangeTracking
 			{
 				// An "above" anchor that will not exist after import is cleared, so placement does
 				// not refer to a missing task.
-				if (!trackingUIDsInProject.ContainsKey(trackedTask.AboveTrackingUniqueID) &&
+				if (trackedTask.AboveTrackingUniqueID != null &&
+				    !trackingUIDsInProject.ContainsKey(trackedTask.AboveTrackingUniqueID) &&
 				    !AddedTasks.ContainsKey(trackedTask.AboveTrackingUniqueID))
 					trackedTask.AboveTrackingUniqueID = null;
 				
