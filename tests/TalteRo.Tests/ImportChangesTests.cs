@@ -131,6 +131,11 @@ namespace TalteRo.Tests
 
             var assigned = copy.Tasks.Cast<Task>().SelectMany(t => t.Assignments.Cast<Assignment>()).Select(a => $"{a.Task.Name}:{a.Resource.Name}:{a.GetField(PjAssignmentField.pjAssignmentWork)}");
             Assert.Equal("Strip out:Crane:16 hrs|Frame walls:Crew A:40 hrs", string.Join("|", assigned));
+
+            // Once Crew A is taken off Frame walls, the work change reports that its assignment is gone.
+            T("Frame walls", copy).Assignments.Cast<Assignment>().Single().Delete();
+            var work = changes.GetListOfAcceptableChanges().OfType<ChangedFieldValue<IEditablePrjAssignment>>().First(c => c.Parent is ChangedPrjAssignment);
+            Assert.False(Resolve<ISSIChangeImporter>().AcceptChangedAssignmentField(work).Success);
         }
 
         [Fact]

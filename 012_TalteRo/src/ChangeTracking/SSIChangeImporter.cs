@@ -459,9 +459,9 @@ namespace TalteRo.ChangeTracking
 				}
 				else
 				{
-					// The assignment is looked up by the native UniqueID stored on the tracked
-					// assignment.
-					var assignment = task.Assignments[((changedField.Parent as IEditablePrjAssignment).NativeUniqueID)];
+					// The assignment is found among the task's assignments by the native UniqueID
+					// stored on the tracked assignment, or is null when the task no longer has it.
+					var assignment = task.Assignments.ToArray().FirstOrDefault(a => a.UniqueIDWithSeedValueAdded() == (changedField.Parent as IEditablePrjAssignment).NativeUniqueID);
 					if (assignment == null)
 					{
 						result = Fail(changedField, "The assignment which this change applies to does not exist on the task.");
