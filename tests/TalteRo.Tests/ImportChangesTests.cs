@@ -127,6 +127,8 @@ namespace TalteRo.Tests
             var changes = Download(recorder);
 
             var copy = Open("Crew.xml");
+            // A blank row at the foot of the copy's resource sheet, which MS Project gives as a null resource.
+            ((System.Collections.IList)typeof(ProjectClass).GetField("ResourceList", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(copy)).Add(null);
             ImportAll(changes, copy);
 
             var assigned = copy.Tasks.Cast<Task>().SelectMany(t => t.Assignments.Cast<Assignment>()).Select(a => $"{a.Task.Name}:{a.Resource.Name}:{a.GetField(PjAssignmentField.pjAssignmentWork)}");

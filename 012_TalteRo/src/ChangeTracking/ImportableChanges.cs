@@ -375,7 +375,7 @@ namespace TalteRo.ChangeTracking
 				// offered as a possible replacement.
 				foreach (Resource resource in _prj.Resources)
 				{
-					if (resource.Type == trackedResourceInfo.ResourceType)
+					if (resource != null && resource.Type == trackedResourceInfo.ResourceType)
 					{
 						ReplacementResource pr = ReplacementResource.FromResource(resource, _settings.ResourceTrackingUniqueIDField);
 						mr.PossibleReplacements.Add(pr);
@@ -434,6 +434,9 @@ namespace TalteRo.ChangeTracking
 			foreach (object resourceObja in _prj.Resources)
 			{
 				Resource resource = (Resource)resourceObja;
+				// A blank row in the resource sheet comes back as null and is skipped.
+				if (resource == null)
+					continue;
 				ResourceInfo resourceInfo = ResourceInfo.FromResource(resource, _settings.ResourceTrackingUniqueIDField);
 				resourcesInProject.Add(resourceInfo);
 			}
