@@ -29,20 +29,6 @@ Public Class TimelineAndDisplayTests
     End Sub
 
     <Fact>
-    Public Sub MakesAMissingTimelineOnTheSlideWhoseTasksItAdjusts()
-        Dim slide = AddIn.Start() : AddIn.Import(slide)
-        Dim pres = slide.Presentation, id = slide.SlideID
-        Dim old = MileVo.Timeline.ReturnTimelineObject(pres, id)
-        MileVo.Timeline.DestroyTimeline(pres, id)
-        Dim other = pres.Slides.Add(pres.Slides.Count + 1, PowerPoint.PpSlideLayout.ppLayoutBlank)
-        other.Select()
-        MileVo.Task.CheckTimelineAndAdjustShapes(pres, id, old.Start, old.Finish)
-
-        Assert.NotNull(MileVo.Timeline.ReturnTimelineObject(pres, id))
-        Assert.Null(MileVo.Timeline.ReturnTimelineObject(pres, other.SlideID))
-    End Sub
-
-    <Fact>
     Public Sub DisplaysAllTasksAsGanttRowsAndBackAsWaterfall()
         Dim slide = AddIn.Start() : AddIn.Import(slide)
         Dim backend = AddIn.Named(slide, "Backend")
@@ -72,7 +58,7 @@ Public Class TimelineAndDisplayTests
     End Sub
 
     <Fact>
-    Public Sub PutsATaskOnAYearlyTimelineAtItsDayOfTheYear()
+    Public Sub PutsATaskOnAYearlyTimelineAtItsDayOfTheYearAndMakesAMissingTimelineOnItsSlide()
         Dim slide = AddIn.Start() : AddIn.Import(slide)
         Dim pres = slide.Presentation, id = slide.SlideID
         Dim old = MileVo.Timeline.ReturnTimelineObject(pres, id)
@@ -87,6 +73,14 @@ Public Class TimelineAndDisplayTests
         Dim backend = AddIn.Named(slide, "Backend"), slot = made.SmallestIncrementWidth / 365
         Assert.Equal(made.LeftMargin + 16 * slot, backend.Left, 0.5)
         Assert.Equal(14 * slot, backend.Width, 0.5)
+
+        ' With the timeline gone and another slide active, adjusting the tasks makes a timeline on their own slide.
+        MileVo.Timeline.DestroyTimeline(pres, id)
+        Dim other = pres.Slides.Add(pres.Slides.Count + 1, PowerPoint.PpSlideLayout.ppLayoutBlank)
+        other.Select()
+        MileVo.Task.CheckTimelineAndAdjustShapes(pres, id, old.Start, old.Finish)
+        Assert.NotNull(MileVo.Timeline.ReturnTimelineObject(pres, id))
+        Assert.Null(MileVo.Timeline.ReturnTimelineObject(pres, other.SlideID))
     End Sub
 
 End Class
